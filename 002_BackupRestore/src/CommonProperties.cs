@@ -1,0 +1,25 @@
+namespace BackupRestore
+{
+    /// <summary>
+    /// Shared settings for the tool; the tax year values are fixed here, so every name built from
+    /// them changes together when they are edited.
+    /// </summary>
+    public static class CommonProperties
+    {
+        static CommonProperties()
+        {
+            InitialWorkingDirectory = System.Reflection.Assembly.GetExecutingAssembly().Location;
+            // Cuts the file name off the assembly path to keep its folder; this relies on a
+            // backslash being present in the path.
+            InitialWorkingDirectory = InitialWorkingDirectory.Substring(0, InitialWorkingDirectory.LastIndexOf('\\'));
+        }
+        public static string SCodeFileKey = "CHANGEME";
+
+        public static string InitialWorkingDirectory { get; set; }
+        public static string TaxYear { get { return "2019"; } }
+        public static string LastTwoOfTaxYear { get { return "19"; } }
+
+        public static int YearDigit { get { return 8; } }
+        public static string TimedBackupTaskName { get { return "Contoso" + LastTwoOfTaxYear + " Daily Automatic Backup"; } }
+    }
+}

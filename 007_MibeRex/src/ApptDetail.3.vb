@@ -1,0 +1,4 @@
+Partial Public Class ApptDetail
+    Inherits System.Windows.Forms.Form
+
+End Class
