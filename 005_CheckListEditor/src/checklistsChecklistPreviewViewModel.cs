@@ -158,7 +158,7 @@ namespace CheckListEditor
                     // Only the last four characters at offset 7 are shown, behind a fixed mask.
                     id = "***-**-" + screen48Rec.GetSubString(7, 4).Trim();
                     tpName = screen48Rec.GetSubString(11, 20).Trim() + " " + screen48Rec.GetSubString(31, 1).Trim() + " " + screen48Rec.GetSubString(32, 20).Trim() + " " + screen48Rec.GetSubString(52, 5).Trim();
-                    spName = screen48Rec.GetSubString(220, 20).Trim() + " " + screen48Rec.GetSubString(249, 1).Trim() + " " + screen48Rec.GetSubString(250, 20).Trim() + " " + screen48Rec.GetSubString(270, 5).Trim();
+                    spName = screen48Rec.GetSubString(229, 20).Trim() + " " + screen48Rec.GetSubString(249, 1).Trim() + " " + screen48Rec.GetSubString(250, 20).Trim() + " " + screen48Rec.GetSubString(270, 5).Trim();
                     // The header joins the first name at 11 and the first name at 229 with "&",
                     // then adds the last name at 32, for example "ANN & BOB SMITH".
                     headerName = screen48Rec.GetSubString(11, 20).Trim() + " & " + screen48Rec.GetSubString(229, 20).Trim() + " " + screen48Rec.GetSubString(32, 20).Trim();

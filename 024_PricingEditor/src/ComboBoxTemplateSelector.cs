@@ -3,7 +3,6 @@ using System.Windows;
 using System;
 using System.Windows.Markup;
 using System.Windows.Media;
-using RuleCategory = BridaVia.TaxDev.Files.Pricing.ProfileReturnRuleCategory;
 using BridaVia.TaxDev.Files.Pricing;
 
 namespace PricingEditor

@@ -29,6 +29,10 @@ namespace PricingEditor {
 		public override int GetHashCode() {
 			return base.GetHashCode();
 		}
+
+		protected void OnPropertyChanged(string propertyName) {
+			PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
+		}
 		
 		/// <summary>
 		/// Keys must stay upper case, because lookups upper-case the item's value first. A

@@ -12,8 +12,6 @@ using System.Windows.Controls;
 using System.Windows.Input;
 
 using static BridaVia.TaxDev.Files.Pricing.PricingTools;
-using static BridaVia.TaxDev.Files.Pricing.RecordViewModel;
-using static BridaVia.TaxDev.Files.Pricing.RecordViewModel.Constants;
 using static PricingEditor.Tools;
 using BridaVia.TaxDev.Files.Pricing;
 using System.Windows.Data;

@@ -8,7 +8,7 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using static PricingEditor.Tools;
-using BridaVia.Tools.Networking;
+using BridaVia.TaxDev.Tools.Networking;
 using BridaVia.TaxDev.Tools;
 using System.ComponentModel;
 using SharpSvn;

@@ -41,7 +41,7 @@ namespace PricingEditor {
 				new CustomDropDownItem { display = "View Filter", isEnabled = false },
 				new CustomDropDownItem { display = "Show All" },
 				new CustomDropDownItem { display = "Filters by Category", isEnabled = false },
-				new CustomDropDownItem { display = "All Forms Only", value = "All Forms Only" },
+				new CustomDropDownItem { display = "All Forms Only", value = "All forms only" },
 				new CustomDropDownItem { display = "Forms", value = "Forms" },
 				new CustomDropDownItem { display = "EF", value = "EF" },
 				new CustomDropDownItem { display = "Bank", value = "Bank" },
@@ -138,7 +138,7 @@ namespace PricingEditor {
 				// The index wraps modulo the item count. The loop ends once it comes back to the
 				// selected row.
 				for (int i = recordGrid.SelectedIndex + 1; i % recordGrid.Items.Count != recordGrid.SelectedIndex; i++) {
-					RecordViewModelBase row = (RecordViewModelBase)recordGrid.Items[i % recordGrid.Items.Count];
+					object row = recordGrid.Items[i % recordGrid.Items.Count];
 					foreach (string field in fields) {
 						string value;
 						// num is an int, so it is formatted as text before matching. Other fields
@@ -175,7 +175,7 @@ namespace PricingEditor {
 				for (int i = recordGrid.SelectedIndex - 1; i != recordGrid.SelectedIndex; i--) {
 					// Wraps below zero to the last row before indexing.
 					if (i < 0) i = recordGrid.Items.Count - 1;
-					RecordViewModelBase row = (RecordViewModelBase) recordGrid.Items[i];
+					object row = recordGrid.Items[i];
 					foreach (string field in fields) {
 						string value;
 						if (field.Equals("num")) {
@@ -246,11 +246,11 @@ namespace PricingEditor {
 			CustomDropDownItem.populatePackageDisplay(extensions.Values.ToList());
 
 			List<CustomDropDownItem> productList = new List<CustomDropDownItem>();
-			// Each items list includes its title entry, so a count above 1 means the section has
-			// at least one product. Empty sections are left out.
-			if (federal.items.Count > 1) productList.AddRange(federal.items);
-			if (states.items.Count > 1) productList.AddRange(states.items);
-			if (cities.items.Count > 1) productList.AddRange(cities.items);
+			// items is read once per section, since each read indents the children again. Empty
+			// sections are left out.
+			if (federal.children.Count > 0) productList.AddRange(federal.items);
+			if (states.children.Count > 0) productList.AddRange(states.items);
+			if (cities.children.Count > 0) productList.AddRange(cities.items);
 			productList.ForEach(x => { x.packageList.Sort(new PackageSortComparer()); });
 
 			return productList;

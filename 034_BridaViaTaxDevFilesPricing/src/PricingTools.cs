@@ -429,9 +429,8 @@ namespace BridaVia.TaxDev.Files.Pricing
                 int lastPos = fileName.IndexOf('.');
 
                 string productID = fileName.Substring(0, lastPos);
-                // packageID keeps its leading dot. It is then looked up in packageList, which
-                // holds no dots, so addPricing ignores any entry with a non-empty package.
-                string packageID = fileName.Substring(lastPos);
+                // The package follows the dot, as packageList holds it ("PER", "CRP", ...).
+                string packageID = fileName.Substring(lastPos + 1);
 
                 if (productID.Equals("FED"))
                 {

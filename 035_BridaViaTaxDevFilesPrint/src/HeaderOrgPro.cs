@@ -113,16 +113,16 @@ namespace BridaVia.TaxDev.Files.Print
                         Package = BelritecPackage.Individual;
                         break;
                     case "c":
-                        Package = BelritecPackage.Corporate;
+                        Package = BelritecPackage.Corporation;
                         break;
                     case "s":
-                        Package = BelritecPackage.Small_Business;
+                        Package = BelritecPackage.SCorporation;
                         break;
                     case "p":
                         Package = BelritecPackage.Partnership;
                        break;
                     case "t":
-                        Package = BelritecPackage.Trust;
+                        Package = BelritecPackage.TaxExempt;
                         break;
                     case "f":
                         Package = BelritecPackage.Fiduciary;

@@ -38,9 +38,9 @@ namespace BridaVia.TaxDev.Files.Print
 
             // The extension encodes O or P for the header type, a package letter, and a
             // single-digit print file version; for example 1A2B3C4D.PI5.
-            var match = Regex.Match(path, @".*\\[A-F0-9]{8}\.([PO])([A-Z])(\d{1})$", RegexOptions.IgnoreCase);
+            var match = Regex.Match(path, @".*[\\/][A-F0-9]{8}\.([PO])([A-Z])(\d{1})$", RegexOptions.IgnoreCase);
             if (!match.Success)
-                throw new ArgumentException(@"Invalid file name format. Pattern (case-insensitive) mismatch: '.*\\[A-F0-9]{8}\.([PO])([A-Z])(\d{1})$'");
+                throw new ArgumentException(@"Invalid file name format. Pattern (case-insensitive) mismatch: '.*[\\/][A-F0-9]{8}\.([PO])([A-Z])(\d{1})$'");
 
             string packageShortName = BelritecPackages.ToShortName(BelritecPackages.ToBelritecPackage(match.Groups[2].Value.ToUpper()));
             string gotShortName;

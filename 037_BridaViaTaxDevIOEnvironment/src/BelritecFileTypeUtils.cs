@@ -7,7 +7,8 @@ namespace BridaVia.TaxDev.IO.Environment
         /// <summary>
         /// Returns None for a null or empty path, a directory or a missing file, so the file must
         /// exist on disk to be classified. Matching runs on an upper-cased copy, so extensions and
-        /// folder names match in any case.
+        /// folder names match in any case, with '/' read as '\' so folder names match on either
+        /// kind of path.
         /// </summary>
         public static BelritecFileType ToBelritecFileType(this string filePath)
         {
@@ -17,6 +18,7 @@ namespace BridaVia.TaxDev.IO.Environment
             
             var upperPath = filePath.ToUpper();
             var fileName = System.IO.Path.GetFileName(upperPath);
+            upperPath = upperPath.Replace('/', '\\');
             var extIndex = fileName.LastIndexOf('.');
             if (extIndex == -1)
             {

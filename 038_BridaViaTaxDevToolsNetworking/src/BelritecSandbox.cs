@@ -42,11 +42,11 @@ namespace BridaVia.TaxDev.Tools.Networking {
                     throw new Exception("Invalid TaxYear format. Must be YY or YYYY format." );
             }
 
-            // Year "24" gives \\devshare.example\sandbox\Belritec24Dev; the same year also names the
-            // local F: folder and the exclusion file.
-            UncPath = string.Format("\\\\devshare.example\\sandbox\\Belritec{0}Dev", taxYear);
-            Path = string.Format("F:\\Belritec{0}Dev", taxYear);
-            ExcludePath = string.Format("C:\\BridaViaTools\\LaunchBelritec\\{0}sandboxexclusion.txt", taxYear);
+            // The year fills {0} of the share, the local folder and the exclusion file settings, so
+            // "24" gives \\devshare.example\sandbox\Belritec24Dev with the default share.
+            UncPath = string.Format(Properties.Settings.Default.SandboxShare, taxYear);
+            Path = string.Format(Properties.Settings.Default.SandboxRoot, taxYear);
+            ExcludePath = string.Format(Properties.Settings.Default.SandboxExclusionFile, taxYear);
 
             // Products are listed from the local F: folder, not the share, so a missing folder
             // leaves the product list empty.

@@ -31,6 +31,9 @@ namespace ConsoleTest
 		private PrintFile _belritecForms;
 		private int _fieldCount;
 
+		// Program and ProgramType stand on the organizer / pro forma header; any other header has neither.
+		private HeaderOrgPro OrgProHeader => _belritecForms.Header as HeaderOrgPro ?? new HeaderOrgPro();
+
 		public Fielder(string pfPath, string pdfPath)
 			: this(pfPath, pdfPath, null)
 		{
@@ -110,32 +113,32 @@ namespace ConsoleTest
 			// package short name; e.g. short name "X" with a corporation return gives
 			// "..\X\Xc.org".
 			string upPath = "..\\" + BelritecPackages.ToShortName(_belritecForms.Header.Package) + "\\" + BelritecPackages.ToShortName(_belritecForms.Header.Package);
-			if (_belritecForms.Header.Program == PeriphealProgram.BelritecTax)
+			if (OrgProHeader.Program == PeriphealProgram.Organizer)
 			{
-				switch (_belritecForms.Header.ProgramType)
+				switch (OrgProHeader.ProgramType)
 				{
-					case ProgramType.Corporation:
+					case ProgramType.Comprehensive:
 						upPath += "c";
 						break;
-					case ProgramType.Partnership:
+					case ProgramType.Summary:
 						upPath += "s";
 						break;
-					case ProgramType.Fiduciary:
+					case ProgramType.NewClient:
 						upPath += "n";
 						break;
 					default:
-						throw new ArgumentException("'" + Enum.GetName(typeof(ProgramType), _belritecForms.Header.ProgramType) + "' is not a valid program type: " + _pfPath);
+						throw new ArgumentException("'" + Enum.GetName(typeof(ProgramType), OrgProHeader.ProgramType) + "' is not a valid program type: " + _pfPath);
 				}
 
 				upPath += ".org";
 			}
-			else if (_belritecForms.Header.Program == PeriphealProgram.Prepare)
+			else if (OrgProHeader.Program == PeriphealProgram.Proforma)
 			{
 				upPath += ".prf";
 			}
 			else
 			{
-				throw new ArgumentException("'" + Enum.GetName(typeof(PeriphealProgram), _belritecForms.Header.Program) + "' is not a valid program: " + _pfPath);
+				throw new ArgumentException("'" + Enum.GetName(typeof(PeriphealProgram), OrgProHeader.Program) + "' is not a valid program: " + _pfPath);
 			}
 			Program.log("fileExists:" + File.Exists(upPath) + " : " + new FileInfo(".\\").FullName + upPath + Environment.NewLine);
 			UPFile up = new UPFile(upPath);
@@ -184,10 +187,13 @@ namespace ConsoleTest
 
 			// Lets iTextSharp open PDFs that carry an owner password, which it otherwise refuses
 			// to stamp.
-			PdfReader.unethicalreading = true;
+			PdfReader.AllowOpenWithFullPermissions = true;
 			var reader = new PdfReader(templatePdf);
 			var outputSt = new FileStream(outPdf, FileMode.Create, FileAccess.Write);
-			var stamp = new PdfStamper(reader, outputSt);
+			// The fields are added in a first pass in memory: iTextSharp.LGPLv2.Core flattens only the
+			// fields a PDF already holds, not those added by the same stamper.
+			var filled = new MemoryStream();
+			var stamp = new PdfStamper(reader, filled);
 
 			// Bookmarks are handled in outline order; GetMarks returns null when the PDF has no
 			// outline, which makes this loop throw.
@@ -216,12 +222,16 @@ namespace ConsoleTest
 					FillFields(currentFormKey, currentPage, reader.GetPageSize(currentPage), stamp);
 				}
 			}
+			stamp.Close();
+			reader.Close();
 			// Flattening merges every added field into the page content, so the saved file has no
 			// live form fields.
-			stamp.FormFlattening = true;			
-			stamp.Close();
+			var filledReader = new PdfReader(filled.ToArray());
+			var flattener = new PdfStamper(filledReader, outputSt);
+			flattener.FormFlattening = true;
+			flattener.Close();
 			outputSt.Close();
-			reader.Close();
+			filledReader.Close();
 		}
 
 		private void fillDetail(string formkey, int page, Rectangle pageSize, PdfStamper stamp)
@@ -253,7 +263,7 @@ namespace ConsoleTest
 			// Rows and columns here are in hundredths, as in the print file; start and end bound
 			// the detail rows scanned in steps of 150.
 			double start, end, typeCol;
-			if (_belritecForms.Header.Program == PeriphealProgram.BelritecTax)
+			if (OrgProHeader.Program == PeriphealProgram.Organizer)
 			{
 				start = 900;
 				end = 6450;
@@ -486,10 +496,10 @@ namespace ConsoleTest
                     double row = cfield.Row;
                     while (more)
                     {
-                        // Continuation lines of a multi-line field are expected exactly 0.79 below
-                        // in the same column; exact double comparison means any other spacing ends
-                        // the collection after the first line.
-                        row += .79;
+                        // Continuation lines of a multi-line field are expected exactly 0.79 rows
+                        // (79 hundredths, the unit of Field.Row) below in the same column; any other
+                        // spacing ends the collection.
+                        row += 79;
                         var fields = belritecPrintFileForm.Fields.Where(x => x.Column == col && x.Row == row);
                         fields.ToList().ForEach(x => { retVal += System.Environment.NewLine + x.Content; });
                         more = fields.Count() == 0 ? false : true;
@@ -548,9 +558,9 @@ namespace ConsoleTest
 					radioCheckField.Options = PdfFormField.FF_READ_ONLY;
 				}
 
-				radioCheckField.BackgroundColor = BaseColor.WHITE;
+				radioCheckField.BackgroundColor = BaseColor.White;
 				radioCheckField.BorderWidth = 1;
-				radioCheckField.BorderColor = BaseColor.BLACK;
+				radioCheckField.BorderColor = BaseColor.Black;
 				return radioCheckField.CheckField;
 			}
 
@@ -558,7 +568,7 @@ namespace ConsoleTest
 			{
 				FontSize = 8,
 				BorderWidth = 0,
-				BackgroundColor = BaseColor.WHITE,
+				BackgroundColor = BaseColor.White,
 				Font = FontFactory.GetFont("Helvetica").BaseFont,
 				Text = contents
 			};

@@ -142,12 +142,12 @@ namespace BridaVia.TaxDev.Files.Print.Diagnostics
                 return IO.Environment.BelritecProduct.None;
 
             if (FormName.Equals("MESSAGES", StringComparison.OrdinalIgnoreCase))
-                return BelritecProduct.Individual;
+                return BelritecProduct.Federal;
 
             if (FormName.Equals("ETD_MSG", StringComparison.OrdinalIgnoreCase))
             {
                 IsForExtension = true;
-                return BelritecProduct.Individual;
+                return BelritecProduct.Federal;
             }
 
             var match = Regex.Match(FormName, @"([A-Z]{2})(.*)(\-(EX|)MSG)(.*)$", RegexOptions.IgnoreCase);

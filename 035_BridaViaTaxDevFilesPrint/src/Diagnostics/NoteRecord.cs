@@ -133,7 +133,7 @@ namespace BridaVia.TaxDev.Files.Print.Diagnostics
                 return IO.Environment.BelritecProduct.None;
 
             if (FormName.Equals("NOTES", StringComparison.OrdinalIgnoreCase))
-                return BelritecProduct.Individual;
+                return BelritecProduct.Federal;
 
             var match = Regex.Match(FormName, @"([A-Z]{2}).*NOTE(S|)$", RegexOptions.IgnoreCase);
             if (match.Success)
