@@ -121,16 +121,16 @@ Public Class FrmUpdateSettings
         RunTheBatch.NotAvailableDates.Add("12/25/2015")
 
         ' PrevTaxYear is text, so "18" - 1 is worked out as the number 17, giving
-        ' c:\taxapp17\schedule\.
-        RunTheBatch.FilePath = $"c:\taxapp{PrevTaxYear - 1}\schedule\"
+        ' <TaxAppFolder>17\schedule\.
+        RunTheBatch.FilePath = $"{My.Settings.TaxAppFolder}{PrevTaxYear - 1}\schedule\"
         RunTheBatch.MainCalItems = New List(Of CalendarItem)
 
-        RunTheBatch.Calendar1 = New Calendar.Calendar
+        RunTheBatch.Calendar1 = New System.Windows.Forms.Calendar.Calendar
 
 
         RunTheBatch.ScheduleFileName = "Appts.sch"
-        RunTheBatch.ItemsFile = New System.IO.FileInfo($"c:\taxapp{CurrentTaxYear}\schedule\Appts.sch")
-        RunTheBatch.PYItemsFile = New System.IO.FileInfo($"c:\taxapp{PrevTaxYear}\schedule\appts.sch")
+        RunTheBatch.ItemsFile = New System.IO.FileInfo($"{My.Settings.TaxAppFolder}{CurrentTaxYear}\schedule\Appts.sch")
+        RunTheBatch.PYItemsFile = New System.IO.FileInfo($"{My.Settings.TaxAppFolder}{PrevTaxYear}\schedule\appts.sch")
         ' This must stay after ItemsFile, Calendar1 and MainCalItems are set, because loading
         ' reads and fills all three.
         LoadAllAppointments(RunTheBatch)
@@ -203,7 +203,7 @@ Public Class FrmUpdateSettings
             UpdateSettings.PYItemsFile = New System.IO.FileInfo(sPYPath & "Appts.sch")
             UpdateSettings.MainCalItems = New List(Of CalendarItem)
 
-            UpdateSettings.Calendar1 = New Calendar.Calendar
+            UpdateSettings.Calendar1 = New System.Windows.Forms.Calendar.Calendar
             updateSuccess = UpdateSettings.UpdateSettings(sPYPath)
             If updateSuccess > 0 Then
                 ' A positive result becomes the exit code. Zero or less exits with 3.

@@ -1,8 +1,5 @@
+using ExternalCalendars;
 using FileHelpers;
-using Google.Apis.Auth.OAuth2;
-using Google.Apis.Calendar.v3;
-using Google.Apis.Services;
-using InteropOutlook = Microsoft.Office.Interop.Outlook;
 using System.Net.Http;
 using System;
 using System.Collections.Generic;
@@ -11,6 +8,95 @@ using System.IO;
 
 namespace System.Windows.Forms.Calendar
 {
+    /// <summary>
+    /// Sends one appointment to the user's external calendar (Outlook or Google) and removes it
+    /// again. Both calendars are reached through the ExternalCalendars stand-in.
+    /// </summary>
+    public class PushPull
+    {
+        private const string OutlookApp = "1";
+        private const string GoogleApp = "2";
+        private readonly PushPullArgs args;
+
+        public PushPull(PushPullArgs args, CalendarItem item)
+        {
+            this.args = args ?? new PushPullArgs();
+            PreferredGoogleCalendar = this.args.googleCalendarId;
+            groupApptColor = this.args.groupApptColor;
+            if (item != null)
+            {
+                eventId = item.EventId;
+                recordNumber = item.recordNumber;
+                firstName = item.firstName;
+                lastName = item.lastName;
+                companyName = item.companyName;
+            }
+        }
+
+        public string eventId { get; set; }
+        public int recordNumber { get; set; }
+        public string firstName { get; set; }
+        public string lastName { get; set; }
+        public string companyName { get; set; }
+        public string PreferredGoogleCalendar { get; set; }
+        public Color groupApptColor { get; set; }
+
+        public bool UpdateOutlookAppt(CalendarItem ci)
+        {
+            return Push(ci, OutlookApp, Outlook());
+        }
+
+        public bool UpdateGoogleAppt(CalendarItem ci)
+        {
+            return Push(ci, GoogleApp, Google());
+        }
+
+        public bool DeleteOutlookAppt(string id)
+        {
+            return Outlook().Delete(id);
+        }
+
+        public bool DeleteGoogleAppt(string id)
+        {
+            return Google().Delete(id);
+        }
+
+        private ExternalCalendarStore Outlook()
+        {
+            return new ExternalCalendarStore("Outlook");
+        }
+
+        private ExternalCalendarStore Google()
+        {
+            return new ExternalCalendarStore("Google " + PreferredGoogleCalendar);
+        }
+
+        /// <summary>
+        /// Writes the item to the calendar and links it (event id and app). False when the calendar
+        /// can't be written, so the caller marks the item changed but not pushed.
+        /// </summary>
+        private bool Push(CalendarItem ci, string app, ExternalCalendarStore store)
+        {
+            try
+            {
+                string subject = ci.privateFlag ? "Private" : ci.AllNames;
+                ci.EventId = store.Save(ci.EventId, ci.StartDate, ci.EndDate, subject, ci.googlecolorid);
+                ci.EventApp = app;
+                ci.exported = true;
+                eventId = ci.EventId;
+                return true;
+            }
+            catch (IOException)
+            {
+                return false;
+            }
+            catch (UnauthorizedAccessException)
+            {
+                return false;
+            }
+        }
+    }
+
     /// <summary>
     /// Class to hold CollectionEquals comparer for deleted appointments via IEqualityComparer method.
     /// </summary>

@@ -52,6 +52,29 @@ namespace System.Windows.Forms.Calendar
             }
         }
     }
+
+    public class CalendarItemEventArgs : EventArgs
+    {
+        public CalendarItemEventArgs(CalendarItem item)
+        {
+            Item = item;
+        }
+
+        public CalendarItem Item { get; private set; }
+    }
+
+    public class CalendarItemCancelEventArgs : System.ComponentModel.CancelEventArgs
+    {
+        public CalendarItemCancelEventArgs(CalendarItem item)
+        {
+            Item = item;
+        }
+
+        public CalendarItem Item { get; private set; }
+    }
+
+    public delegate void CalendarItemEventHandler(object sender, CalendarItemEventArgs e);
+    public delegate void CalendarItemCancelEventHandler(object sender, CalendarItemCancelEventArgs e);
     #endregion
 
 

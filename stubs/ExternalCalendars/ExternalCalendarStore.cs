@@ -1,0 +1,73 @@
+// Stand-in for the Outlook and Google calendars, which can't be had here. It keeps every pushed
+// event as one tab-separated line of a local file (EXTERNAL_CALENDAR_FILE, else
+// external-calendar.txt in the temp folder): calendar, event id, start, end, subject, colour id.
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+
+namespace ExternalCalendars
+{
+    public class ExternalCalendarStore
+    {
+        private readonly string calendar;
+
+        /// <param name="calendar">"Outlook", or "Google" followed by the calendar id.</param>
+        public ExternalCalendarStore(string calendar)
+        {
+            this.calendar = calendar ?? "";
+        }
+
+        public static string FilePath
+        {
+            get
+            {
+                string path = Environment.GetEnvironmentVariable("EXTERNAL_CALENDAR_FILE");
+                return string.IsNullOrEmpty(path) ? Path.Combine(Path.GetTempPath(), "external-calendar.txt") : path;
+            }
+        }
+
+        /// <summary>Adds the event, or replaces the one with the same id. Returns the event id.</summary>
+        public string Save(string eventId, DateTime start, DateTime end, string subject, string colorId)
+        {
+            if (string.IsNullOrWhiteSpace(eventId))
+                eventId = Guid.NewGuid().ToString("N");
+            eventId = eventId.Trim();
+            List<string> lines = ReadLines().Where(l => !IsEvent(l, eventId)).ToList();
+            lines.Add(string.Join("\t", calendar, eventId,
+                start.ToString("s", CultureInfo.InvariantCulture), end.ToString("s", CultureInfo.InvariantCulture),
+                Clean(subject), Clean(colorId)));
+            File.WriteAllLines(FilePath, lines);
+            return eventId;
+        }
+
+        /// <summary>Removes the event; False when this calendar holds no event with that id.</summary>
+        public bool Delete(string eventId)
+        {
+            if (string.IsNullOrWhiteSpace(eventId))
+                return false;
+            List<string> lines = ReadLines();
+            int removed = lines.RemoveAll(l => IsEvent(l, eventId.Trim()));
+            if (removed > 0)
+                File.WriteAllLines(FilePath, lines);
+            return removed > 0;
+        }
+
+        private bool IsEvent(string line, string eventId)
+        {
+            string[] f = line.Split('\t');
+            return f.Length > 1 && f[0] == calendar && f[1] == eventId;
+        }
+
+        private static List<string> ReadLines()
+        {
+            return File.Exists(FilePath) ? File.ReadAllLines(FilePath).Where(l => l.Length > 0).ToList() : new List<string>();
+        }
+
+        private static string Clean(string s)
+        {
+            return (s ?? "").Replace('\t', ' ').Replace('\r', ' ').Replace('\n', ' ').Trim();
+        }
+    }
+}

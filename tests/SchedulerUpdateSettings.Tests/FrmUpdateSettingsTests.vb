@@ -1,0 +1,65 @@
+Imports System.IO
+Imports System.Text
+Imports System.Windows.Forms.Calendar
+Imports FileHelpers
+Imports SchedulerBatchUpdate
+Imports Xunit
+
+Public Class FrmUpdateSettingsTests
+
+    Private Shared Function Appt(Of T As New)(first As String, start As Date, Optional groupGUID As String = "") As T
+        Dim a As New T
+        ScheduleBatchAppointments.ShallowCopy(a, New CYAppointment With {.preparer = "P1", .apptType = "I", .firstName = first,
+            .lastName = "Client", .groupGUID = groupGUID, .recurrenceGUID = "", .recurrenceEnd = New Date(2000, 1, 1),
+            .start = start, .end = start.AddHours(1)})
+        Return a
+    End Function
+
+    Private Shared Sub Write(Of T As Class)(file As String, ParamArray records As T())
+        Call New FileHelperEngine(Of T) With {.Encoding = Encoding.ASCII}.WriteFile(file, records)
+    End Sub
+
+    <Fact>
+    Public Sub HeadlessUpdateSettings_ExitsWithTheNumberCarried()
+        Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim py = Path.Combine(root, "py") & "/", cy = Path.Combine(root, "cy") & "/"
+        Directory.CreateDirectory(py)
+        Directory.CreateDirectory(cy)
+        Try
+            Write(py & "Appts.sch", Appt(Of PYAppointment)("Gil", New Date(2019, 2, 4, 9, 0, 0)),
+                  Appt(Of PYAppointment)("Hal", New Date(2018, 6, 1, 9, 0, 0)),
+                  Appt(Of PYAppointment)("Old", New Date(2017, 6, 1, 9, 0, 0)))
+            Dim exe = Path.Combine(Path.GetDirectoryName(GetType(FrmUpdateSettingsTests).Assembly.Location), "SchedulerUpdateSettings.exe")
+
+            Using p = Process.Start(New ProcessStartInfo(exe, $"UPDATESETTINGS ""{py}"" ""{cy}"" 2019") With {.UseShellExecute = False})
+                Assert.True(p.WaitForExit(120000))
+                Assert.Equal(2, p.ExitCode)
+            End Using
+            Assert.Equal(2, New FileHelperEngine(Of CYAppointment)().ReadFile(cy & "Appts.sch").Length)
+        Finally
+            Directory.Delete(root, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LoadAllAppointments_GivesTheBatchTheCurrentYearItems()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sch")
+        Try
+            Write(file, Appt(Of CYAppointment)("Ann", New Date(2019, 3, 4, 9, 0, 0), ChrW(0) & "x"),
+                  Appt(Of CYAppointment)("Bob", New Date(2019, 3, 5, 9, 0, 0), "{group}"))
+            Dim batch As New ScheduleBatchAppointments With {.ItemsFile = New FileInfo(file), .MainCalItems = New List(Of CalendarItem), .Calendar1 = New Calendar()}
+
+            Using form As New SchedulerUpdateSettings.FrmUpdateSettings
+                form.LoadAllAppointments(batch)
+            End Using
+
+            Assert.Equal({"Ann", "Bob"}, batch.MainCalItems.Select(Function(i) i.firstName.Trim))
+            Assert.Equal("", batch.MainCalItems(0).groupGUID)
+            Assert.Equal("{group}", batch.MainCalItems(1).groupGUID.Trim)
+            Assert.Same(batch.Calendar1, batch.MainCalItems(1).Calendar)
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+End Class
