@@ -1,6 +1,5 @@
 namespace WelraRio {
     using System.ComponentModel;
-    using SigPlusNET;
 
     namespace SigPadModels {
         internal static class Model {

@@ -23,7 +23,7 @@ namespace SignatureStamp.Repository
         public PictureBox PicBox;
         public Signature scriptelSig = new Signature();
         public Device device;
-        public Screen blankScreen;
+        public ProScript.Screen blankScreen;
         public RegionButton okButton;
         public RegionButton closeButton;
         public RegionButton clearButton;
@@ -45,7 +45,7 @@ namespace SignatureStamp.Repository
             okButton = new RegionButton();
             closeButton = new RegionButton();
             clearButton = new RegionButton();
-            blankScreen = new Screen();
+            blankScreen = new ProScript.Screen();
         }
 
         #region ISignature Members
