@@ -165,7 +165,7 @@ Partial Public Class ApptDetail
         Return False
     End Function
 
-    Private Sub ApptDetail_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub ApptDetail_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Setting this first makes ValidatePhone exit at once, so a phone box losing focus while
         ' closing shows no message box.
         bOnLoad = True 'Stop controls from auto firing
@@ -180,7 +180,7 @@ Partial Public Class ApptDetail
 
     End Sub
 
-    Private Sub ApptDetail_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ApptDetail_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.Control = True Then
             Select Case e.KeyCode
                 Case Keys.F
@@ -449,7 +449,7 @@ Partial Public Class ApptDetail
         ValidatePhone(sender)
     End Sub
 
-    Private Sub PhoneDayTXT_KeyPress(sender As Object, e As KeyPressEventArgs) Handles PhoneDayTXT.KeyPress
+    Private Sub PhoneDayTXT_KeyPress(sender As Object, e As KeyPressEventArgs) Handles PhoneDayTXT.KeyPress, IDTXT.KeyPress
         If Not Asc(e.KeyChar) = 8 Then
             If Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57 Then
                 e.Handled = True
@@ -618,7 +618,7 @@ Partial Public Class ApptDetail
     Private Sub TBSaveAppt_DisplayStyleChanged(sender As Object, e As EventArgs) Handles TBSaveAppt.DisplayStyleChanged
     End Sub
 
-    Private Sub ApptDetail_Load(sender As Object, e As EventArgs)
+    Private Sub ApptDetail_Load(sender As Object, e As EventArgs) Handles Me.Load
         Me.Icon = My.Resources.Scheduler_24x24
 
     End Sub
@@ -663,7 +663,7 @@ Partial Public Class ApptDetail
         Next
     End Sub
 
-    Private Sub btnEditStatus_Click(sender As Object, e As EventArgs)
+    Private Sub btnEditStatus_Click(sender As Object, e As EventArgs) Handles btnEditStatus.Click
         Dim secondForm As New FrmEditStatus(Me.Handle)
         secondForm.ShowDialog()
 
@@ -671,7 +671,7 @@ Partial Public Class ApptDetail
         FillComboBoxDefaults(cboColor.SelectedIndex)
     End Sub
 
-    Private Sub cboColor_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub cboColor_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cboColor.SelectedIndexChanged
         Select Case cboColor.SelectedIndex
             Case 0
                 ' The edit button is hidden while entry 0 is selected.

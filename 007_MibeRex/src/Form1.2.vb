@@ -25,7 +25,7 @@ Partial Public Class Form1
         Panel3.Visible = False
         LastView = View.Daily
         HScrollBar1.Visible = False
-        Calendar1.PreparerMode = Calendar.CalendarPreparerMode.Single
+        Calendar1.PreparerMode = System.Windows.Forms.Calendar.Calendar.CalendarPreparerMode.Single
         Dim s(0) As String
         s(0) = SelectedPrepCMB.Text
         Calendar1.prepList = s
@@ -83,7 +83,7 @@ Partial Public Class Form1
         ' In weekly mode the columns are the seven day names rather than preparers.
         prepList = System.Enum.GetNames(GetType(System.DayOfWeek))
         Calendar1.prepListFull = prepList
-        Calendar1.PreparerMode = Calendar.CalendarPreparerMode.Weekly
+        Calendar1.PreparerMode = System.Windows.Forms.Calendar.Calendar.CalendarPreparerMode.Weekly
         If Calendar1.prepListFull.Count >= Calendar1.prepsInView Then
             HScrollBar1.Maximum = Calendar1.prepListFull.Count
             ' The scroll bar runs from the number of visible columns up to the total column count.
@@ -136,14 +136,14 @@ Partial Public Class Form1
         If PrepsLB.CheckedItems.Count = 0 Then
             Calendar1.prepList = s
             Calendar1.prepListFull = s
-            Calendar1.PreparerMode = Calendar.CalendarPreparerMode.Single
+            Calendar1.PreparerMode = System.Windows.Forms.Calendar.Calendar.CalendarPreparerMode.Single
             Calendar1.ViewStart = Calendar1.ViewStart
             PlaceItems()
             setHighlights(Calendar1.calendarView)
             HScrollBar1.Visible = False
         Else
             Calendar1.prepListFull = PrepsLB.CheckedItems.Cast(Of String)().ToArray()
-            Calendar1.PreparerMode = Calendar.CalendarPreparerMode.Multi
+            Calendar1.PreparerMode = System.Windows.Forms.Calendar.Calendar.CalendarPreparerMode.Multi
             HScrollBar1.Maximum = Calendar1.prepListFull.Count
             HScrollBar1.Minimum = Calendar1.prepsInView
             HScrollBar1.LargeChange = 1
@@ -168,7 +168,7 @@ Partial Public Class Form1
         LastView = View.Monthly
         Calendar1.calendarView = View.Monthly
         HScrollBar1.Visible = False
-        Calendar1.PreparerMode = Calendar.CalendarPreparerMode.Single
+        Calendar1.PreparerMode = System.Windows.Forms.Calendar.Calendar.CalendarPreparerMode.Single
         Dim s(0) As String
         s(0) = SelectedPrepCMB.Text
         Calendar1.prepList = s
@@ -575,14 +575,14 @@ Partial Public Class Form1
         PlaceItems()
     End Sub
 
-    Private Sub Form1_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub Form1_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         ' Settings are not saved while bOnLoad is set.
         If Not bOnLoad Then
             SavePriorSettings()
         End If
     End Sub
 
-    Private Sub Form1_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs)
+    Private Sub Form1_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         If e.Control = True Then
             Select Case e.KeyCode
                 Case Keys.N

@@ -1,34 +1,6 @@
 Partial Public Class Form1
     Inherits Form
 
-    Public iAmSaving As Boolean
-    Public ItemsFile As System.IO.FileInfo
-    Dim LastView As View
-    Private PriorSize As Size
-
-    Private bIsSSNum As Boolean
-    Private SSNum As String
-
-    Dim lockOtherDTP As Boolean
-    Public byPassCheckBox As Boolean
-    Public Const WhichCalendar As String = "ASKWHICH"
-    Dim bOnLoad As Boolean
-    Dim bNotLastView As Boolean
-    Public loggedUser As String
-    Public items As List(Of System.Windows.Forms.Calendar.CalendarItem)
-
-    Friend WithEvents Calendar1 As System.Windows.Forms.Calendar.Calendar
-    Friend WithEvents MonthView1 As System.Windows.Forms.Calendar.MonthView
-    Friend WithEvents VScrollBar1 As VScrollBar
-    Friend WithEvents SplitContainer1 As SplitContainer
-    Friend WithEvents PrepsLB As CheckedListBox
-    Friend WithEvents CollapseBTN As Button
-    Friend WithEvents SelectedPrepCMB As ComboBox
-    Friend WithEvents HScrollBar1 As HScrollBar
-    Friend WithEvents CheckBoxAll As CheckBox
-    Friend WithEvents FileWatcherPauseBW As System.ComponentModel.BackgroundWorker
-    Friend WithEvents ItemToolTip As ToolTip
-    Friend WithEvents TopDTP As DateTimePicker
 
     Private Sub SetCompanyName(c As System.Windows.Forms.Calendar.CalendarItem, item As System.Windows.Forms.Calendar.PushPull, eventApp As String)
         Select Case c.apptType
@@ -144,7 +116,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitBTN.ButtonClick
         Me.Close()
     End Sub
 
@@ -154,9 +126,6 @@ Partial Public Class Form1
     Private Sub PreparerView_Click(sender As Object, e As EventArgs) Handles PreparerView.Click
         SetCalendarToPreparer()
     End Sub
-    Public schedDir As String
-    Public exeDir As String
-    Public settings As SchedulerSettings
 
     Private Sub ReadSettings()
 #If 1 Then
@@ -228,7 +197,7 @@ Partial Public Class Form1
         Return prepListSettings
     End Function
 
-    Private Sub Form1_ResizeEnd(sender As Object, e As EventArgs)
+    Private Sub Form1_ResizeEnd(sender As Object, e As EventArgs) Handles Me.ResizeEnd
         If (Calendar1.PreparerMode = System.Windows.Forms.Calendar.Calendar.CalendarPreparerMode.ScrollColumns) Or (Calendar1.PreparerMode = System.Windows.Forms.Calendar.Calendar.CalendarPreparerMode.Normal) Then     ''want it for both
             ' The scroll layout is recalculated only when the size actually changed. PriorSize is
             ' updated either way.
@@ -242,7 +211,7 @@ Partial Public Class Form1
 #If 1 Then  '1-23-20
     Private bh As Point
 
-    Private Sub Form1_Shown(sender As Object, e As EventArgs)
+    Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         ReadSettings()
 
         ' Any WhichCalendar value outside 0 to 3 falls back to the daily view.
@@ -559,7 +528,6 @@ Partial Public Class Form1
 
 
 
-    Public globalP As System.Diagnostics.Process
 
     Public Function batchUndo() As Boolean
         Dim msg As String = "Are you sure you want to undo appointments previously made through the batch process?"

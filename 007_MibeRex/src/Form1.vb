@@ -81,6 +81,7 @@ Partial Public Class Form1
                 ' This match is case-sensitive, unlike "UPDATE". It returns before the window is
                 ' restored.
                 If e.CommandLine(0) = "SHUTDOWN" Then
+                    If Not Me.ShutdownWorker.IsBusy Then Me.ShutdownWorker.RunWorkerAsync()
                     Exit Sub
 
                 ElseIf e.CommandLine(0).ToUpper = "UPDATE" Then
@@ -234,7 +235,7 @@ Partial Public Class Form1
     End Sub
     Public fileOpenError As Boolean
     Public dontRecheck As Boolean
-    Private Sub Form1_Resize(sender As System.Object, e As System.EventArgs)
+    Private Sub Form1_Resize(sender As System.Object, e As System.EventArgs) Handles Me.Resize
         ' The button stays 60 pixels from the right edge but never left of x = 600. A width of 800
         ' gives 740, and a width of 500 gives 600.
         VideoBTN.Location = New Point(Math.Max(Me.Width - 60, 600), 12)

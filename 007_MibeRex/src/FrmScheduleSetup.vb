@@ -1090,7 +1090,7 @@ Public Class FrmScheduleSetup
     ''' </summary>
     Private Function DoesDateExist(ByVal sDate As Date) As Integer
         'this functions checkes if a date already exists before adding another date to the data grid
-        Dim listRows As List(Of DataGridViewRow) = (From r As DataGridViewRow In dgPrepDetail.Rows
+        Dim listRows As List(Of DataGridViewRow) = (From r As DataGridViewRow In dgPrepDetail.Rows.Cast(Of DataGridViewRow)()
                                                     Where Not r.IsNewRow AndAlso CDate(r.Cells("Date").Value.ToString()).ToShortDateString() = sDate.ToShortDateString()).ToList()
         If Not listRows Is Nothing Then
             If listRows.Count > 0 Then

@@ -50,7 +50,29 @@ Public Class RecurrenceScreenVerify
 
         ' The designer enables label editing; turning it off keeps the listed dates read-only.
         lvQuickView.LabelEdit = False
+        ' The headers sort the list (lvQuickView_ColumnClick), so they take clicks.
+        lvQuickView.HeaderStyle = ColumnHeaderStyle.Clickable
 
+    End Sub
+
+    ''' <summary>A click on a header sorts by that column; a second click on it reverses the order.</summary>
+    Private Sub lvQuickView_ColumnClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles lvQuickView.ColumnClick
+        Dim new_sorting_column As ColumnHeader = lvQuickView.Columns(e.Column)
+        Dim sort_order As System.Windows.Forms.SortOrder
+        If m_SortingColumn Is Nothing Then
+            sort_order = System.Windows.Forms.SortOrder.Ascending
+        Else
+            If new_sorting_column.Equals(m_SortingColumn) AndAlso m_SortingColumn.Text.StartsWith("> ") Then
+                sort_order = Windows.Forms.SortOrder.Descending
+            Else
+                sort_order = System.Windows.Forms.SortOrder.Ascending
+            End If
+            m_SortingColumn.Text = m_SortingColumn.Text.Substring(2)
+        End If
+        m_SortingColumn = new_sorting_column
+        m_SortingColumn.Text = If(sort_order = Windows.Forms.SortOrder.Ascending, "> ", "< ") & m_SortingColumn.Text
+        lvQuickView.ListViewItemSorter = New ListViewComparer(e.Column, sort_order)
+        lvQuickView.Sort()
     End Sub
 
     Private Sub OKBTN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OKBTN.Click
