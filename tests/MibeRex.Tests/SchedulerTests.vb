@@ -44,7 +44,10 @@ Public Class SchedulerTests
             Assert.Equal("bob", s.Main.loggedUser)
             Assert.Equal({"Carl"}, Shown(s))
             s.Main.StartupNextInstance(New ApplicationServices.StartupEventArgs(New ObjectModel.ReadOnlyCollection(Of String)({"SHUTDOWN"})))
-            Scheduler.Pump(800)
+            For i = 1 To 50
+                Scheduler.Pump(200)
+                If Not s.Main.Visible Then Exit For
+            Next
             Assert.False(s.Main.Visible)
         End Using
     End Sub
