@@ -8,10 +8,8 @@ namespace BackupRestore
     {
         static CommonProperties()
         {
-            InitialWorkingDirectory = System.Reflection.Assembly.GetExecutingAssembly().Location;
-            // Cuts the file name off the assembly path to keep its folder; this relies on a
-            // backslash being present in the path.
-            InitialWorkingDirectory = InitialWorkingDirectory.Substring(0, InitialWorkingDirectory.LastIndexOf('\\'));
+            // The folder of this assembly.
+            InitialWorkingDirectory = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location);
         }
         public static string SCodeFileKey = "CHANGEME";
 

@@ -123,6 +123,8 @@ namespace ObroLin
                 // transfer.
                 using (var client = s3.GetAmazonS3Client(TempCredentialsFunc != null ? TempCredentialsFunc() : s3.TempCredentials))
                 {
+                    // The one-hour request timeout is set on the client, the place the SDK gives it.
+                    ((Amazon.Runtime.ClientConfig)client.Config).Timeout = new TimeSpan(1, 0, 0);
                     using (TransferUtility fileTransferUtility = new TransferUtility(client))
                     {
                         if (IsDownload)
@@ -145,8 +147,7 @@ namespace ObroLin
                                 FilePath = FilePath,
                                 ServerSideEncryptionMethod = ServerSideEncryptionMethod.AES256,
                                 PartSize = SetPartSize,
-                                Key = S3Key,
-                                Timeout = new TimeSpan(1, 0, 0)
+                                Key = S3Key
                             };
 
                             TransferRequest.UploadProgressEvent += new EventHandler<UploadProgressArgs>(UploadProgress);
@@ -162,7 +163,9 @@ namespace ObroLin
                             // below marks it errored.
                             if (!IsDownload)
                             {
-                                // Verify if the upload was completed
+                                // Verify if the upload was completed. The SDK raises progress events on
+                                // the thread pool, so the last one can arrive after Upload returns.
+                                System.Threading.SpinWait.SpinUntil(() => UploadedByteCounts.TryGetValue(progressData, out var p) && p.Uploaded == p.TotalSize, 5000);
                                 if (UploadedByteCounts[progressData].Uploaded != UploadedByteCounts[progressData].TotalSize)
                                 {
                                     progressData.Result = TransmissionResultState.ERRORED;
@@ -221,7 +224,9 @@ namespace ObroLin
                         this.Close();
                     }
                 }
-                else
+                // While the retry question is open its message loop can run the next worker's
+                // completion; that one leaves the errored files to the open question.
+                else if (!bMessageIsDisplayed)
                 {
                     // Errored uploads are taken from UploadedByteCounts, so only files that
                     // reported progress at least once are offered for retry. The query is lazy and
@@ -231,7 +236,9 @@ namespace ObroLin
                     // new worker calls it for credentials.
                     if (erroredUploads.Any() && TempCredentialsFunc != null)
                     {
+                        bMessageIsDisplayed = true;
                         var result = MessageBox.Show($"Due to network related issues not all uploads have completed successfully.\n\nWould you like to try uploading these files again?", "Error Uploading Files", MessageBoxButtons.YesNo, MessageBoxIcon.Question);
+                        bMessageIsDisplayed = false;
                         if (result == DialogResult.Yes)
                         {
                             // The list is built here, before UploadedByteCounts.Clear below;

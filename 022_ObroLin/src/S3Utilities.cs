@@ -224,6 +224,9 @@ namespace ObroLin
                             };
 
                             fileTransferUtility.Upload(transferRequest);
+                            // The SDK raises progress events on the thread pool, so the last one can
+                            // arrive after Upload returns.
+                            System.Threading.SpinWait.SpinUntil(() => UploadedByteCounts.TryGetValue(currentFile, out var p) && p.Uploaded == p.TotalSize, 5000);
 
                             // If no progress event was recorded for this file, the indexer throws
                             // KeyNotFoundException and the catch below marks the file ERRORED. A
@@ -613,7 +616,7 @@ namespace ObroLin
                     {
                         int nWidth = 48; // width of the field
                         string temp = entry.Key.Trim();
-                        temp = temp.TrimStart((DomainFolder + "/").ToCharArray());
+                        temp = temp.Substring((DomainFolder + "/").Length);
                         if (temp.Length > nWidth) // string longer then field width
                             nWidth = 1;
                         else

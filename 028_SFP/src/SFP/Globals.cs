@@ -203,13 +203,14 @@ namespace SFP
         {
             try
             {
-                // BaseDirectory is upper-cased so the "BELRITEC" search is case-insensitive; the
-                // returned path keeps that casing.
-                string workingDirectory = System.AppDomain.CurrentDomain.BaseDirectory.ToUpper();
+                // The "BELRITEC" search is case-insensitive; the returned path is the install folder
+                // (BELRITECyy) with its own casing, up to and including the separator after it.
+                string workingDirectory = System.AppDomain.CurrentDomain.BaseDirectory;
                 string delimeter = @"BELRITEC";
+                int at = workingDirectory.ToUpper().IndexOf(delimeter);
 
-                if (workingDirectory.Contains(delimeter))
-                    return workingDirectory.Substring(0, workingDirectory.IndexOf(delimeter) + 8);
+                if (at >= 0)
+                    return workingDirectory.Substring(0, workingDirectory.IndexOfAny(new[] { '\\', '/' }, at) + 1);
 
                 // When the base directory holds no "BELRITEC" segment, this fixed folder is used even
                 // if it does not exist.
@@ -376,7 +377,7 @@ namespace SFP
                 if (ec == ExitCode.Success)
                 {
                     string inputXmlStr = File.ReadAllText(XmlPath);
-                    SFP.classes.ClientCreateXML ccXml = new classes.ClientCreateXML(inputXmlStr);
+                    ClientCreateXML ccXml = new ClientCreateXML(inputXmlStr);
                     this.createClientList = ccXml.GetClientCreateList();
                 }
             }

@@ -107,7 +107,7 @@ namespace SFP
 				}
 				bool bpClientExists = false;
 				NextDialog nextDialog = NextDialog.FolderList;
-				PortalClient pClient = ClientFinder.FindClient(returnAlias: true, tClient);
+				PortalClient pClient = ClientFinder.FindClient(useLinkedSSN: true, tClient);
 				if (pClient != null)
 				{
 					bpClientExists = true;
@@ -178,7 +178,7 @@ namespace SFP
 									tClient.IsConnectUser = true;
 								}
 								tClient.CreateClient();
-								pClient = ClientFinder.FindClient(returnAlias: false, tClient);
+								pClient = ClientFinder.FindClient(useLinkedSSN: false, tClient);
 								if (pClient != null)
 								{
 									bpClientExists = true;
@@ -274,7 +274,10 @@ namespace SFP
 					if (ApiOperations.HasFailedKBA(systemCheckParameter))
 					{
 						string text = "The number of identification attempts in a year has been exceeded for this client.\n\nThe signable document will not be uploaded and will need to be signed in person.";
-						MessageBox.Show(text, "ID Verification Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+						Invoke((Action)delegate
+						{
+							MessageBox.Show(text, "ID Verification Error", MessageBoxButtons.OK, MessageBoxIcon.Hand);
+						});
 						_exit = ExitCode.KBAFailed;
 					}
 					else
@@ -288,7 +291,10 @@ namespace SFP
 							SignableDocumentProcessor.ModifyMetadataName(clientFile.filePath, tuple.Item2.Substring(0, tuple.Item2.IndexOf('.')));
 							clientFile2.OverrideCopyKey = tuple.Item1;
 							clientFile.OverrideCopyKey = tuple.Item2;
-							MessageBox.Show("This file name already exists in SFP.\nThe signable document will be displayed with the following name:\n\n" + clientFile2.OverrideCopyKey.Substring(0, clientFile2.OverrideCopyKey.IndexOf('.')), "File Already Exist", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+							Invoke((Action)delegate
+							{
+								MessageBox.Show("This file name already exists in SFP.\nThe signable document will be displayed with the following name:\n\n" + clientFile2.OverrideCopyKey.Substring(0, clientFile2.OverrideCopyKey.IndexOf('.')), "File Already Exist", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+							});
 						}
 					}
 				}
@@ -315,7 +321,7 @@ namespace SFP
 						ExitCode exitCode = ExitCode.Success;
 						Invoke((Action)delegate
 						{
-							tClient.UploadFile(clientPath, file, pClient, bsendEmail, SFPFileType.OtherFile);
+							exitCode = tClient.UploadFile(clientPath, file, pClient, bsendEmail, SFPFileType.OtherFile);
 						});
 						if (exitCode == ExitCode.InsufficientPortalSpace)
 						{
@@ -394,7 +400,7 @@ namespace SFP
 						ApiOperations.SetBaseApiCall(pBase, Globals.Instance.ApiUrl, Globals.Instance.AcctNum.ToString(), Globals.Instance.UserName, Globals.Instance.Preparer);
 						foreach (ClientFile item in tClient.files.Where((ClientFile f) => f.uploaded))
 						{
-							string text4 = Path.GetFileName(item.filePath);
+							string text4 = string.IsNullOrEmpty(item.OverrideCopyKey) ? Path.GetFileName(item.filePath) : item.OverrideCopyKey;
 							string pPath = "\\" + CurrentPortalData.Instance.DomainName + "\\Users\\Clients\\" + clientPath;
 							RenameDeleteCreateContentModel clientParameter = new RenameDeleteCreateContentModel("firms" + pPath.Replace("\\", "/") + text4, "", "", text4, "", "");
 							ApiOperations.S3DeleteFile(clientParameter);

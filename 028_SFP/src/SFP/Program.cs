@@ -241,10 +241,10 @@ namespace SFP
 
                 Environment.Exit(99);
             }
-            finally
-            {
-                Environment.Exit(5);
-            }
+            // Reached only when no branch above has ended the process. Not in a finally: under
+            // Mono a finally can still run while Environment.Exit ends the process after a dialog,
+            // and its Exit would replace the exit code.
+            Environment.Exit(5);
         }
 
         private static void TestFunction(ExitCode ec, string[] args)

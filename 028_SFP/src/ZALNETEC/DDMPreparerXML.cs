@@ -6,7 +6,7 @@ using System.IO;
 using System.Xml.Linq;
 
 
-namespace ZALNETEC
+namespace SFP
 {
 
     public class DDMPreparerXML

@@ -3,9 +3,9 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Xml.Linq;
 using System.IO;
-using ZALNETEC.classes;
+using SFP.classes;
 
-namespace ZALNETEC
+namespace SFP
 {
     public class PortalXML
     {
@@ -83,7 +83,7 @@ namespace ZALNETEC
             {
                 IntPtr vcHandle = IntPtr.Zero;
                 ApiServices.ApiOperations.SetBaseApiCall(vcHandle, Globals.Instance.ApiUrl, Globals.Instance.AcctNum.ToString(), username, Globals.Instance.Preparer);
-                var loginUser = ApiServices.ApiOperations.AuthenticateUser(username, password, ref errorCode);
+                var loginUser = ApiServices.ApiOperations.AuthenticateUser(username, password, out errorCode);
 
                 if (loginUser is null)
                 {

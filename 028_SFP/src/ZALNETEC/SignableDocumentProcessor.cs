@@ -1,4 +1,5 @@
-using ZALNETEC.classes;
+using DebenuPDFLibraryDLL1011;
+using SFP.classes;
 using SignableFormsCommon.Models;
 using System;
 using System.IO;
@@ -6,7 +7,7 @@ using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 
-namespace ZALNETEC
+namespace SFP
 {
     class SignableDocumentProcessor
     {

@@ -15,5 +15,13 @@ namespace ApiServices.Models
         public string LoggedInUserDomainName { get; set; }
         public int LoggedInUserFirmID { get; set; }
         public string LoggedInUserUserName { get; set; }
+        /// <summary>The API call settings of the session (the documents manager sets the user id before an S3 download).</summary>
+        public ApiSettings oAPISettings { get; set; } = new ApiSettings();
+    }
+
+    /// <summary>Per-session settings of the API calls.</summary>
+    public class ApiSettings
+    {
+        public string UserId { get; set; }
     }
 }

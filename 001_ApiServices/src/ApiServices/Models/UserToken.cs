@@ -7,6 +7,8 @@ namespace ApiServices.Models
     {
         public string UserName { get; set; }
         public string token { get; set; }
+        /// <summary>The S3 access key id of the signed-in user (the documents manager hands it to the portal pane).</summary>
+        public string AccessKeyId { get; set; }
         
         public UserToken(string username, string tokenIn)
         {

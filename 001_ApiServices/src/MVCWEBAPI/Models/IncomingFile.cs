@@ -28,7 +28,13 @@ namespace MVCWEBAPI.Models
             DeleteExchange = 3,
             DeleteFiles = 4,
             DownloadFiles = 5,
-            GetPrepList = 6
+            GetPrepList = 6,
+            // The names 021 uses, each equal to the part it reads or changes.
+            GetExchange = GuestExchange,
+            DeleteFolder = DeleteFiles,
+            PreplistSent = GetPrepList,
+            PrepListADA = GetPrepList,
+            UpdateExchange = DownloadFiles
         }
 
 

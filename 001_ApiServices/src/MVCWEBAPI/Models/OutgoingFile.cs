@@ -30,7 +30,14 @@ namespace MVCWEBAPI.Models
             ExchangeFiles = 2,
             DeleteExchange = 3,
             EditExpiration = 4,
-            ResendNotification = 5
+            ResendNotification = 5,
+            // The names 021 uses, each equal to the part it reads or changes.
+            ClientReadAll = GuestExchange,
+            ClientFilesSent = ExchangeFiles,
+            GetUploadedFilesByExchangeID = ExchangeFiles,
+            ClientDelete = DeleteExchange,
+            ClientEditExp = EditExpiration,
+            ClientSendorgemail = ResendNotification
         }
 
 

@@ -22,7 +22,7 @@ namespace SFP.classes
 
         Logger()
         {
-            logFilePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory.ToUpper(), Logfilename);
+            logFilePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Logfilename);
         }
 
         public static Logger Instance

@@ -1,0 +1,3 @@
+// Namespaces that the files import but take nothing from; they hold no types.
+namespace FormPublishingWeb { }
+namespace SignableFormsCommon { }
