@@ -23,11 +23,11 @@ namespace BackupRestore
         /// Returns are walked in parallel, and each BackupReturn is updated by exactly one
         /// iteration.
         /// </summary>
-        public AsyncReturnWalker(IEnumerable<BackupReturn> returns, bool keepDirectoryModifiedTimes, bool keepFileSourceInformation, Action testCancelAction = null)
+        public AsyncReturnWalker(IEnumerable<BackupReturn> returns, bool getFileMetaOnly, bool getFileContentInfo, Action testCancelAction = null)
         {
             ReturnsToWalk = returns;
-            KeepDirectoryModifiedTimes = keepDirectoryModifiedTimes;
-            KeepFileSourceInformation = keepFileSourceInformation;
+            KeepDirectoryModifiedTimes = getFileMetaOnly;
+            KeepFileSourceInformation = getFileContentInfo;
             TestCancelAction = testCancelAction;
         }
 

@@ -174,16 +174,16 @@ namespace BackupRestore
             var dataFileGroups = fileList.Select(f => f.Substring(0, f.Count(c => c == '.') == 2 ? f.LastIndexOf('.') : f.Length).ToUpper())
                 .GroupBy(f => f);
 
-            var sourceFileNameOnlyList = fileList.Select(f => f.Substring(f.LastIndexOf('\\') + 1));
+            var sourceFileNameOnlyList = fileList.Select(f => Path.GetFileName(f));
 
             foreach (var dataFileGroup in dataFileGroups)
             {
-                var parts = dataFileGroup.Key.Substring(dataFileGroup.Key.LastIndexOf('\\') + 1).Split('.');
+                var parts = Path.GetFileName(dataFileGroup.Key).Split('.');
                 var currentSetupFile = new SetupFile() { Type = SetupFileType.FEDERAL_PRICING };
                 // The group date is the newest write time among every pricing file that starts
                 // with the group key, which can include files outside this group.
                 if (dataFileGroup.Any())
-                    currentSetupFile.LastModifiedDate = Directory.GetFiles(GetPricingDataDirectory(), dataFileGroup.Key.Substring(dataFileGroup.Key.LastIndexOf('\\') + 1) + "*").Select(f => new FileInfo(f).LastWriteTime).Max();
+                    currentSetupFile.LastModifiedDate = Directory.GetFiles(GetPricingDataDirectory(), Path.GetFileName(dataFileGroup.Key) + "*").Select(f => new FileInfo(f).LastWriteTime).Max();
                 // parts[1] is the return-type code. An unknown code leaves ReturnType null.
                 switch (parts[1])
                 {
@@ -323,7 +323,7 @@ namespace BackupRestore
                 var currentSetupFile = new SetupFile() { Type = SetupFileType.STATE_PRICING };
                 currentSetupFile.State = parts[0];
                 if (fileGroup.Count() >= 1)
-                    currentSetupFile.LastModifiedDate = Directory.GetFiles(GetPricingDataDirectory(), fileGroup.Key.Substring(fileGroup.Key.LastIndexOf('\\') + 1) + "*").Select(f => new FileInfo(f).LastWriteTime).Max();
+                    currentSetupFile.LastModifiedDate = Directory.GetFiles(GetPricingDataDirectory(), Path.GetFileName(fileGroup.Key) + "*").Select(f => new FileInfo(f).LastWriteTime).Max();
                 switch (parts[1])
                 {
                     case "PER":
@@ -655,7 +655,7 @@ namespace BackupRestore
                     string resultId = null;
                     try
                     {
-                        resultId = DecryptTaxReturnId(folder.Substring(folder.LastIndexOf('\\') + 1));
+                        resultId = DecryptTaxReturnId(Path.GetFileName(folder));
                     }
                     catch (Exception)
                     {
@@ -673,8 +673,8 @@ namespace BackupRestore
                     var currentTaxReturn = new BackupReturn();
                     // Safe to parse because the enumeration pattern and the digit test limit the
                     // folder name to a single digit.
-                    currentTaxReturn.Folder = int.Parse(directory.Substring(directory.LastIndexOf('\\') + 1));
-                    currentTaxReturn.HashedId = folder.Substring(folder.LastIndexOf('\\') + 1);
+                    currentTaxReturn.Folder = int.Parse(Path.GetFileName(directory));
+                    currentTaxReturn.HashedId = Path.GetFileName(folder);
                     currentTaxReturn.Id = resultId;
 
 

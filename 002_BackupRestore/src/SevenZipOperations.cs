@@ -8,7 +8,9 @@ namespace BackupRestore {
         public enum OverwriteMode {
             OVERWRITE,
             SKIP,
-            AUTO_RENAME
+            AUTO_RENAME,
+            OverwriteWithoutPrompt = OVERWRITE,
+            OVERWRITE_MODE_OVERWRITE_SILENT = OVERWRITE
         }
 
         static string ZipExePath {

@@ -207,7 +207,7 @@ namespace BackupRestore
                             try
                             {
                                 // Extract the backup specification from the zip
-                                string extractLocation = Path.Combine(tempRestoreExtractionLocation, file.Substring(file.LastIndexOf('\\') + 1) ?? "");
+                                string extractLocation = Path.Combine(tempRestoreExtractionLocation, Path.GetFileName(file) ?? "");
                                 SevenZipOperations.ExtractItems(false, false, file, "Manifest.xml", extractLocation, SevenZipOperations.OverwriteMode.OverwriteWithoutPrompt, true);
                                 var restoreSpec = BackupSpecification.Deserialize(Path.Combine(extractLocation, "Manifest.xml"));
                                 // A manifest that deserializes to null is skipped without a
@@ -369,7 +369,7 @@ namespace BackupRestore
                             var backupSpec = BackupSpecification.Deserialize(Path.Combine(directory, "Manifest.xml"));
                             // For example, the folder "…MANIFEST_x" gives "…x.7z", which is the
                             // name of the paired backup archive that was kept above.
-                            backupSpec.SFPZipFileName = directory.Substring(directory.LastIndexOf("\\") + 1).Replace("MANIFEST_", String.Empty) + ".7z";
+                            backupSpec.SFPZipFileName = Path.GetFileName(directory).Replace("MANIFEST_", String.Empty) + ".7z";
                             this.SFPBackupsAvailableToRestore.Add(backupSpec);
                         }
 

@@ -641,7 +641,7 @@ Partial Public Class Form1
     Private Sub ExportBTN_Click(sender As Object, e As EventArgs) Handles ExportBTN.Click
 
         ' The ProgID lookup only checks that Excel is registered. It does not start Excel.
-        Dim t As Type = Type.GetTypeFromProgID("Excel.Application")
+        Dim t As Type = TypeFromProgID("Excel.Application")
 
         ' check to see if t is valid
         If t Is Nothing Then

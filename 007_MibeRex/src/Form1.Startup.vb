@@ -13,6 +13,8 @@ Partial Public Class Form1
     Private Const ItemsFileName As String = "Appts.sch"
     ''' <summary>Appointment lengths in minutes, indexed by SchedulerSettings.ApptDuration.</summary>
     Friend Shared ReadOnly ApptDurationMinutes As Integer() = {5, 10, 15, 20, 25, 30, 35, 40, 45, 50, 55, 60, 75, 90}
+    ''' <summary>The calendar's time scale in minutes, indexed by SchedulerSettings.SchedulerIncrements.</summary>
+    Friend Shared ReadOnly SchedulerIncrementMinutes As Integer() = {15, 30, 60}
     Private rightClickItem As CalendarItem
     ''' <summary>The program's arguments, handed in by My.Application at the start.</summary>
     Public Property StartArguments As IList(Of String)
@@ -192,7 +194,7 @@ Partial Public Class Form1
     Private Sub SetDefaultSettings()
         settings = New SchedulerSettings With {
             .ApptDuration = 5,
-            .CalendarScroll = 32,
+            .CalendarScroll = 9,
             .ConfirmedApptColor = CalendarColorTable.FromHex("#64c878").ToArgb.ToString,
             .DragDropOnOff = 1,
             .EmailFromName = "",
@@ -207,7 +209,7 @@ Partial Public Class Form1
             .PreferredGoogleCalendar = "",
             .PrivateDefault = False,
             .RemindersOnOff = False,
-            .SchedulerIncrements = 15,
+            .SchedulerIncrements = 0,
             .SendEmailShowNoScreen = False,
             .WhichCalendar = 0,
             .ZipCodeAuto = True}
@@ -218,17 +220,22 @@ Partial Public Class Form1
     Private Sub SetSettings()
         If settings Is Nothing Then SetDefaultSettings()
         If settings2 Is Nothing Then settings2 = New SchedulerSettings2 With {.LastFirst = settings.LastFirst, .SSLType = settings.SSLType}
-        Dim scale As CalendarTimeScale = CalendarTimeScale.FifteenMinutes
-        If [Enum].IsDefined(GetType(CalendarTimeScale), settings.SchedulerIncrements) Then scale = CType(settings.SchedulerIncrements, CalendarTimeScale)
-        Calendar1.TimeScale = scale
-        Dim units As Integer = 24 * 60 \ CInt(scale)
+        Dim minutes As Integer = IncrementMinutes()
+        Calendar1.TimeScale = CType(minutes, CalendarTimeScale)
+        Dim units As Integer = 24 * 60 \ minutes
         VScrollBar1.Minimum = 0
         VScrollBar1.Maximum = units - 1
-        Calendar1.TimeUnitsOffset = -Math.Max(0, Math.Min(settings.CalendarScroll, units - 1))
+        ' CalendarScroll is the first hour shown: 0 the current hour, 1 to 24 12:00 AM to 11:00 PM.
+        Dim hour As Integer = If(settings.CalendarScroll <= 0, Date.Now.Hour, Math.Min(settings.CalendarScroll, 24) - 1)
+        Calendar1.TimeUnitsOffset = -(hour * 60 \ minutes)
         Calendar1.AllowDragDrop = settings.DragDropOnOff <> 0
         Calendar1.AllowNew = True
         defaultColor = Color.FromArgb(CInt(Val(settings.ConfirmedApptColor)))
     End Sub
+
+    Private Function IncrementMinutes() As Integer
+        Return SchedulerIncrementMinutes(Math.Max(0, Math.Min(settings.SchedulerIncrements, SchedulerIncrementMinutes.Length - 1)))
+    End Function
 
     ''' <summary>Keeps the last view and the scrolled time for the next start in the preparer's settings file.</summary>
     Private Sub SavePriorSettings()
@@ -243,7 +250,7 @@ Partial Public Class Form1
             Case Else
                 settings.WhichCalendar = 0
         End Select
-        settings.CalendarScroll = -Calendar1.TimeUnitsOffset
+        settings.CalendarScroll = 1 + Math.Min(23, -Calendar1.TimeUnitsOffset * IncrementMinutes() \ 60)
         Try
             Dim engine As New FileHelperEngine(Of SchedulerSettings)
             engine.WriteFile(schedDir & loggedUser & ".set", {settings})

@@ -55,7 +55,6 @@ Public Class FrmExternalAppts
         ' Column 4 holds the record number that the delete and ignore handlers read, so it stays
         ' hidden rather than removed.
         DataGridView1.Columns(4).Visible = False
-        DataGridView1.Columns(4).Width = 0
 
         ' Starting at 1 leaves the check box column at index 0 at its designer width of 28.
         For i = 1 To DataGridView1.Columns.GetColumnCount(DataGridViewElementStates.None) - 1

@@ -64,7 +64,7 @@ Public Class BatchSettings
             Dim fromDecimal As Decimal = from
             Dim toString As String
             ' Math.Round on a Decimal rounds halves to even, so 12.345 writes as 1234, not 1235.
-            toString = Math.Round(fromDecimal * 100).ToString
+            toString = System.Math.Round(fromDecimal * 100).ToString
             Return toString
         End Function
     End Class

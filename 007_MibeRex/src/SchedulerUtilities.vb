@@ -31,6 +31,38 @@ Public Module SchedulerUtilities
         Return SendBelritecEmailLPStr(SU70, PrepName, EmailTo, EmailFrom, EmailSubject, EmailText, sPassStringToDLL)
     End Function
 
+    ''' <summary>
+    ''' The class registered under a COM ProgId. There is no COM registry here: it is the class of
+    ''' the program, or of an assembly beside it, whose ProgId attribute fits; Nothing when none does.
+    ''' </summary>
+    Public Function TypeFromProgID(ByVal progId As String) As Type
+        Dim exe As String = GetType(Form1).Assembly.Location
+        For Each f In {exe}.Concat(IO.Directory.GetFiles(IO.Path.GetDirectoryName(exe), "*.dll"))
+            Try
+                For Each t In Reflection.Assembly.LoadFrom(f).GetExportedTypes()
+                    Dim a = CType(Attribute.GetCustomAttribute(t, GetType(ProgIdAttribute)), ProgIdAttribute)
+                    If a IsNot Nothing AndAlso String.Equals(a.Value, progId, StringComparison.OrdinalIgnoreCase) Then Return t
+                Next
+            Catch ex As Exception When TypeOf ex Is BadImageFormatException OrElse TypeOf ex Is IO.IOException OrElse TypeOf ex Is TypeLoadException
+            End Try
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Opens a document (a report, a workbook) in the program the system keeps for its type. Mono
+    ''' cannot hand a document to the shell (it refuses a file that is not a program), so there it
+    ''' goes to the desktop's opener: DOCUMENT_OPENER, else xdg-open.
+    ''' </summary>
+    Public Sub OpenDocument(ByVal fileName As String)
+        If Type.GetType("Mono.Runtime") Is Nothing OrElse Environment.OSVersion.Platform <> PlatformID.Unix Then
+            Process.Start(fileName)
+        Else
+            Dim opener As String = Environment.GetEnvironmentVariable("DOCUMENT_OPENER")
+            Process.Start(If(String.IsNullOrEmpty(opener), "xdg-open", opener), """" & fileName.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
+        End If
+    End Sub
+
     <DllImport("..\FT\NETTOPB.DLL", EntryPoint:="SendBelritecEmail")>
     Private Function SendBelritecEmailBStr(<MarshalAs(UnmanagedType.AnsiBStr)> ByRef SU70 As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef PrepName As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef EmailTo As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef EmailFrom As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef EmailSubject As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef EmailText As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef sPassStringToDLL As String) As Integer
     End Function

@@ -1,10 +1,8 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using APIGlobals;
 using ApiServices;
 using MVCWEBAPI.Models;
-using SharedCode;
 using WeifenLuo.WinFormsUI.Docking;
 
 namespace GuestExchange

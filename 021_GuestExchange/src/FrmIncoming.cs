@@ -56,7 +56,8 @@ namespace GuestExchange
                 dgvIncomingSummary.Rows.Clear();
                 dgvIncomingSummary.Columns.Clear();
                 dgvIncomingSummary.AutoGenerateColumns = true;
-                dgvIncomingSummary.AutoSize = true;
+                // No AutoSize: the grid fills its panel (Dock = Fill), and under Mono a grid that both fills and
+                // sizes itself to its rows lays itself out without end.
                 
                 dtIncomingExchange = Utility.ToDataTable(oPList);
                 dgvIncomingSummary.DataSource = dtIncomingExchange;
@@ -301,7 +302,8 @@ namespace GuestExchange
                 dgvOutgoingDetails.Rows.Clear();
                 dgvOutgoingDetails.Columns.Clear();
                 dgvOutgoingDetails.AutoGenerateColumns = true;
-                dgvOutgoingDetails.AutoSize = true;
+                // No AutoSize: the grid fills its panel (Dock = Fill), and under Mono a grid that both fills and
+                // sizes itself to its rows lays itself out without end.
                 dtIncomingExchangeFiles = Utility.ToDataTable(oExFiles);
 
                 dgvOutgoingDetails.DataSource = dtIncomingExchangeFiles;

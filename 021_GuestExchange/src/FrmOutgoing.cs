@@ -1,5 +1,4 @@
 using ApiServices;
-using FMSAPI;
 using MVCWEBAPI.Models;
 using System;
 using System.Collections.Generic;
@@ -72,7 +71,8 @@ namespace GuestExchange
             dgvOutgoingSummary.Rows.Clear();
             dgvOutgoingSummary.Columns.Clear();
             this.dgvOutgoingSummary.AutoGenerateColumns = true;
-            dgvOutgoingSummary.AutoSize = true;
+            // No AutoSize: the grid fills its panel (Dock = Fill), and under Mono a grid that both fills and
+            // sizes itself to its rows lays itself out without end.
 
             dtOutgoingExchange = Utility.ToDataTable(list);
             dgvOutgoingSummary.DataSource = dtOutgoingExchange;
@@ -294,7 +294,8 @@ namespace GuestExchange
             dgvOutgoingDetails.Rows.Clear();
             dgvOutgoingDetails.Columns.Clear();
             this.dgvOutgoingDetails.AutoGenerateColumns = true;
-            dgvOutgoingDetails.AutoSize = true;
+            // No AutoSize: the grid fills its panel (Dock = Fill), and under Mono a grid that both fills and
+            // sizes itself to its rows lays itself out without end.
 
             // Assign to datatable
             dtOutgoingExchangeFiles = Utility.ToDataTable(list);

@@ -16,7 +16,7 @@ namespace GuestExchange
         public object frmLanraFen { get; set; }
         public string sResultCL;
         AccountSettings oAccountSettings { get; set; }
-        GuestExchange oGuestExchange { get; set; }
+        DockContent oGuestExchange { get; set; }
         EmployeeListSetup reportModel { get; set; }
         BindingSource bindingSource1 = new BindingSource();
         DataTable dtReportList = new DataTable();
@@ -57,7 +57,8 @@ namespace GuestExchange
             FilesExpirations = 320,
             RequestDomainChange = 275
         }
-        public FrmReports(object frmLanraFenIn, GuestExchange oGuestExchangeIn)
+        /// <summary>The window that holds the tab (030's CalneLix opens it as its Reports tab).</summary>
+        public FrmReports(object frmLanraFenIn, DockContent oGuestExchangeIn)
         {
             InitializeComponent();
             frmLanraFen = frmLanraFenIn;

@@ -8,6 +8,8 @@ using MVCWEBAPI.Models;
 using ApiServices.Models;
 
 using System.Drawing;
+using FrmFeatures = LanraFen.FrmFeatures;
+using FrmReports = GuestExchange.FrmReports;
 
 namespace CalneLix
 {

@@ -223,7 +223,7 @@ namespace CalneLix
             // 
             // tPClientBindingSource
             // 
-            this.tPClientBindingSource.DataSource = typeof(CalneLix.TPClient);
+            this.tPClientBindingSource.DataSource = typeof(global::CalneLix.Models.TPClient2);
             // 
             // backgroundWorker1
             // 

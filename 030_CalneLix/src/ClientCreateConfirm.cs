@@ -6,6 +6,8 @@ using System.Windows.Forms;
 using ApiServices;
 using ApiServices.Models;
 
+using CalneLix.Models;
+
 namespace CalneLix
 {
     public partial class ClientCreateConfirm : Form
@@ -25,7 +27,7 @@ namespace CalneLix
         };
 
         private System.Data.DataTable dtClientList = new System.Data.DataTable();
-        private IList<TPClient> sortedlist = null;
+        private IList<TPClient2> sortedlist = null;
         private List<ClientText> oClients { get; set; }
         public string ReturnValue1 { get; set; }
         public string ReturnValue2 { get; set; }
@@ -105,7 +107,7 @@ namespace CalneLix
             dgvClientList.DataSource = null;
             dgvClientList.Rows.Clear();
 
-            sortedlist = new LanraFen.SortableBindingList<TPClient>();
+            sortedlist = new LanraFen.SortableBindingList<TPClient2>();
 
             if (oClients == null)
                 return;
@@ -115,7 +117,7 @@ namespace CalneLix
 
             foreach (ClientText item in newList)
             {
-                TPClient ti = new TPClient();
+                TPClient2 ti = new TPClient2();
 
                 ti.TaxPayerFullName = item.TaxPayerFullName;
                 ti.TaxPayerFirstName = item.TaxPayerFirstName;

@@ -241,7 +241,7 @@ namespace CalneLix
                     var emailLinkType = ApiServices.ApiOperations.EmailLinkType.NoType;
                     if (chkSendActEmail.Checked)
                     {
-                        if (rdbTradSFP.Checked)
+                        if (rdbTradZALNETEC.Checked)
                             emailLinkType = ApiServices.ApiOperations.EmailLinkType.TraditionalLink;
                         else if (rdbLanraFen.Checked)
                             emailLinkType = ApiServices.ApiOperations.EmailLinkType.SecureFilePro_ConnectLink;

@@ -62,7 +62,7 @@ namespace CalneLix
                 panelRight.Visible = true;
                 // Row 2 of the layout holds the edit panel. 275 opens it, and CloseClientEdit sets
                 // it back to 0 to collapse it.
-                SFPAccountSetupLayoutPanel.RowStyles[2].Height = 275;
+                ZALNETECAccountSetupLayoutPanel.RowStyles[2].Height = 275;
                 lblClientEditNew.Text = "Edit SFP Client";
             }
             else
@@ -87,7 +87,7 @@ namespace CalneLix
             panelEditClient.Visible = false;
             panelLeft.Visible = false;
             panelRight.Visible = false;
-            SFPAccountSetupLayoutPanel.RowStyles[2].Height = 0;
+            ZALNETECAccountSetupLayoutPanel.RowStyles[2].Height = 0;
             setPanelsDefault();
         }
 
@@ -364,9 +364,9 @@ namespace CalneLix
             dictAccessed.Add("All", "All");
             dictAccessed.Add("True", "True");
             dictAccessed.Add("False", "False");
-            dictSFPSite.Add("All", "All");
-            dictSFPSite.Add("Connect", "Connect");
-            dictSFPSite.Add("Traditional", "Traditional");
+            dictZALNETECSite.Add("All", "All");
+            dictZALNETECSite.Add("Connect", "Connect");
+            dictZALNETECSite.Add("Traditional", "Traditional");
 
             //write dictionary to combo
             bIsLoading = true;

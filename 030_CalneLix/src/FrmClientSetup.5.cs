@@ -22,7 +22,7 @@ namespace CalneLix
             {
                 // ShowDialog does not dispose the form when it closes, so the using block releases
                 // it once the dialog returns.
-                using (ClientCreateConfirm dlg = new ClientCreateConfirm(typeof(ClientCreateConfirm), ClientTextList, frmLanraFen))
+                using (ClientCreateConfirm dlg = new ClientCreateConfirm(ClientTextList, frmLanraFen))
                 {
                     DialogResult r = dlg.ShowDialog();
                     if (r == DialogResult.OK)

@@ -43,7 +43,7 @@ namespace CalneLix
 
             // Settings are reloaded on every LoadData, so the organizer label and button follow
             // the current chkShowOrganizer value.
-            oAccountSettings = Utility.LoadAccountSettings(typeof(Utility), LoggedInUserDomainName, frmLanraFen);
+            oAccountSettings = Utility.LoadAccountSettings(LoggedInUserDomainName, frmLanraFen);
             labelShowOraganizerEmail.Visible = oAccountSettings.chkShowOrganizer;
             btnSendOrganizerEmail.Visible = oAccountSettings.chkShowOrganizer;
             ApiServices.ApiOperations.SetBaseApiCall(frmLanraFen.Handle, frmLanraFen.BaseApiUrl, frmLanraFen.oConnect.AccountNumber, frmLanraFen.oApiGlobals.oUserToken.UserName, frmLanraFen.oConnect.loggedInPreparer);

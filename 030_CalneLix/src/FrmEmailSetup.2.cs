@@ -72,14 +72,14 @@ namespace CalneLix
             panelTextControl.Visible = false;
             // Row 3 is collapsed to zero height, so the editor row takes no space even though
             // setThreePanel(true) makes its panel visible again.
-            ZALNETECAccountSetupLayoutPanel.RowStyles[3].Height = 0;
+            SFPAccountSetupLayoutPanel.RowStyles[3].Height = 0;
             setThreePanel(true);
         }
 
         private void btnCancel_Click(object sender, EventArgs e)
         {
             panelTextControl.Visible = false;
-            ZALNETECAccountSetupLayoutPanel.RowStyles[3].Height = 0;
+            SFPAccountSetupLayoutPanel.RowStyles[3].Height = 0;
             setThreePanel(true);
         }
         #endregion
@@ -99,13 +99,13 @@ namespace CalneLix
             panelTextControl.Visible = bSet;
             if (bSet)
             {
-                ZALNETECAccountSetupLayoutPanel.RowStyles[2].Height = 270;
-                ZALNETECAccountSetupLayoutPanel.RowStyles[5].Height = 80;
+                SFPAccountSetupLayoutPanel.RowStyles[2].Height = 270;
+                SFPAccountSetupLayoutPanel.RowStyles[5].Height = 80;
             }
             else
             {
-                ZALNETECAccountSetupLayoutPanel.RowStyles[2].Height = 0;
-                ZALNETECAccountSetupLayoutPanel.RowStyles[5].Height = 0;
+                SFPAccountSetupLayoutPanel.RowStyles[2].Height = 0;
+                SFPAccountSetupLayoutPanel.RowStyles[5].Height = 0;
             }
         }
 

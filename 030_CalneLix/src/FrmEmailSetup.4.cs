@@ -111,9 +111,9 @@ namespace CalneLix
             panelTextControl.Visible = false;
             // Row 3 drops to zero height so the hidden editor panel leaves no gap above the
             // notification settings.
-            ZALNETECAccountSetupLayoutPanel.RowStyles[3].Height = 0;
+            SFPAccountSetupLayoutPanel.RowStyles[3].Height = 0;
             panelEmailNotifications.Visible = true;
-            ZALNETECAccountSetupLayoutPanel.RowStyles[4].Height = 360;
+            SFPAccountSetupLayoutPanel.RowStyles[4].Height = 360;
         }
     }
 }

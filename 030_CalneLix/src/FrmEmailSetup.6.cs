@@ -6,7 +6,7 @@ namespace CalneLix
 {
     public partial class FrmEmailSetup : DockContent
     {
-        private void SaveSettings(string updateItem)
+        private void SaveSettings(string updateItem = "")
         {
             // Unchecking this during loading matters: checkbox handlers call SaveSettings, so
             // setting controls while loading would otherwise post the half-loaded values back to
@@ -47,7 +47,7 @@ namespace CalneLix
             LoadData();
             oCalneLix.Notify("Settings saved", 2000);
         }
-        private void SaveLocalSettings(string updateItem)    {
+        private void SaveLocalSettings(string updateItem = "")    {
             if (bIsLoading == true) return;
 
             string setingPath = AppDomain.CurrentDomain.BaseDirectory;

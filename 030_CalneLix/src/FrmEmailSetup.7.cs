@@ -2,14 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using BelritecDesktop;
-using BelritecDesktop.E_Organizer;
-using SFPServices;
 using Document = MSDN.Html.Editor.Document;
-using static BelritecDesktop.Settings._24403_Utility.Enums;
 using WeifenLuo.WinFormsUI.Docking;
-using BelritecDesktop.Settings._24403_Utility;
-using BelritecDesktop.Utility;
+using WebBrowser = LanraFen.WebBrowser;
 namespace CalneLix
 {
     public partial class FrmEmailSetup : DockContent

@@ -5,7 +5,6 @@ using ApiServices;
 using WeifenLuo.WinFormsUI.Docking;
 using ApiServices.Models.EmailSetup;
 using ApiServices.Models.Common;
-using WinFormsToControl;
 
 
 namespace CalneLix

@@ -8,9 +8,7 @@ using WeifenLuo.WinFormsUI.Docking;
 using ApiServices;
 using ApiServices.Models;
 using System.Drawing.Imaging;
-using DataServices.ApiServices.Models;
 using FileHelpers;
-using static LanraFen.Models.NativeMethods;
 using MVCWEBAPI.Models;
 
 namespace CalneLix
@@ -95,7 +93,7 @@ namespace CalneLix
         private AccountSettings oAccountSettings { get; set; }
         private AccountEmailSettingsDefault oAccountEmailSettingsDefault { get; set; }
 
-        public object frmLanraFen { get; set; }
+        public dynamic frmLanraFen { get; set; }
         private CalneLix oCalneLix { get; set; }
 
         public FrmEmailSetup(Object frmLanraFenIn, CalneLix oCalneLixIn)

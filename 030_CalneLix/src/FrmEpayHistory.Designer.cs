@@ -1,5 +1,6 @@
 using System;
 using System.Windows.Forms;
+using LanraFen;
 
 namespace CalneLix
 {
@@ -263,7 +264,8 @@ namespace CalneLix
                 dgvEpayHistory.Columns.Clear();
                 dgvEpayHistory.AutoGenerateColumns = true;
 
-                dgvEpayHistory.AutoSize = true;              
+                // No AutoSize: the grid fills its panel (Dock = Fill), and under Mono a grid that both fills and
+                // sizes itself to its rows lays itself out without end.
 
                 dtEpayHistory = Utility.ToDataTable(oEpayHistory);
                 dgvEpayHistory.DataSource = dtEpayHistory;

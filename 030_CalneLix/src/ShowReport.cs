@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using ApiServices;
 using ApiServices.Models;
 using LanraFen;
-using Utilities;
 
 namespace CalneLix
 {

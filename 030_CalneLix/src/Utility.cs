@@ -363,76 +363,7 @@ namespace CalneLix
         }
 
         //Export DataGridView View to Excel worksheet, Also supports DataGridView binded to DataTable.
-        public static void LoadExcel(DataGridView dataGridView)
-        {
-            try
-            {
-                foreach (DataGridViewRow row in dataGridView.Rows)
-                {
-                    foreach (DataGridViewCell cell in row.Cells)
-                    {
-                        if (cell.ValueType == typeof(string) && cell.Visible)
-                        {
-                            string value = Convert.ToString(cell.Value);
-
-                            if (value.All(char.IsDigit) && !string.IsNullOrEmpty(value))
-                            {
-                                cell.Value = $@"=""{value}""";
-                            }
-
-                        }
-                    }
-
-
-
-                }
-
-                dataGridView.ClipboardCopyMode =
-                    DataGridViewClipboardCopyMode.EnableAlwaysIncludeHeaderText;
-
-                dataGridView.MultiSelect = true;
-                copyAlltoClipboard(dataGridView);
-                object misValue = System.Reflection.Missing.Value;
-                var xlexcel = new Excel.Application();
-                xlexcel.Visible = true;
-
-                var xlWorkbook = xlexcel.Workbooks.Add(misValue);
-                var objsheet = (Excel.Worksheet)xlWorkbook.Worksheets[1];
-                var rng = (Excel.Range)objsheet.Cells[1, 1];
-                rng.Select();
-                objsheet.PasteSpecial(rng, Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing, true);
-                objsheet.Columns.AutoFit();
-                var condition = (Excel.FormatCondition)objsheet.Rows.FormatConditions.Add(XlFormatConditionType.xlExpression, XlFormatConditionOperator.xlEqual, "=MOD(ROW(),2) = 0", Type.Missing, Type.Missing, Type.Missing, Type.Missing, Type.Missing);
-                condition.Interior.Color = XlRgbColor.rgbLightYellow;
-
-                objsheet.Activate();
-                objsheet.Application.ActiveWindow.SplitRow = 1;
-                objsheet.Application.ActiveWindow.FreezePanes = true;
-
-                // Auto Filter on the header row
-                var range = (Excel.Range)objsheet.Rows[1, Type.Missing];
-                range.AutoFilter(1, Type.Missing, XlAutoFilterOperator.xlAnd, Type.Missing, true);
-
-                // Add border around everything starting at row1, by
-                // setting border line style for vertical lines:
-                Excel.Range myRange = objsheet.Range["a1", "z312"];
-                myRange.Borders[XlBordersIndex.xlEdgeLeft].LineStyle = XlLineStyle.xlContinuous;
-
-                myRange.Borders[XlBordersIndex.xlEdgeRight].LineStyle = XlLineStyle.xlContinuous;
-
-                // Borders
-                myRange.Borders[XlBordersIndex.xlInsideHorizontal].LineStyle = XlLineStyle.xlContinuous;
-
-                // Borders
-                myRange.Borders[XlBordersIndex.xlInsideVertical].LineStyle = XlLineStyle.xlContinuous;
-
-                dataGridView.MultiSelect = false;
-            }
-            catch (Exception ex)
-            {
-                MessageBox.Show(ex.ToString());
-            }
-        }
+        public static void LoadExcel(DataGridView dataGridView) => GuestExchange.Utility.LoadExcel(dataGridView);
 
         public static DataGridView CloneDataGrid(DataGridView mainDataGridView)
         {

@@ -54,6 +54,26 @@ namespace ExternalCalendars
             return removed > 0;
         }
 
+        /// <summary>True when this calendar holds an event with that id.</summary>
+        public bool Exists(string eventId)
+        {
+            return !string.IsNullOrWhiteSpace(eventId) && ReadLines().Any(l => IsEvent(l, eventId.Trim()));
+        }
+
+        /// <summary>The events of this calendar: id, start, end, subject and colour id.</summary>
+        public List<ExternalEvent> Events()
+        {
+            return ReadLines().Select(l => l.Split('\t')).Where(f => f.Length > 5 && f[0] == calendar)
+                .Select(f => new ExternalEvent
+                {
+                    Id = f[1],
+                    Start = DateTime.Parse(f[2], CultureInfo.InvariantCulture),
+                    End = DateTime.Parse(f[3], CultureInfo.InvariantCulture),
+                    Subject = f[4],
+                    ColorId = f[5]
+                }).ToList();
+        }
+
         private bool IsEvent(string line, string eventId)
         {
             string[] f = line.Split('\t');
@@ -69,5 +89,15 @@ namespace ExternalCalendars
         {
             return (s ?? "").Replace('\t', ' ').Replace('\r', ' ').Replace('\n', ' ').Trim();
         }
+    }
+
+    /// <summary>One event of an external calendar.</summary>
+    public class ExternalEvent
+    {
+        public string Id;
+        public DateTime Start;
+        public DateTime End;
+        public string Subject;
+        public string ColorId;
     }
 }

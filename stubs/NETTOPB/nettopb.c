@@ -21,7 +21,7 @@
  *  - GetDMPath(id, path): the client's folder in the documents archive: NETTOPB_ARCHIVE (the
  *    archive root) joined with the nine-digit id; "No Path" when no root is set. Used by the
  *    documents manager's archive utility (018) and the DorteMex client (020).
- * Built by nettopb.targets (gcc -shared -fPIC); mapped for Mono by <dllmap> in MibeRex.exe.config.
+ * Built by nettopb.targets (gcc -shared -fPIC); mapped for Mono by <dllmap> in the programs' .config files.
  */
 #define _GNU_SOURCE
 #include <dlfcn.h>

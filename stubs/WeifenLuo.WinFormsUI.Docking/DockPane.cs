@@ -41,6 +41,30 @@ namespace WeifenLuo.WinFormsUI.Docking
         public DockPanel DockPanel { get; }
         public DockState DockState { get; }
 
+        private BorderStyle borderStyle = BorderStyle.None;
+
+        /// <summary>
+        /// The pane's border, drawn by the pane: under Mono a change of the window style recreates
+        /// the contents' window handles, which raises their Load event again.
+        /// </summary>
+        public new BorderStyle BorderStyle
+        {
+            get => borderStyle;
+            set
+            {
+                borderStyle = value;
+                Padding = new Padding(value == BorderStyle.None ? 0 : 1);
+                Invalidate();
+            }
+        }
+
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            if (borderStyle != BorderStyle.None)
+                ControlPaint.DrawBorder(e.Graphics, ClientRectangle, SystemColors.ControlDark, ButtonBorderStyle.Solid);
+        }
+
         /// <summary>Whether the user may drag the pane's tabs elsewhere. This stand-in offers no dragging.</summary>
         public bool AllowDockDragAndDrop { get; set; } = true;
 

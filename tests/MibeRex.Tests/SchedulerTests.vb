@@ -7,7 +7,7 @@ Imports MibeRex
 Imports Xunit
 
 ''' <summary>The scheduler's jobs, each tried from the main window on an Appts.sch made for the test.</summary>
-Public Class SchedulerTests
+Partial Public Class SchedulerTests
 
     Private Shared Function Shown(s As Scheduler) As List(Of String)
         Return s.Main.Calendar1.Items.Cast(Of CalendarItem).Select(Function(i) i.firstName).OrderBy(Function(n) n).ToList

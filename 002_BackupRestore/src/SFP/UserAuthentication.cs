@@ -113,7 +113,11 @@ namespace BackupRestore.SFP
         {
             Authenticated = 1,
             Failed = -1,
-            InsufficientSpace = -5
+            InsufficientSpace = -5,
+            InsufficientSpaceOnAccount = InsufficientSpace,
+            AUTHORIZED = Authenticated,
+            NO_COMPLETE_CREDENTIALS = Failed,
+            NOT_ENOUGH_SPACE = InsufficientSpace
         }
 
         /// <summary>

@@ -40,6 +40,11 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
             this.CustomFilesNode.Remove();
             this.CustomFoldersNode = customFoldersNode;
             this.CustomFoldersNode.Remove();
+
+            // A description typed into a row's first column is kept on the row's entry, which is
+            // what the backup and the saved settings carry.
+            filesView.AfterLabelEdit += (s, e) => { if (e.Label != null) ((CustomBackupEntry)filesView.Items[e.Item].Tag).Description = e.Label; };
+            foldersView.AfterLabelEdit += (s, e) => { if (e.Label != null) ((CustomBackupEntry)foldersView.Items[e.Item].Tag).Description = e.Label; };
         }
 
         private TreeView SelectedView { get; set; }
@@ -209,11 +214,12 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
                 if (dlg.ShowDialog() == DialogResult.OK)
                 {
                     var file = new CustomBackupEntry() { Source = dlg.FileName };
-                    // Checked = true raises ItemChecked, which adds the summary node. The
-                    // description starts empty, so the node reads " - " followed by the path.
+                    // Checked = true raises ItemChecked, which adds the summary node; it is set
+                    // once the row is in the list, as Mono raises nothing for a row added already
+                    // checked. The description starts empty, so the node reads " - " followed by
+                    // the path.
                     filesView.Items.Add(new ListViewItem(new string[] { string.Empty, file.Source })
-                    { Checked = true,
-                      Tag = file });
+                    { Tag = file }).Checked = true;
                 }
             }
         }
@@ -382,8 +388,7 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
             {
                 var location = new CustomBackupEntry() { Source = dlg.FileName };
                 foldersView.Items.Add(new ListViewItem(new string[] { string.Empty, location.Source })
-                { Checked = true,
-                  Tag = location });
+                { Tag = location }).Checked = true;
             }
         }
 

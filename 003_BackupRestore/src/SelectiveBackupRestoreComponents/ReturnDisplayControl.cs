@@ -278,6 +278,9 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
                             item.Checked = true;
                     }
 
+                    // Two filter runs can overlap (the walk ends while the first list is being
+                    // built); the handler is attached once however many runs end here.
+                    returnView.ItemChecked -= returnView_ItemChecked;
                     returnView.ItemChecked += returnView_ItemChecked;
                     returnView.Enabled = true;
                     returnView.EndUpdate();

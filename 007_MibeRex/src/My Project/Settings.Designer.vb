@@ -82,6 +82,14 @@ Namespace My
                 Return CType(Me("ScheduleFolder"), String)
             End Get
         End Property
+
+        ''' <summary>The tax program's name index of its returns (the client list); relative to the program's folder unless rooted.</summary>
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), Global.System.Configuration.DefaultSettingValueAttribute("..\DBF\name_ndx")>
+        Public ReadOnly Property NameIndexFile() As String
+            Get
+                Return CType(Me("NameIndexFile"), String)
+            End Get
+        End Property
     End Class
 
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute()>

@@ -3,14 +3,15 @@ using ApiServices.Models;
 
 using System;
 using System.Windows.Forms;
+using WeifenLuo.WinFormsUI.Docking;
 
 namespace LanraFen
 {
     /// <summary>
     /// This dialog shows the firm's web portal feature switches as checkboxes and posts them back
-    /// on OK.
+    /// on OK. It is also the Connect Features tab of the settings window (030's CalneLix).
     /// </summary>
-    public class FrmFeatures : Form
+    public class FrmFeatures : DockContent
     {
         #region components
 
@@ -39,6 +40,9 @@ namespace LanraFen
         /// </summary>
         private ConnectFeature connectfeature = null;
 
+        /// <summary>The SFP pane (029's FrmLanraFen) or any host with the same members.</summary>
+        private dynamic frmLanraFen;
+
         #endregion
 
         #region Public constructors
@@ -49,35 +53,50 @@ namespace LanraFen
                 
         }
 
+        /// <summary>The Connect Features tab of the settings window.</summary>
+        public FrmFeatures(object frmLanraFenIn, DockContent oCalneLixIn)
+        {
+            InitializeComponent();
+            frmLanraFen = frmLanraFenIn;
+        }
+
+        /// <summary>Reads the switches again (the settings window calls it when the tab is shown).</summary>
+        public void LoadData()
+        {
+            FrmFeatures_Load(this, EventArgs.Empty);
+        }
+
         #endregion
     
         #region Private events
 
         /// <summary>
         /// Nothing is sent to the server on this path, so any edits made through the bindings are
-        /// dropped with the form.
+        /// dropped with the form (or, in the tab, replaced by the saved switches).
         /// </summary>
         private void CancelBTN_Click(object sender, EventArgs e)
         {
-            Close();
+            // As a tab it stays, showing the saved switches again.
+            if (DockPanel == null) Close();
+            else LoadData();
         }
 
         private void OKBTN_Click(object sender, EventArgs e)
         {
             // Update the connect feature @ server.
-            int vUserFirmId = ApplicationState.frmLanraFen.oApiGlobals.LoggedInUserFirmID;
+            int vUserFirmId = frmLanraFen.oApiGlobals.LoggedInUserFirmID;
 
             ApiOperations.SetBaseApiCall(Handle, 
-                                        ApplicationState.BaseApiUrl, 
-                                        ApplicationState.frmLanraFen.oConnect.AccountNumber, 
-                                        ApplicationState.frmLanraFen.oApiGlobals.oUserToken.UserName, 
-                                        ApplicationState.frmLanraFen.oConnect.loggedInPreparer);
+                                        frmLanraFen.BaseApiUrl, 
+                                        frmLanraFen.oConnect.AccountNumber, 
+                                        frmLanraFen.oApiGlobals.oUserToken.UserName, 
+                                        frmLanraFen.oConnect.loggedInPreparer);
 
             // The bindings write checkbox changes into connectfeature, so this posts whatever the
             // user left ticked.
             ConnectFeature response = ApiOperations.PostConnectFeatures(connectfeature, vUserFirmId);
 
-            Close();
+            if (DockPanel == null) Close();
         }
 
 
@@ -99,14 +118,18 @@ namespace LanraFen
             // its checkboxes unbound.
             try
             {
-                // Get the ConnectFeatures and bind it to the controls.
-                int vUserFirmId = ApplicationState.frmLanraFen.oApiGlobals.LoggedInUserFirmID;
+                // A second load (the tab shown again) binds the fresh data in place of the old.
+                foreach (CheckBox box in new[] { ProfileCHK, PYSCHK, MessengerCHK, SignCHK, EpayCHK, QuestionnairesCHK })
+                    box.DataBindings.Clear();
 
-                ApiOperations.SetBaseApiCall(ApplicationState.frmLanraFen.Handle,
-                                        ApplicationState.frmLanraFen.BaseApiUrl,
-                                        ApplicationState.frmLanraFen.oConnect.AccountNumber,
-                                        ApplicationState.frmLanraFen.oApiGlobals.oUserToken.UserName,
-                                        ApplicationState.frmLanraFen.oConnect.loggedInPreparer);
+                // Get the ConnectFeatures and bind it to the controls.
+                int vUserFirmId = frmLanraFen.oApiGlobals.LoggedInUserFirmID;
+
+                ApiOperations.SetBaseApiCall(frmLanraFen.Handle,
+                                        frmLanraFen.BaseApiUrl,
+                                        frmLanraFen.oConnect.AccountNumber,
+                                        frmLanraFen.oApiGlobals.oUserToken.UserName,
+                                        frmLanraFen.oConnect.loggedInPreparer);
 
                 connectfeature = ApiOperations.GetConnectFeatures(vUserFirmId.ToString());
 

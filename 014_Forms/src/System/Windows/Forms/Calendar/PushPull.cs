@@ -40,6 +40,9 @@ namespace System.Windows.Forms.Calendar
         public string companyName { get; set; }
         public string PreferredGoogleCalendar { get; set; }
         public Color groupApptColor { get; set; }
+        /// <summary>Start and end of an event pulled from the external calendar.</summary>
+        public DateTime StartDate { get; set; }
+        public DateTime EndDate { get; set; }
 
         public bool UpdateOutlookAppt(CalendarItem ci)
         {
@@ -59,6 +62,26 @@ namespace System.Windows.Forms.Calendar
         public bool DeleteGoogleAppt(string id)
         {
             return Google().Delete(id);
+        }
+
+        /// <summary>True when the calendar of app ("1" Outlook, "2" Google) still holds the event.</summary>
+        public bool ApptExists(string app, string id)
+        {
+            return Store(app).Exists(id);
+        }
+
+        /// <summary>The events of the calendar of app, each with its id, subject (as company name) and times.</summary>
+        public List<PushPull> PullAppts(string app)
+        {
+            var list = new List<PushPull>();
+            foreach (ExternalEvent ev in Store(app).Events())
+                list.Add(new PushPull(args, null) { eventId = ev.Id, companyName = ev.Subject, StartDate = ev.Start, EndDate = ev.End, recordNumber = -1 });
+            return list;
+        }
+
+        private ExternalCalendarStore Store(string app)
+        {
+            return (app ?? "").Trim() == GoogleApp ? Google() : Outlook();
         }
 
         private ExternalCalendarStore Outlook()

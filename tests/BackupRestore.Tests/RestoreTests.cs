@@ -1,0 +1,91 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using Xunit;
+
+namespace BackupRestore.Tests
+{
+    [Collection("install")]
+    public class RestoreTests
+    {
+        /// <summary>Everything the backup holds, as a restore of the whole backup asks for it.</summary>
+        private static RestoreSpecification RestoreAll(BackupSpecification backup, params BackupSpecification[] sources)
+        {
+            return new RestoreSpecification
+            {
+                ZipFilePath = backup.ZipFilePath,
+                IncludeDDM = backup.IncludeDDM,
+                BackupReturns = backup.BackupReturns,
+                BackupSetupFiles = backup.BackupSetupFiles,
+                BackupSystemFiles = backup.BackupSystemFiles,
+                TotalReturnCount = backup.BackupReturns.Count,
+                TotalSetupFileCount = backup.BackupSetupFiles.Count,
+                TotalSystemFileCount = backup.BackupSystemFiles.Count,
+                SourceSpecifications = sources.ToList()
+            };
+        }
+
+        private static void Restore(RestoreDriverBase driver)
+        {
+            Exception error = null;
+            bool finished = false;
+            driver.ReportRestoreError += (d, ex) => error = ex;
+            driver.ReportRestoreFinished += d => finished = true;
+            driver.PerformRestore();
+            Assert.Null(error);
+            Assert.True(finished);
+        }
+
+        [Fact]
+        public void FullRestore_PutsFilesBackInPlace()
+        {
+            var spec = BackupTests.ManualFullBackup(SampleInstall.TempFolder());
+            BackupTests.Run(spec);
+            string firm = SampleInstall.Root + "/CF/TAXFIRM";
+            string firmText = File.ReadAllText(firm);
+            string returnText = File.ReadAllText(BackupTests.ReturnFile);
+            File.Delete(BackupTests.ReturnFile);
+            File.WriteAllText(firm, "damaged");
+
+            var manifest = BackupSpecification.ExtractAndDeserialize(spec.ZipFilePath);
+            manifest.ZipFilePath = spec.ZipFilePath;
+            Restore(new RestoreDriver(RestoreAll(manifest)));
+
+            Assert.Equal(returnText, File.ReadAllText(BackupTests.ReturnFile));
+            Assert.Equal(firmText, File.ReadAllText(firm));
+        }
+
+        [Fact]
+        public void DeltaChain_IsListedMergedAndRestoredWithTheNewestCopy()
+        {
+            string folder = SampleInstall.TempFolder();
+            string original = File.ReadAllText(BackupTests.ReturnFile);
+            var full = BackupTests.ManualFullBackup(folder);
+            BackupTests.Run(full);
+            System.Threading.Thread.Sleep(1100);
+            File.WriteAllText(BackupTests.ReturnFile, "second version");
+            var delta = new BackupSpecification { BackupDescription = "Automatic Backup", IsDeltaBackup = true, BackupFSDestination = folder, PreviousBackupFilePath = full.ZipFilePath };
+            BackupTests.Run(delta);
+            Assert.Equal(new[] { "123456789" }, delta.BackupReturns.Select(r => r.Id));
+            File.WriteAllText(BackupTests.ReturnFile, "changed after the backups");
+
+            // The main window walks the chain back from the chosen delta backup to the full one.
+            var chosen = BackupSpecification.ExtractAndDeserialize(delta.ZipFilePath);
+            chosen.ZipFilePath = delta.ZipFilePath;
+            using (var window = new Form1())
+            {
+                var merge = typeof(Form1).GetMethod("BuildMergedRestoreSpecification", BindingFlags.NonPublic | BindingFlags.Instance);
+                var merged = (MergedSpecification)merge.Invoke(window, new object[] { chosen });
+                Assert.Equal(new[] { delta.ZipFilePath, full.ZipFilePath }, merged.SourceSpecifications.Select(s => s.ZipFilePath));
+                Assert.Equal(2, merged.BackupReturns.Count);
+
+                // Oldest first, so the newest copy is extracted last.
+                var restore = RestoreAll(merged, merged.SourceSpecifications.AsEnumerable().Reverse().ToArray());
+                Restore(new MergedRestoreDriver(restore));
+            }
+            Assert.Equal("second version", File.ReadAllText(BackupTests.ReturnFile));
+            File.WriteAllText(BackupTests.ReturnFile, original);
+        }
+    }
+}

@@ -1,0 +1,267 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using ApiServices;
+using ClosedXML.Excel;
+using MVCWEBAPI.Models;
+using WeifenLuo.WinFormsUI.Docking;
+using Xunit;
+
+namespace CalneLix.Tests
+{
+    /// <summary>The jobs of the "SFP Settings" window (030), each through its tab against the portal stand-in.</summary>
+    public class SettingsWindowTests
+    {
+        private static bool Hidden(global::CalneLix.CalneLix window, string tabText) =>
+            window.Controls.OfType<DockPanel>().Single().Contents.Single(c => c.DockHandler.TabText == tabText).DockHandler.IsHidden;
+
+        [Fact]
+        public void Tabs_follow_the_access_level()
+        {
+            var host = Host.SignIn();
+            using (var admin = Host.Open(host))
+                Assert.False(Hidden(admin, "Account") || Hidden(admin, "Email") || Hidden(admin, "Connect Features") || Hidden(admin, "Reports"));
+
+            // The pane as a preparer of the firm (level 2) sees it: the window looks the user up in the firm's employees.
+            string login = Host.Unique("prep");
+            Assert.Equal(ApiOperations.ClientEditStatus.AddSuccess, ApiOperations.CreateSFPEmployee(
+                new EmployeeListSetup { LoginID = login, Email = login + "@demofirm.example", First = "Pre", Last = "Parer", AccessLevelValue = 2 }));
+            host.oApiGlobals.LoggedInUserUserName = login;
+            using (var preparer = Host.Open(host))
+            {
+                Assert.True(Hidden(preparer, "Account") && Hidden(preparer, "Email") && Hidden(preparer, "Connect Features") && Hidden(preparer, "Reports"));
+                Assert.False(Hidden(preparer, "Clients") || Hidden(preparer, "Employees"));
+            }
+        }
+
+        [Fact]
+        public void Account_tab_saves_a_setting_on_change()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmAccountSetup>(window);
+                var view = Host.Field<ComboBox>(tab, "cbClientView");
+                int before = view.SelectedIndex;
+                view.SelectedIndex = before == 1 ? 2 : 1;
+                Host.Call(tab, "Setting_Changed", view, EventArgs.Empty);
+                Assert.Equal((int)view.SelectedValue, ApiOperations.GetFirm("demofirm").ClientViewSelection);
+                view.SelectedIndex = Math.Max(before, 0);
+                Host.Call(tab, "Setting_Changed", view, EventArgs.Empty);
+            }
+        }
+
+        [Fact]
+        public void Connect_features_tab_posts_the_switches()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<LanraFen.FrmFeatures>(window);
+                var sign = Host.Field<CheckBox>(tab, "SignCHK");
+                bool before = ApiOperations.GetConnectFeatures("1").Signforms;
+                Assert.Equal(before, sign.Checked);
+                sign.Checked = !before;
+                tab.ValidateChildren();
+                Host.Call(tab, "OKBTN_Click", tab, EventArgs.Empty);
+                Assert.Equal(!before, ApiOperations.GetConnectFeatures("1").Signforms);
+                Assert.False(tab.IsDisposed);
+                sign.Checked = before;
+                tab.ValidateChildren();
+                Host.Call(tab, "OKBTN_Click", tab, EventArgs.Empty);
+            }
+        }
+
+        [Fact]
+        public void Clients_tab_lists_and_filters_the_clients()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvClientList");
+                Assert.Contains(grid.Rows.Cast<DataGridViewRow>(), r => (string)r.Cells[0].Value == "Doe, Jane (1234)");
+                Host.Field<TextBox>(tab, "textBox1").Text = "no such client";
+                Assert.Empty(((DataTable)grid.DataSource).DefaultView.Cast<object>());
+            }
+        }
+
+        [Fact]
+        public void Employees_tab_lists_the_firms_employees()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEmployeeSetup>(window);
+                tab.LoadData();
+                var grid = Host.Field<DataGridView>(tab, "dgvEmployeeList");
+                Assert.Contains(grid.Rows.Cast<DataGridViewRow>(), r => r.Cells.Cast<DataGridViewCell>().Any(c => Convert.ToString(c.Value) == "preparer1"));
+            }
+        }
+
+        [Fact]
+        public void Email_tab_saves_notification_settings_on_change()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEmailSetup>(window);
+                var useLogo = Host.Field<CheckBox>(tab, "chkBoxUseLogoOnEmail");
+                bool before = ApiOperations.GetAccountEmailNotificationSettings("demofirm", "").UseLogo;
+                useLogo.Checked = !before;
+                Assert.Equal(!before, ApiOperations.GetAccountEmailNotificationSettings("demofirm", "").UseLogo);
+                useLogo.Checked = before;
+            }
+        }
+
+        [Fact]
+        public void Billing_tab_lists_the_bills_sent()
+        {
+            var host = Host.SignIn();
+            var bill = ApiOperations.PostEpayHistory(new EpayScreenModel { FirmId = 1, UserID = 424242, Names = "Billing Test", AmountValue = 12.5m, DateSent = DateTime.Now, EPayStatusValue = 1 });
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEpayHistory>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvEpayHistory");
+                Assert.Contains(grid.Rows.Cast<DataGridViewRow>(), r => r.Cells.Cast<DataGridViewCell>().Any(c => Convert.ToString(c.Value) == bill.ID.ToString()));
+            }
+        }
+
+        [Fact]
+        public void Reports_tab_lists_the_client_actions()
+        {
+            var host = Host.SignIn();
+            var client = ApiOperations.GetClient("Doe, Jane (1234)");
+            Assert.Equal(ApiOperations.ClientEditStatus.Success, ApiOperations.PostClient(client, "edit", "", "n"));
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<GuestExchange.FrmReports>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvReportList");
+                Assert.Contains(grid.Rows.Cast<DataGridViewRow>(), r => r.Cells.Cast<DataGridViewCell>().Any(c => Convert.ToString(c.Value).Contains("Client edited")));
+            }
+        }
+
+        [Fact]
+        public void Grid_export_writes_a_workbook()
+        {
+            var grid = new DataGridView { AllowUserToAddRows = false };
+            var form = new Form();
+            form.Controls.Add(grid);
+            form.Show();
+            // Bound to a table, as the tabs' grids are.
+            var table = new DataTable();
+            table.Columns.Add("Name", typeof(string));
+            table.Columns.Add("Id", typeof(string));
+            table.Rows.Add("Doe, Jane", "0123");
+            grid.DataSource = table;
+            Application.DoEvents();
+            DateTime start = DateTime.Now.AddSeconds(-1);
+            Utility.LoadExcel(grid);
+            string book = Directory.GetFiles(Microsoft.Office.Interop.Excel.Application.Folder, "*.xlsx").OrderBy(File.GetLastWriteTime).Last();
+            Assert.True(File.GetLastWriteTime(book) >= start);
+            using (var wb = new XLWorkbook(book))
+            {
+                var sheet = wb.Worksheet(1);
+                // Column A holds the grid's row headers (empty), as the clipboard copy gives them.
+                Assert.Equal("Name", sheet.Cell(1, 2).GetString());
+                Assert.Equal("Doe, Jane", sheet.Cell(2, 2).GetString());
+                // The ID is kept as text (as ="0123" where the grid reports string cells; Mono's grid reports object).
+                var id = sheet.Cell(2, 3);
+                Assert.True(id.FormulaA1 == "\"0123\"" || id.GetString() == "0123", id.FormulaA1 + "|" + id.GetString());
+            }
+            form.Dispose();
+        }
+
+        [Fact]
+        public void Batch_create_reads_the_tax_programs_client_list()
+        {
+            string data = Path.Combine(Path.GetTempPath(), "calnelix-taxdata-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(data);
+            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\nSmith, Ann\tAnn\tSmith\t5678\tann@example.org\n\nRoe, Bo\tBo\tRoe\t9999\t\n");
+            Environment.SetEnvironmentVariable("NETTOPB_DATA", data);
+            List<ClientText> list = new Helpers.ReadClientsFromTxt().GetCurrentClients(0, "", "PREP1");
+            Assert.Equal(new[] { "Smith, Ann", "Roe, Bo" }, list.Select(c => c.TaxPayerFullName));
+            Assert.Equal("ann@example.org", list[0].TaxPayerEmail);
+        }
+
+        [Fact]
+        public void Clients_tab_creates_a_client_with_its_local_folder()
+        {
+            var host = Host.SignIn();
+            host.dataPath = Path.Combine(Path.GetTempPath(), Host.Unique("calnelix-data-"));
+            Directory.CreateDirectory(Path.Combine(host.dataPath, "Clients"));
+            host.DDMFLDRS = Path.Combine(host.dataPath, "DDMFLDRS.CFG");
+            string last = Host.Unique("Zed");
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                Host.Call(tab, "btnAddNewClient_Click", tab, EventArgs.Empty);
+                var keyUp = new KeyEventArgs(Keys.A);
+                Host.Field<TextBox>(tab, "FirstTXT").Text = "Ann";
+                Host.Call(tab, "FirstTXT_KeyUp_1", tab, keyUp);
+                Host.Field<TextBox>(tab, "LastTXT").Text = last;
+                Host.Call(tab, "LastTXT_KeyUp_1", tab, keyUp);
+                Host.Field<TextBox>(tab, "SSNTXT").Text = "4321";
+                Host.Call(tab, "SSNTXT_KeyUp_1", tab, keyUp);
+                Host.Field<TextBox>(tab, "EmailTXT").Text = "ann@example.org";
+                string portal = Host.Field<TextBox>(tab, "ClientPortalNameTXT").Text;
+                Assert.Contains(last, portal);
+                // The fields write to the client model as the user leaves them.
+                foreach (string box in new[] { "FirstTXT", "LastTXT", "SSNTXT", "EmailTXT", "ClientPortalNameTXT", "UsernameTXT" })
+                    foreach (Binding binding in Host.Field<TextBox>(tab, box).DataBindings) binding.WriteValue();
+                Host.Call(tab, "btnOk_Click_1", tab, EventArgs.Empty);
+
+                Assert.Equal(portal, ApiOperations.GetClient(portal).ClientPortalName);
+                Assert.True(Directory.Exists(Path.Combine(host.dataPath, "Clients", portal.Substring(0, 1).ToUpper(), portal)));
+            }
+        }
+
+        [Fact]
+        public void Clients_tab_sends_the_reset_password_and_organizer_emails()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvClientList");
+                grid.CurrentCell = grid.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == "Doe, Jane (1234)").Cells[0];
+                Host.Call(tab, "btnResetPassword_Click", tab, EventArgs.Empty);
+                Assert.Equal("Reset Password Email Sent", ((notifyInfo)window.NotifySection.Tag).ttText);
+                Host.Call(tab, "btnSendOrganizerEmail_Click", tab, EventArgs.Empty);
+                Assert.Equal("Organizer Email Sent", ((notifyInfo)window.NotifySection.Tag).ttText);
+            }
+        }
+
+        [Fact]
+        public void Employees_tab_adds_and_removes_an_employee()
+        {
+            var host = Host.SignIn();
+            string login = Host.Unique("emp");
+            Func<bool> stored = () => ApiOperations.GetEmployeeListSetup("demofirm", "").Any(e => e.LoginID == login);
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEmployeeSetup>(window);
+                Host.Call(tab, "btnAddNewEmployee_Click", tab, EventArgs.Empty);
+                var fields = new Dictionary<string, string> { { "FirstTXT", "Em" }, { "LastTXT", "Ployee" }, { "txtUserName", login },
+                    { "txtEmail", login + "@demofirm.example" }, { "txtConfirmEmail", login + "@demofirm.example" } };
+                foreach (var field in fields)
+                {
+                    var box = Host.Field<TextBox>(tab, field.Key);
+                    box.Text = field.Value;
+                    foreach (Binding binding in box.DataBindings) binding.WriteValue();
+                }
+                Host.Call(tab, "btnEmployeeOk_Click", tab, EventArgs.Empty);
+                Assert.True(stored());
+
+                var grid = Host.Field<DataGridView>(tab, "dgvEmployeeList");
+                grid.CurrentCell = grid.Rows.Cast<DataGridViewRow>().First(r => r.Cells.Cast<DataGridViewCell>().Any(c => Convert.ToString(c.Value) == login)).Cells[0];
+                using (SfpTests.PaneSession.Answer("Delete employee", f => SfpTests.PaneSession.Press(f, "Yes")))
+                    Host.Call(tab, "btnDeleteEmployee_Click", tab, EventArgs.Empty);
+                Assert.False(stored());
+            }
+        }
+    }
+}
