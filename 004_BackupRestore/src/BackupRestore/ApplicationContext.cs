@@ -13,7 +13,9 @@ namespace BackupRestore
 {
     public class ApplicationContext : System.Windows.Forms.ApplicationContext
     {
-        System.Timers.Timer FilePollTimer = null;
+        // The poll runs on the tray's own (UI) thread: the tray icon, its balloon and Shutdown work
+        // only from there under Mono.
+        System.Windows.Forms.Timer FilePollTimer = null;
         MenuItem ShowWindowItem = null;
         MenuItem ShutdownItem = null;
         NotifyIcon TrayIcon = null;
@@ -29,7 +31,7 @@ namespace BackupRestore
         {
             // With automatic backups disabled, no tray icon or timer is created; ShouldAbort tells
             // the caller not to run the message loop.
-            if (!BackupSettings.AutomaticBackupEnabled)
+            if (!DomainWrappers.BackupSettings.AutomaticBackupEnabled)
             {
                 Shutdown();
                 // Shutdown runs while TrayIcon and Window are still null, so only the settings
@@ -39,7 +41,7 @@ namespace BackupRestore
                 return;
             }
 
-            BackupSettings.SetinitialiAutomaticBackupAtTime();
+            DomainWrappers.BackupSettings.SetinitialiAutomaticBackupAtTime();
             // Shortcut update runs on a background task so startup of the tray icon is not blocked
             // by COM calls.
             Task.Factory.StartNew(UpdateAutomaticBackupTask);
@@ -49,7 +51,7 @@ namespace BackupRestore
             {
                 Icon = BackupRestore.Properties.Resources.Belritec_Backup
             };
-            using (CommonProperties DomainProps = new CommonProperties())
+            using (DomainWrappers.CommonProperties DomainProps = new DomainWrappers.CommonProperties())
             {
                 TrayIcon.Text = "Belritec " + DomainProps.TaxYear + " Automatic Backup";
             }
@@ -77,18 +79,18 @@ namespace BackupRestore
             /*Initialize and run timer to check files' modified times*/
             InitializeFileModificationTimes();
 
-            FilePollTimer = new System.Timers.Timer()
+            FilePollTimer = new System.Windows.Forms.Timer()
             {
                 Interval = 120000
             };
-            FilePollTimer.Elapsed += FilePollTimer_Elapsed;
+            FilePollTimer.Tick += FilePollTimer_Elapsed;
             FilePollTimer.Enabled = true;
             FilePollTimer.Start();
         }
 
         private void InitializeFileModificationTimes()
         {
-            using (CommonOperations ops = new CommonOperations())
+            using (DomainWrappers.CommonOperations ops = new DomainWrappers.CommonOperations())
             {
                 string setupFileDir = ops.GetSetupFileDirectory();
                 string updatesDir = ops.GetUpdatesDirectory();
@@ -126,7 +128,7 @@ namespace BackupRestore
         public event LogChangedHandler LogChanged;
         public event SettingsChangedHandler SettingsChanged;
 
-        public delegate void LogChangedHandler(AutomaticBackupLog.LogInfo log);
+        public delegate void LogChangedHandler(DomainWrappers.AutomaticBackupLog.LogInfo log);
         public delegate void SettingsChangedHandler();
 
         /*Methods*/
@@ -136,7 +138,7 @@ namespace BackupRestore
             if (Window != null)
                 Window.Close();
 
-            BackupSettings.ShutdownAutomaticBackups();
+            DomainWrappers.BackupSettings.ShutdownAutomaticBackups();
 
             if (TrayIcon != null)
             {
@@ -152,6 +154,13 @@ namespace BackupRestore
             ExitThread();
         }
 
+        /// <summary>
+        /// The WSH shell class, found by its CLSID among this program's classes (there is no COM to
+        /// look it up in).
+        /// </summary>
+        static readonly Type WshShellClass = typeof(ApplicationContext).Assembly.GetTypes()
+            .First(t => t.IsClass && t.GUID == new Guid("72C24DD5-D70A-438B-8A42-98424B88AFB8"));
+
         /*Internal event handlers (file polling)*/
 
         private void UpdateAutomaticBackupTask()
@@ -162,10 +171,10 @@ namespace BackupRestore
 
             // The settings call supplies the shortcut path, target and working directory through
             // the ref parameters.
-            BackupSettings.UpdateAutomaticBackupTask(ref linkPath, ref targetPath, ref workingDir);
+            DomainWrappers.BackupSettings.UpdateAutomaticBackupTask(ref linkPath, ref targetPath, ref workingDir);
 
             /*Create the shell and the shortcut*/
-            Type tp = Type.GetTypeFromCLSID(new Guid("72C24DD5-D70A-438B-8A42-98424B88AFB8"));
+            Type tp = WshShellClass;
             IWshRuntimeLibrary.WshShell shell = (IWshRuntimeLibrary.WshShell)Activator.CreateInstance(tp);
             IWshRuntimeLibrary.IWshShortcut shortcut = (IWshRuntimeLibrary.IWshShortcut)shell.CreateShortcut(linkPath);
 
@@ -225,7 +234,7 @@ namespace BackupRestore
                         WatchedFilesModifiedTimes[filePair.Key] = filePair.Value;
 
                         if (filePair.Value.HasValue)
-                            (filePair.Key.Item2)(filePair.Key.Item1);
+                            filePair.Key.Item2(filePair.Key.Item1);
                     }
                 }
                 catch (Exception) { /*Blanket catch-all so the service doesn't fail randomly when some file stuff happens*/ }
@@ -258,7 +267,7 @@ namespace BackupRestore
             /*Start the reupload*/
             using (Process intert2MonitorProcess = new Process())
             {
-                using (CommonProperties CommonProps = new CommonProperties())
+                using (DomainWrappers.CommonProperties CommonProps = new DomainWrappers.CommonProperties())
                 {
                     intert2MonitorProcess.StartInfo.FileName = Path.Combine(CommonProps.InitialWorkingDirectory, "BackupRestore.exe");
                 }
@@ -271,7 +280,7 @@ namespace BackupRestore
         private void OnLogFileChanged(string fileName)
         {
             /*Check the log*/
-            AutomaticBackupLog.LogInfo log = AutomaticBackupLog.GetAutomaticBackupLogInfo();
+            DomainWrappers.AutomaticBackupLog.LogInfo log = DomainWrappers.AutomaticBackupLog.GetAutomaticBackupLogInfo();
 
             /*Notify via balloon tip, or update window if open*/
             if (Window == null)
@@ -279,13 +288,13 @@ namespace BackupRestore
                 // Statuses not listed here show no notice.
                 switch (log.AutomaticBackupStatus)
                 {
-                    case AutomaticBackupLog.AutomaticBackupStatus.SFP_NOT_ENOUGH_SPACE:
+                    case DomainWrappers.AutomaticBackupLog.AutomaticBackupStatus.SFP_NOT_ENOUGH_SPACE:
                         TrayIcon.ShowBalloonTip(30000, "Insufficient Space", "There was insufficient space available in your SFP account.\n\nClick for details.", ToolTipIcon.Error);
                         break;
-                    case AutomaticBackupLog.AutomaticBackupStatus.SFP_ERROR:
+                    case DomainWrappers.AutomaticBackupLog.AutomaticBackupStatus.SFP_ERROR:
                         TrayIcon.ShowBalloonTip(30000, "SFP Error", "The previous automatic backup could not be sent to SFP.\n\nClick for details.", ToolTipIcon.Error);
                         break;
-                    case AutomaticBackupLog.AutomaticBackupStatus.OTHER_ERROR:
+                    case DomainWrappers.AutomaticBackupLog.AutomaticBackupStatus.OTHER_ERROR:
                     {
                         // Only the wording differs; both branches report that no backup was
                         // created.
@@ -303,18 +312,17 @@ namespace BackupRestore
                             ToolTipIcon.Error);
                         break;
                     }
-                    case AutomaticBackupLog.AutomaticBackupStatus.CANCELLED_EMPTY:
+                    case DomainWrappers.AutomaticBackupLog.AutomaticBackupStatus.CANCELLED_EMPTY:
                         TrayIcon.ShowBalloonTip(30000, "Automatic Backup Unnecessary", "No changes have been made since the last successful automatic backup.", ToolTipIcon.Info);
                         break;
-                    case AutomaticBackupLog.AutomaticBackupStatus.SUCCESSFUL:
+                    case DomainWrappers.AutomaticBackupLog.AutomaticBackupStatus.SUCCESSFUL:
                         TrayIcon.ShowBalloonTip(20000, "Automatic Backup Complete", "An automatic backup was just performed successfully.\n\nClick for details.", ToolTipIcon.Info);
                         break;
                 }
             }
             else
             {
-                // Timer callbacks run on a pool thread, so window updates are marshalled to the
-                // window's UI thread.
+                // Window updates are queued to the window's UI thread.
                 Window.BeginInvoke(new Action(() =>
                 {
                     LogChanged?.Invoke(log);
@@ -339,11 +347,11 @@ namespace BackupRestore
 
             // A non-null linkPath means the shortcut must be rewritten; haltRequired asks for a
             // full shutdown afterwards.
-            bool haltRequired = BackupSettings.OnSettingsFileChanged(ref linkPath, ref updatedTargetPath, ref updatedWorkingDir);
+            bool haltRequired = DomainWrappers.BackupSettings.OnSettingsFileChanged(ref linkPath, ref updatedTargetPath, ref updatedWorkingDir);
 
             if (linkPath != null)
             {
-                Type tp = Type.GetTypeFromCLSID(new Guid("72C24DD5-D70A-438B-8A42-98424B88AFB8"));
+                Type tp = WshShellClass;
                 IWshRuntimeLibrary.WshShell shell = (IWshRuntimeLibrary.WshShell)Activator.CreateInstance(tp);
                 IWshRuntimeLibrary.IWshShortcut shortcut = (IWshRuntimeLibrary.IWshShortcut)shell.CreateShortcut(linkPath);
 

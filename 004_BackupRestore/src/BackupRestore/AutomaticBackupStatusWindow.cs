@@ -24,14 +24,14 @@ namespace BackupRestore {
         /// other than Nothing. Any other entry is ignored, and the window keeps what it last
         /// showed.
         /// </summary>
-        private void Context_LogChanged(AutomaticBackupLog.LogInfo logInfo) {
+        private void Context_LogChanged(DomainWrappers.AutomaticBackupLog.LogInfo logInfo) {
             if (logInfo == null ||
-                (logInfo.LastBackupDateTime.HasValue && logInfo.AutomaticBackupStatus != AutomaticBackupStatus.Nothing)) {
+                (logInfo.LastBackupDateTime.HasValue && logInfo.AutomaticBackupStatus != DomainWrappers.AutomaticBackupLog.AutomaticBackupStatus.NOTHING_DONE)) {
 
                 // A null argument, as passed from the Load handler, means the current log is read
                 // here.
                 if (logInfo == null) {
-                    logInfo = AutomaticBackupLog.GetAutomaticBackupLogInfo();
+                    logInfo = DomainWrappers.AutomaticBackupLog.GetAutomaticBackupLogInfo();
                 }
 
                 if (logInfo.LastBackupDateTime.HasValue) {
@@ -178,7 +178,7 @@ namespace BackupRestore {
         /// time to the tick, the label is left unchanged.
         /// </summary>
         private void Context_SettingsChanged() {
-            DateTime backupAt = BackupSettings.AutomaticBackupAt;
+            DateTime backupAt = DomainWrappers.BackupSettings.AutomaticBackupAt;
             DateTime now = DateTime.Now;
             DateTime candidateNextBackup = new DateTime(now.Year, now.Month,
                 now.Day, backupAt.Hour, backupAt.Minute, 0);
@@ -196,7 +196,7 @@ namespace BackupRestore {
         /// </summary>
         private void AutomaticBackupStatusWindow_Load(object sender, EventArgs e) {
             this.Icon = Properties.Resources.Belritec_Backup;
-            using (CommonProperties commonProperties = new CommonProperties()) {
+            using (DomainWrappers.CommonProperties commonProperties = new DomainWrappers.CommonProperties()) {
                 this.Text = "Fabrikam Task Monitor " + commonProperties.TaxYear;
             }
 
@@ -226,7 +226,7 @@ namespace BackupRestore {
             DialogResult result = MessageBox.Show("This will disable automatic backups and stop the monitoring application.\n\nAre you sure you want to continue?",
                 "Disable Automatic Backups", MessageBoxButtons.YesNo, MessageBoxIcon.Question);
             if (result == DialogResult.Yes) {
-                BackupSettings.ShutdownAutomaticBackups();
+                DomainWrappers.BackupSettings.ShutdownAutomaticBackups();
                 Context.Shutdown();
                 Close();
             }
@@ -248,7 +248,7 @@ namespace BackupRestore {
                 // Disposing the Process object does not stop the started program; the backup keeps
                 // running after this window closes.
                 using (Process p = new Process()) {
-                    using (CommonProperties commonProperties = new CommonProperties()) {
+                    using (DomainWrappers.CommonProperties commonProperties = new DomainWrappers.CommonProperties()) {
                         p.StartInfo.FileName = Path.Combine(commonProperties.InitialWorkingDirectory, "BackupRestore.exe");
                     }
                     p.StartInfo.Arguments = "FORCE_DATE_TIME";

@@ -109,7 +109,7 @@ namespace BackupRestore.DomainWrappers
                     process.StartInfo.RedirectStandardInput = true;
                     process.StartInfo.RedirectStandardOutput = true;
                     process.Start();
-                    var command = $"schtasks /Delete /TN \"{CommonProperties.TimedBackupTaskName}\" /F";
+                    var command = $"schtasks /Delete /TN \"{BackupRestore.CommonProperties.TimedBackupTaskName}\" /F";
                     process.StandardInput.WriteLine(command);
                     process.StandardInput.Close();
                     process.WaitForExit();
@@ -147,8 +147,8 @@ namespace BackupRestore.DomainWrappers
                     if (File.Exists(linkFilePath))
                         File.Delete(linkFilePath);
                     currentAppDomain.SetData("outLinkFilePath", linkFilePath);
-                    currentAppDomain.SetData("outBackupRestorePath", Path.Combine(CommonProperties.InitialWorkingDirectory, "BackupRestoreWatcher.exe"));
-                    currentAppDomain.SetData("outWorkingDirectory", CommonProperties.InitialWorkingDirectory);
+                    currentAppDomain.SetData("outBackupRestorePath", Path.Combine(BackupRestore.CommonProperties.InitialWorkingDirectory, "BackupRestoreWatcher.exe"));
+                    currentAppDomain.SetData("outWorkingDirectory", BackupRestore.CommonProperties.InitialWorkingDirectory);
                     currentAppDomain.SetData("killWatcher", false);
                     var process = new Process();
                     try
@@ -161,7 +161,7 @@ namespace BackupRestore.DomainWrappers
                         process.Start();
                         // /F replaces any task with the same name. /ST takes 24-hour HH:mm, so
                         // 2:05 PM becomes 14:05. The date part of AutomaticBackupAt is ignored.
-                        var command = $"schtasks /Create /RU \"{WindowsIdentity.GetCurrent().Name}\" /SC DAILY /TN \"{CommonProperties.TimedBackupTaskName}\" /TR \"{CommonProperties.InitialWorkingDirectory}\\BackupRestore.exe\" /ST {settings.AutomaticBackupAt.ToString("HH:mm")} /IT /F /V1";
+                        var command = $"schtasks /Create /RU \"{WindowsIdentity.GetCurrent().Name}\" /SC DAILY /TN \"{BackupRestore.CommonProperties.TimedBackupTaskName}\" /TR \"{BackupRestore.CommonProperties.InitialWorkingDirectory}\\BackupRestore.exe\" /ST {settings.AutomaticBackupAt.ToString("HH:mm")} /IT /F /V1";
                         process.StandardInput.WriteLine(command);
                         process.StandardInput.Close();
                         process.WaitForExit();
@@ -186,7 +186,7 @@ namespace BackupRestore.DomainWrappers
                         process.StartInfo.RedirectStandardInput = true;
                         process.StartInfo.RedirectStandardOutput = true;
                         process.Start();
-                        var command = $"schtasks /Delete /TN \"{CommonProperties.TimedBackupTaskName}\" /F";
+                        var command = $"schtasks /Delete /TN \"{BackupRestore.CommonProperties.TimedBackupTaskName}\" /F";
                         process.StandardInput.WriteLine(command);
                         process.StandardInput.Close();
                         process.WaitForExit();
@@ -226,8 +226,8 @@ namespace BackupRestore.DomainWrappers
                 if (File.Exists(linkFilePath))
                     File.Delete(linkFilePath);
                 currentAppDomain.SetData("outLinkFilePath", linkFilePath);
-                currentAppDomain.SetData("outBackupRestorePath", Path.Combine(CommonProperties.InitialWorkingDirectory, "BackupRestoreWatcher.exe"));
-                currentAppDomain.SetData("outWorkingDirectory", CommonProperties.InitialWorkingDirectory);
+                currentAppDomain.SetData("outBackupRestorePath", Path.Combine(BackupRestore.CommonProperties.InitialWorkingDirectory, "BackupRestoreWatcher.exe"));
+                currentAppDomain.SetData("outWorkingDirectory", BackupRestore.CommonProperties.InitialWorkingDirectory);
                 var process = new Process();
                 try
                 {
@@ -237,7 +237,7 @@ namespace BackupRestore.DomainWrappers
                     process.StartInfo.RedirectStandardInput = true;
                     process.StartInfo.RedirectStandardOutput = true;
                     process.Start();
-                    var command = $"schtasks /Create /RU \"{WindowsIdentity.GetCurrent().Name}\" /SC DAILY /TN \"{CommonProperties.TimedBackupTaskName}\" /TR \"{CommonProperties.InitialWorkingDirectory}\\BackupRestore.exe\" /ST {settings.AutomaticBackupAt.ToString("HH:mm")} /IT /F /V1";
+                    var command = $"schtasks /Create /RU \"{WindowsIdentity.GetCurrent().Name}\" /SC DAILY /TN \"{BackupRestore.CommonProperties.TimedBackupTaskName}\" /TR \"{BackupRestore.CommonProperties.InitialWorkingDirectory}\\BackupRestore.exe\" /ST {settings.AutomaticBackupAt.ToString("HH:mm")} /IT /F /V1";
                     process.StandardInput.WriteLine(command);
                     process.StandardInput.Close();
                     process.WaitForExit();
