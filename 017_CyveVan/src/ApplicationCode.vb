@@ -970,7 +970,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
             sType = ""
         End If
 
-        If FileName.Trim = "" Then
+        If String.IsNullOrWhiteSpace(FileName) Then
             FileName = IO.Path.GetFileName(FullName)
         End If
         If FileName.Trim <> "" Then
@@ -983,7 +983,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
         If ApplicationState.SelectedDDM = 0 Then
             Dim Adresser() As String = BuildDirectory.Split("\")
             ClientName = Adresser(0)
-            For Each dir In ApplicationState.DirectorySearchList.FindAll(Function(s) s.ClientName.ToLower = ClientName.ToLower)
+            For Each dir As DirectoryStructure In ApplicationState.DirectorySearchList.FindAll(Function(s) s.ClientName.ToLower = ClientName.ToLower)
 
                 nID = dir.IDNum
                 sSSN = dir.encSSN

@@ -46,6 +46,11 @@ Public Class Client
     Public Property ClientTypeReturn As ClientTypeReturn
     Public Property ClientNodeName As String
 
+    ''' <summary>The kind of entry in the client drawer.</summary>
+    Public Enum ClientType
+        Client = 0
+    End Enum
+
     ''' <summary>
     ''' Same fields in the same order as ClientList, so both give equal text for equal values.
     ''' </summary>

@@ -636,6 +636,10 @@ Public Class DDMListView
     ''' The drag goes on while the left or right button is held and drops once both are released.
     ''' Key presses such as Escape are not checked.
     ''' </summary>
+    ' The drag key-state bits of the mouse buttons.
+    Private Const vbLeftButton As Integer = 1
+    Private Const vbRightButton As Integer = 2
+
     Private Sub DDMListView_QueryContinueDrag(sender As Object, e As QueryContinueDragEventArgs) Handles Me.QueryContinueDrag
         e.Action = DragAction.Drop
         If e.KeyState And vbLeftButton Then

@@ -369,7 +369,7 @@ Public Class DortemexStatus
 
                         Exit For
                     End If
-                    If hasPassword(newfile, ApplicationState.FileType.PDF) = False Then
+                    If TypePassword.hasPassword(newfile, ApplicationState.FileType.PDF) = False Then
                         ' Paths are stored upper-cased, while the duplicate test above compares
                         ' the name as the dialog returned it.
                         FilestosubmitLBX.Items.Add(newfile.ToUpper)

@@ -17,10 +17,6 @@ Partial Public Class FrmTopMenu
 
 #Region "Properties"
 
-    Public Property DdmTree1() As DDMTree
-
-    Public Property DdmListView1() As DDMListView
-
 #End Region
 
 
@@ -289,7 +285,7 @@ Partial Public Class FrmTopMenu
                 Try
                     ' With UICancelOption.DoNothing, cancelling the shell dialog returns without
                     ' an exception.
-                    My.Computer.FileSystem.CopyFile(File2, NewFolder & "\" & System.IO.Path.GetFileName(strFileName), FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                    FileIO.FileSystem.CopyFile(File2, NewFolder & "\" & System.IO.Path.GetFileName(strFileName), FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
                     ' History is written to both the source and the copied note file only when the
                     ' source has a .dat beside it.
                     If My.Computer.FileSystem.FileExists(System.IO.Path.ChangeExtension(strFileName, "dat")) Then
@@ -297,7 +293,7 @@ Partial Public Class FrmTopMenu
 
                         str3 = NewFolder & "\" & System.IO.Path.GetFileNameWithoutExtension(strFileName) & ".dat"
 
-                        My.Computer.FileSystem.CopyFile(System.IO.Path.ChangeExtension(strFileName, "dat"), str3, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                        FileIO.FileSystem.CopyFile(System.IO.Path.ChangeExtension(strFileName, "dat"), str3, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
 
                         AddDatInfo(strFileName, 0, "Exported to " & NewFolder & "\" & System.IO.Path.GetFileName(strFileName))
                         AddDatInfo(str3, 0, "Imported from " & File2)
@@ -482,8 +478,8 @@ Partial Public Class FrmTopMenu
                     ' The .dat note file is copied in the same Try, so it is skipped when the main
                     ' copy fails. Errors are swallowed, and the history entry below is still
                     ' written.
-                    My.Computer.FileSystem.CopyFile(sItem, newfileName, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
-                    My.Computer.FileSystem.CopyFile(sItem.Replace(System.IO.Path.GetExtension(sItem), ".dat"), DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileNameWithoutExtension(sItem) & ".dat", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                    FileIO.FileSystem.CopyFile(sItem, newfileName, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                    FileIO.FileSystem.CopyFile(sItem.Replace(System.IO.Path.GetExtension(sItem), ".dat"), DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileNameWithoutExtension(sItem) & ".dat", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
                 Catch
                 End Try
 
@@ -546,7 +542,7 @@ Partial Public Class FrmTopMenu
 
                     ' Each file lands in the selected folder under its own name. History goes into
                     ' the matching .dat, and the file is added to the search list.
-                    My.Computer.FileSystem.CopyFile(strImportFile, DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileName(strImportFile), FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                    FileIO.FileSystem.CopyFile(strImportFile, DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileName(strImportFile), FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
 
                     AddDatInfo(DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileNameWithoutExtension(strImportFile) & ".dat", 0, "Imported from " & strImportFile)
 

@@ -17,9 +17,6 @@ Imports Imapi2.Interop
 Partial Public Class FrmTopMenu
     Inherits WeifenLuo.WinFormsUI.Docking.DockContent
 
-    Public Property DdmTree1 As DDMTree
-    Public Property DdmListView1 As DDMListView
-
     Public Sub Run_CopyToLocation_LVW()
         Me.CopyToLocation_LVW.PerformClick()
     End Sub

@@ -51,7 +51,7 @@ Public Class FrmTreeView
                     If SelectedDDM = WhichDDM.ClientDrawer Then
                         ' A client is matched by type and by the node name returned from
                         ' GetSuggestedPath. When several match, only the first is used.
-                        Dim matchingClients = From c In ClientList
+                        Dim matchingClients = From c In ApplicationState.ClientList
                                               Where c.ClientTypeReturn = Client.ClientType.Client AndAlso c.ClientNodeName = strClientFolder
                         Dim selectedClients = From c In matchingClients
                                               Select c
@@ -479,7 +479,7 @@ Public Class FrmTreeView
                         DdmTree1.BeginUpdate()
                         DdmTree1.CollapseAll()
                         'Add the path en route, and change the tree structure to look like we're showing only part of the data file
-                        Dim root = DDMARCV.ApplicationCode.AddFullPathToTreeView(DdmTree1, Path, bHasBeginningSlash, NewRootNode)
+                        Dim root = ApplicationCode.AddFullPathToTreeView(DdmTree1, Path, bHasBeginningSlash, NewRootNode)
 
                         TemporaryNode = root
                         'new root node code

@@ -86,5 +86,7 @@ Public Class GWJobToSend
     Public Property ZipFile As String
     Public Property clientName As String
     Public Property downloadFolder As String
+    ''' <summary>False when the service must keep the page order (020's "Do not re-order pages").</summary>
+    Public Property PageReorder As Boolean = True
 
 End Class

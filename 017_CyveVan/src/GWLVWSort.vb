@@ -7,7 +7,7 @@ Public Class GWLVWSort
     Implements IComparer
 
     Private m_ColumnNumber As Integer
-    Private m_SortOrder As Global.CyveVan.ListViewExtensions.SortOrder
+    Private m_SortOrder As ListViewExtensions.SortOrder
 
     Public Declare Unicode Function StrCmpLogicalW Lib "shlwapi.dll" (ByVal s1 As String, ByVal s2 As String) As Integer
     Public Sub New(column_number As Integer, sort_order As ListViewExtensions.SortOrder)

@@ -19,7 +19,7 @@ Public Class PreparerSFPXML
 
             Dim mstream As New IO.MemoryStream
 
-            IMAPI2.Interop.FileEncryption.DecryptMemoryStream(
+            SFP.FileEncryption.DecryptMemoryStream(
                     fs, mstream, FileKey)
             fs.Close()
             sfpFile = System.Text.Encoding.ASCII.GetString(mstream.ToArray)
@@ -95,7 +95,7 @@ Public Class PreparerSFPXML
                                                                  New XAttribute("pwd", sfpPrep.pwd)
                                                                  )
                                              )
-        IMAPI2.Interop.FileEncryption.EncryptMemoryStream(New IO.MemoryStream(System.Text.Encoding.Default.GetBytes(xd.ToString)), ApplicationState.exeDir.TrimEnd("\") & "\" & filePath, FileKey)
+        SFP.FileEncryption.EncryptMemoryStream(New IO.MemoryStream(System.Text.Encoding.Default.GetBytes(xd.ToString)), ApplicationState.exeDir.TrimEnd("\") & "\" & filePath, FileKey)
 
     End Sub
 End Class

@@ -400,6 +400,7 @@ Partial Public Class FrmTopMenu
         ' current state. Keep both lines together.
         TSB_Drag_Off.Visible = False
         TSB_Drag_On.Visible = True
+        My.Settings.TurnDragDropOn = False
     End Sub
 
     Private Sub TSB_Drag_On_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TSB_Drag_On.Click
@@ -408,6 +409,7 @@ Partial Public Class FrmTopMenu
         ' Mirror of the Drag Off handler; the swap must stay symmetric.
         TSB_Drag_Off.Visible = True
         TSB_Drag_On.Visible = False
+        My.Settings.TurnDragDropOn = True
     End Sub
 
     Private Sub StatusScreenToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)

@@ -14,7 +14,17 @@ Public Class DDMARCV
     Private SetSelectedNode As TreeNode = Nothing
 
     Declare Function GetHelp Lib "..\FT\NETTOPB.DLL" (<MarshalAs(UnmanagedType.I4)> ByVal lAttachmentCount As Integer, <MarshalAs(UnmanagedType.U4)> ByVal NetWindowHandle As Integer) As Integer
-    Declare Function GetDMPath Lib "..\FT\NETTOPB.DLL" (ByRef idNum As String, ByRef sPassStringToDLL As String) As Integer
+    Declare Function GetDMPathBStr Lib "..\FT\NETTOPB.DLL" Alias "GetDMPath" (ByRef idNum As String, ByRef sPassStringToDLL As String) As Integer
+    <DllImport("..\FT\NETTOPB.DLL", EntryPoint:="GetDMPath")>
+    Private Shared Function GetDMPathLPStr(<MarshalAs(UnmanagedType.LPStr)> ByRef idNum As String, <MarshalAs(UnmanagedType.LPStr)> ByRef sPassStringToDLL As String) As Integer
+    End Function
+
+    ' NETTOPB.DLL takes ANSI BSTRs, which Mono cannot marshal; under Mono the strings go as char**
+    ' (to its native stand-in).
+    Private Shared Function GetDMPath(ByRef idNum As String, ByRef sPassStringToDLL As String) As Integer
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return GetDMPathBStr(idNum, sPassStringToDLL)
+        Return GetDMPathLPStr(idNum, sPassStringToDLL)
+    End Function
 
     Private Sub CLOSEBTN_Click(sender As Object, e As EventArgs) Handles CLOSEBTN.Click
         ' The button text holds the state. It reads "&Close" when idle and "&Cancel" while the
@@ -241,11 +251,12 @@ Public Class DDMARCV
                             i += 1
                         End While
                         If fiDate <> fDate Then
-                            My.Computer.FileSystem.CopyFile(fi, fn, UIOption.OnlyErrorDialogs, UICancelOption.DoNothing)
+                            ' (FileIO.FileSystem: Mono's My.Computer.FileSystem.CopyFile with UI options copies a folder.)
+                            FileIO.FileSystem.CopyFile(fi, fn, UIOption.OnlyErrorDialogs, UICancelOption.DoNothing)
                         End If
                     End If
                 Else
-                    My.Computer.FileSystem.CopyFile(fi, f, UIOption.OnlyErrorDialogs, UICancelOption.DoNothing)
+                    FileIO.FileSystem.CopyFile(fi, f, UIOption.OnlyErrorDialogs, UICancelOption.DoNothing)
                 End If
             Next
         Else

@@ -9,9 +9,9 @@ Namespace DorteMex
     ''' </summary>
     <System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.CodeDom.Compiler.GeneratedCodeAttribute("System.ServiceModel", "4.0.0.0")>  _
-    Public Class PrimaryServicesClient
-        Inherits System.ServiceModel.ClientBase(Of CyveVan.DorteMex.PrimaryServices)
-        Implements CyveVan.DorteMex.PrimaryServices
+    Partial Public Class PrimaryServicesClient
+        Inherits System.ServiceModel.ClientBase(Of PrimaryServices)
+        Implements PrimaryServices
 
         ''' <summary>
         ''' Reads the endpoint for this contract from the application config. ClientBase throws if
@@ -53,23 +53,23 @@ Namespace DorteMex
         ''' because it is the member that satisfies the interface.
         ''' </summary>
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function DorteMex_PrimaryServices_getUsageReport(ByVal request As CyveVan.DorteMex.getUsageReport) As CyveVan.DorteMex.getUsageReportResponse Implements CyveVan.DorteMex.PrimaryServices.getUsageReport
+        Public Function DorteMex_PrimaryServices_getUsageReport(ByVal request As getUsageReport) As getUsageReportResponse Implements PrimaryServices.getUsageReport
             Return MyBase.Channel.getUsageReport(request)
         End Function
 
-        Public Function getUsageReport(ByVal reportOptions As CyveVan.DorteMex.reportOptions) As CyveVan.DorteMex.usageReportRsp
-            Dim inValue As CyveVan.DorteMex.getUsageReport = New CyveVan.DorteMex.getUsageReport()
+        Public Function getUsageReport(ByVal reportOptions As reportOptions) As usageReportRsp
+            Dim inValue As getUsageReport = New getUsageReport()
             inValue.reportOptions = reportOptions
             ' The cast routes the call through the interface member rather than an overload of the
             ' same name on this class, so the request always goes out as the wrapped message. If
             ' retVal comes back Nothing, reading its return member below throws
             ' NullReferenceException.
-            Dim retVal As CyveVan.DorteMex.getUsageReportResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).getUsageReport(inValue)
-            Return retVal.@return
+            Dim retVal As getUsageReportResponse = CType(Me, PrimaryServices).getUsageReport(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function registerClient(ByVal request As CyveVan.DorteMex.registerClient) As CyveVan.DorteMex.registerClientResponse Implements CyveVan.DorteMex.PrimaryServices.registerClient
+        Public Function registerClient(ByVal request As registerClient) As registerClientResponse Implements PrimaryServices.registerClient
             Return MyBase.Channel.registerClient(request)
         End Function
 
@@ -78,28 +78,28 @@ Namespace DorteMex
         ''' preferenceTemplate. Each matches its own wrapper field, so renaming either side breaks
         ''' the assignment below.
         ''' </summary>
-        Public Function registerClient(ByVal client As CyveVan.DorteMex.client, ByVal preferenceTemplateXml As CyveVan.DorteMex.preferenceTemplate) As CyveVan.DorteMex.registerClientRsp
-            Dim inValue As CyveVan.DorteMex.registerClient = New CyveVan.DorteMex.registerClient()
+        Public Function registerClient(ByVal client As client, ByVal preferenceTemplateXml As preferenceTemplate) As registerClientRsp
+            Dim inValue As registerClient = New registerClient()
             inValue.client = client
             inValue.preferenceTemplateXml = preferenceTemplateXml
-            Dim retVal As CyveVan.DorteMex.registerClientResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).registerClient(inValue)
-            Return retVal.@return
+            Dim retVal As registerClientResponse = CType(Me, PrimaryServices).registerClient(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function DorteMex_PrimaryServices_downloadResult(ByVal request As CyveVan.DorteMex.downloadResult) As CyveVan.DorteMex.downloadResultResponse Implements CyveVan.DorteMex.PrimaryServices.downloadResult
+        Public Function DorteMex_PrimaryServices_downloadResult(ByVal request As downloadResult) As downloadResultResponse Implements PrimaryServices.downloadResult
             Return MyBase.Channel.downloadResult(request)
         End Function
 
-        Public Function downloadResult(ByVal job As CyveVan.DorteMex.job) As CyveVan.DorteMex.downloadResultRsp
-            Dim inValue As CyveVan.DorteMex.downloadResult = New CyveVan.DorteMex.downloadResult()
+        Public Function downloadResult(ByVal job As job) As downloadResultRsp
+            Dim inValue As downloadResult = New downloadResult()
             inValue.job = job
-            Dim retVal As CyveVan.DorteMex.downloadResultResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).downloadResult(inValue)
-            Return retVal.@return
+            Dim retVal As downloadResultResponse = CType(Me, PrimaryServices).downloadResult(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function submitJob(ByVal request As CyveVan.DorteMex.submitJob) As CyveVan.DorteMex.submitJobResponse Implements CyveVan.DorteMex.PrimaryServices.submitJob
+        Public Function submitJob(ByVal request As submitJob) As submitJobResponse Implements PrimaryServices.submitJob
             Return MyBase.Channel.submitJob(request)
         End Function
 
@@ -107,68 +107,68 @@ Namespace DorteMex
         ''' The job, attached files and template go out together in one request. Nothing is sent
         ''' until the channel call below.
         ''' </summary>
-        Public Function submitJob(ByVal job As CyveVan.DorteMex.job, ByVal attachedFiles() As CyveVan.DorteMex.originalDocument, ByVal preferenceTemplate As CyveVan.DorteMex.preferenceTemplate) As CyveVan.DorteMex.submitJobRsp
-            Dim inValue As CyveVan.DorteMex.submitJob = New CyveVan.DorteMex.submitJob()
+        Public Function submitJob(ByVal job As job, ByVal attachedFiles() As originalDocument, ByVal preferenceTemplate As preferenceTemplate) As submitJobRsp
+            Dim inValue As submitJob = New submitJob()
             inValue.job = job
             inValue.attachedFiles = attachedFiles
             inValue.preferenceTemplate = preferenceTemplate
-            Dim retVal As CyveVan.DorteMex.submitJobResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).submitJob(inValue)
-            Return retVal.@return
+            Dim retVal As submitJobResponse = CType(Me, PrimaryServices).submitJob(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function DorteMex_PrimaryServices_getJobStatus(ByVal request As CyveVan.DorteMex.getJobStatus) As CyveVan.DorteMex.getJobStatusResponse Implements CyveVan.DorteMex.PrimaryServices.getJobStatus
+        Public Function DorteMex_PrimaryServices_getJobStatus(ByVal request As getJobStatus) As getJobStatusResponse Implements PrimaryServices.getJobStatus
             Return MyBase.Channel.getJobStatus(request)
         End Function
 
-        Public Function getJobStatus(ByVal jobQueryCriteria As CyveVan.DorteMex.jobQueryCriteria) As CyveVan.DorteMex.jobStatusQueryRsp
-            Dim inValue As CyveVan.DorteMex.getJobStatus = New CyveVan.DorteMex.getJobStatus()
+        Public Function getJobStatus(ByVal jobQueryCriteria As jobQueryCriteria) As jobStatusQueryRsp
+            Dim inValue As getJobStatus = New getJobStatus()
             inValue.jobQueryCriteria = jobQueryCriteria
-            Dim retVal As CyveVan.DorteMex.getJobStatusResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).getJobStatus(inValue)
-            Return retVal.@return
+            Dim retVal As getJobStatusResponse = CType(Me, PrimaryServices).getJobStatus(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function getTokenInfo(ByVal request As CyveVan.DorteMex.getTokenInfo) As CyveVan.DorteMex.getTokenInfoResponse Implements CyveVan.DorteMex.PrimaryServices.getTokenInfo
+        Public Function getTokenInfo(ByVal request As getTokenInfo) As getTokenInfoResponse Implements PrimaryServices.getTokenInfo
             Return MyBase.Channel.getTokenInfo(request)
         End Function
 
         ''' <summary>
         ''' Takes no arguments; the request wrapper is sent with no fields set.
         ''' </summary>
-        Public Function getTokenInfo() As CyveVan.DorteMex.tokenInventoryRsp
-            Dim inValue As CyveVan.DorteMex.getTokenInfo = New CyveVan.DorteMex.getTokenInfo()
-            Dim retVal As CyveVan.DorteMex.getTokenInfoResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).getTokenInfo(inValue)
-            Return retVal.@return
+        Public Function getTokenInfo() As tokenInventoryRsp
+            Dim inValue As getTokenInfo = New getTokenInfo()
+            Dim retVal As getTokenInfoResponse = CType(Me, PrimaryServices).getTokenInfo(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function updateClient(ByVal request As CyveVan.DorteMex.updateClient) As CyveVan.DorteMex.updateClientResponse Implements CyveVan.DorteMex.PrimaryServices.updateClient
+        Public Function updateClient(ByVal request As updateClient) As updateClientResponse Implements PrimaryServices.updateClient
             Return MyBase.Channel.updateClient(request)
         End Function
 
-        Public Function updateClient(ByVal client As CyveVan.DorteMex.client, ByVal preferenceTemplate As CyveVan.DorteMex.preferenceTemplate) As CyveVan.DorteMex.updateClientRsp
-            Dim inValue As CyveVan.DorteMex.updateClient = New CyveVan.DorteMex.updateClient()
+        Public Function updateClient(ByVal client As client, ByVal preferenceTemplate As preferenceTemplate) As updateClientRsp
+            Dim inValue As updateClient = New updateClient()
             inValue.client = client
             inValue.preferenceTemplate = preferenceTemplate
-            Dim retVal As CyveVan.DorteMex.updateClientResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).updateClient(inValue)
-            Return retVal.@return
+            Dim retVal As updateClientResponse = CType(Me, PrimaryServices).updateClient(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function DorteMex_PrimaryServices_unregisterClient(ByVal request As CyveVan.DorteMex.unregisterClient) As CyveVan.DorteMex.unregisterClientResponse Implements CyveVan.DorteMex.PrimaryServices.unregisterClient
+        Public Function DorteMex_PrimaryServices_unregisterClient(ByVal request As unregisterClient) As unregisterClientResponse Implements PrimaryServices.unregisterClient
             Return MyBase.Channel.unregisterClient(request)
         End Function
 
-        Public Function unregisterClient(ByVal client As CyveVan.DorteMex.client) As CyveVan.DorteMex.unregisterClientRsp
-            Dim inValue As CyveVan.DorteMex.unregisterClient = New CyveVan.DorteMex.unregisterClient()
+        Public Function unregisterClient(ByVal client As client) As unregisterClientRsp
+            Dim inValue As unregisterClient = New unregisterClient()
             inValue.client = client
-            Dim retVal As CyveVan.DorteMex.unregisterClientResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).unregisterClient(inValue)
-            Return retVal.@return
+            Dim retVal As unregisterClientResponse = CType(Me, PrimaryServices).unregisterClient(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function isClientRegistered(ByVal request As CyveVan.DorteMex.isClientRegistered) As CyveVan.DorteMex.isClientRegisteredResponse Implements CyveVan.DorteMex.PrimaryServices.isClientRegistered
+        Public Function isClientRegistered(ByVal request As isClientRegistered) As isClientRegisteredResponse Implements PrimaryServices.isClientRegistered
             Return MyBase.Channel.isClientRegistered(request)
         End Function
 
@@ -176,16 +176,16 @@ Namespace DorteMex
         ''' Unlike the other client operations, this takes bare id strings rather than a client
         ''' object.
         ''' </summary>
-        Public Function isClientRegistered(ByVal firmId As String, ByVal clientId As String) As CyveVan.DorteMex.isClientRegisteredRsp
-            Dim inValue As CyveVan.DorteMex.isClientRegistered = New CyveVan.DorteMex.isClientRegistered()
+        Public Function isClientRegistered(ByVal firmId As String, ByVal clientId As String) As isClientRegisteredRsp
+            Dim inValue As isClientRegistered = New isClientRegistered()
             inValue.firmId = firmId
             inValue.clientId = clientId
-            Dim retVal As CyveVan.DorteMex.isClientRegisteredResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).isClientRegistered(inValue)
-            Return retVal.@return
+            Dim retVal As isClientRegisteredResponse = CType(Me, PrimaryServices).isClientRegistered(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function DorteMex_PrimaryServices_markJobDownloaded(ByVal request As CyveVan.DorteMex.markJobDownloaded) As CyveVan.DorteMex.markJobDownloadedResponse Implements CyveVan.DorteMex.PrimaryServices.markJobDownloaded
+        Public Function DorteMex_PrimaryServices_markJobDownloaded(ByVal request As markJobDownloaded) As markJobDownloadedResponse Implements PrimaryServices.markJobDownloaded
             Return MyBase.Channel.markJobDownloaded(request)
         End Function
 
@@ -193,15 +193,15 @@ Namespace DorteMex
         ''' downloadResult never calls this. A caller that wants the job marked must make this call
         ''' separately, passing the job.
         ''' </summary>
-        Public Function markJobDownloaded(ByVal job As CyveVan.DorteMex.job) As CyveVan.DorteMex.markJobDownloadedRsp
-            Dim inValue As CyveVan.DorteMex.markJobDownloaded = New CyveVan.DorteMex.markJobDownloaded()
+        Public Function markJobDownloaded(ByVal job As job) As markJobDownloadedRsp
+            Dim inValue As markJobDownloaded = New markJobDownloaded()
             inValue.job = job
-            Dim retVal As CyveVan.DorteMex.markJobDownloadedResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).markJobDownloaded(inValue)
-            Return retVal.@return
+            Dim retVal As markJobDownloadedResponse = CType(Me, PrimaryServices).markJobDownloaded(inValue)
+            Return retVal.[return]
         End Function
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
-        Public Function DorteMex_PrimaryServices_echo(ByVal request As CyveVan.DorteMex.echo) As CyveVan.DorteMex.echoResponse Implements CyveVan.DorteMex.PrimaryServices.echo
+        Public Function DorteMex_PrimaryServices_echo(ByVal request As echo) As echoResponse Implements PrimaryServices.echo
             Return MyBase.Channel.echo(request)
         End Function
 
@@ -210,10 +210,10 @@ Namespace DorteMex
         ''' can check that the endpoint answers.
         ''' </summary>
         Public Function echo(ByVal words As String) As String
-            Dim inValue As CyveVan.DorteMex.echo = New CyveVan.DorteMex.echo()
+            Dim inValue As echo = New echo()
             inValue.words = words
-            Dim retVal As CyveVan.DorteMex.echoResponse = CType(Me, CyveVan.DorteMex.PrimaryServices).echo(inValue)
-            Return retVal.@return
+            Dim retVal As echoResponse = CType(Me, PrimaryServices).echo(inValue)
+            Return retVal.[return]
         End Function
     End Class
 End Namespace

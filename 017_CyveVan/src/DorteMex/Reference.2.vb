@@ -5,7 +5,7 @@ Option Explicit On
 Namespace DorteMex
     
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -305,7 +305,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -424,7 +424,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -501,7 +501,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -552,7 +552,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/"),  _
@@ -642,7 +642,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -653,7 +653,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -684,7 +684,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -695,7 +695,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -706,7 +706,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -735,7 +735,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -765,7 +765,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -794,7 +794,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -823,7 +823,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _
@@ -851,7 +851,7 @@ Namespace DorteMex
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "4.7.2612.0"),  _
-     System.SerializableAttributeAttribute,  _
+     System.SerializableAttribute,  _
      System.Diagnostics.DebuggerStepThroughAttribute,  _
      System.ComponentModel.DesignerCategoryAttribute("code"),  _
      System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://wsserver.primaryservices.dortemex.copanion.com/")>  _

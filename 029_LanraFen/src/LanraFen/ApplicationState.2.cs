@@ -2,7 +2,7 @@ using System.Text;
 
 namespace LanraFen
 {
-  public class ApplicationState
+  public partial class ApplicationState
   {
     public static string LoadXML()
     {

@@ -24,7 +24,7 @@ namespace LanraFen
         public static string DefaultDataPath { get; set; }
         public static bool TurnDragDropOn { get; set; }
         public static List<string> ClipFolders;
-        public static ReadSU oSU;
+        public static TaxSetup oSU;
         public const string LicenseKey = "YOUR_LICENSE_KEY";
 
         #region Custom Messages
@@ -97,6 +97,54 @@ namespace LanraFen
         public static WhichDDM SelectedDDM { get; set; }
 
         public static StudioDockPanel DockPanel1 { get; set; }
+        /// <summary>The SFP web API base URL the pane was created with.</summary>
+        public static string BaseApiUrl { get; set; } = "";
+        /// <summary>The four-digit tax year the pane was created with, e.g. "2024".</summary>
+        public static string TAXYEAR { get; set; } = "";
+        /// <summary>The local client folder selected in the host's tree (name and full path), set by ConnectSet.</summary>
+        public static string DdmTreeSelectedClientFolder { get; set; } = "";
+        public static string DdmTreeSelectedClientFolderPath { get; set; } = "";
+        public static string DDMTreeSelectedPath { get; set; } = "";
+        /// <summary>The default dock layout file, beside the executable.</summary>
+        public static string UserViewPrior { get; set; } = "UserViewPrior.xml";
+
+        /// <summary>The document-manager views of the host.</summary>
+        public enum WhichDDM
+        {
+            DDM = 0,
+            ClientDrawer,
+            ArchiveCabinet,
+            WorkingCabinet,
+            DataExchange,
+            Internal
+        }
+
+        /// <summary>ShowWindow's nCmdShow values.</summary>
+        public enum ShowWindowCommands
+        {
+            Hide = 0,
+            Normal = 1,
+            ShowMinimized = 2,
+            Maximize = 3,
+            ShowNoActivate = 4,
+            Show = 5,
+            Minimize = 6,
+            ShowMinNoActive = 7,
+            ShowNA = 8,
+            Restore = 9,
+            ShowDefault = 10,
+            ForceMinimize = 11
+        }
+
+        /// <summary>AppendMenu's uFlags values.</summary>
+        [Flags]
+        public enum MenuFlags : uint
+        {
+            MF_STRING = 0,
+            MF_BYPOSITION = 0x400,
+            MF_SEPARATOR = 0x800,
+            MF_REMOVE = 0x1000
+        }
         public static string GetTaxYear(bool prior = false)
         {
             string ty = "";

@@ -23,6 +23,8 @@ namespace LanraFen
         public string AccountNumber { get; set; }
         public string EROPassWord { get; set; }
         public string EROAccountNumber { get; set; }
+        /// <summary>The tax program's import folder, as the host passes it with the tree's client folder.</summary>
+        public string DataImportPath { get; set; }
         public string BaseApiUrl { get; set; }
         /// <summary>
         /// Both default to false. They are set by LoginSFPCheck and DoesFirmHaveSFPAccount.
@@ -30,6 +32,10 @@ namespace LanraFen
         public bool bPortalLoginStatus { get; set; }
         public bool bFirmHasSFPAccount { get; set; }
         public string DomainName { get; set; }
+        /// <summary>The session's S3 access key; the host (017) sets it before it asks for S3 credentials.</summary>
+        public string AccessKey { get; set; }
+        /// <summary>The portal user id of the selected client.</summary>
+        public string unique_userid => ApplicationState.frmLanraFen?.oApiGlobals?.SelectedUserID.ToString() ?? "";
         public bool bIsWCand1040 { get; set; } = false;  // set by the caller to say this is a window of opportunity 1040.
         public string sSSNWC { get; set; } = "";  // holds the SSN of the returns we need to send to SFP.
         #region Forms
@@ -94,7 +100,7 @@ namespace LanraFen
             return true; // ok
         }
         public bool ConnectSet(string clientportalname, FrmLanraFen mainform, string accountnumber, string DdmTreeSelectedClientFolder = "", string DdmTreeSelectedClientFolderPath = "", string DdmTreeSelectedPath = "",
-            bool bsswcand1040 = false, string sssnwc = "", string eroaccountnumber = "", string EROPW = "")
+            bool bsswcand1040 = false, string sssnwc = "", string eroaccountnumber = "", string EROPW = "", string dataImportPath = "")
         {
             try
             {
@@ -112,6 +118,7 @@ namespace LanraFen
                 {
                     EROAccountNumber = eroaccountnumber;
                     EROPassWord = EROPW;
+                    DataImportPath = dataImportPath;
                 }
 
                 bIsWCand1040 = bsswcand1040;
@@ -266,7 +273,7 @@ namespace LanraFen
 
         public string GetBaseApiUrl()
         {
-            string sBaseUrl = "";
+            string sBaseUrl = ApplicationState.BaseApiUrl;
 
             return sBaseUrl;
         }

@@ -392,7 +392,7 @@ namespace LanraFen
             //Belritec may not be set up with this account number.
             string txtDrAmountDue = "$" + textBoxAmount.Text;
             string strCredentials = ApplicationState.frmLanraFen.oConnect.EROPassWord;
-            Epay epaywrapper = new Epay(nFirmID, ApplicationState.frmLanraFen.oConnect.EROAccountNumber, strCredentials, false, 0);
+            ApiServices.Models.Epay epaywrapper = new ApiServices.Models.Epay(nFirmID, ApplicationState.frmLanraFen.oConnect.EROAccountNumber, strCredentials, false, 0);
             epaywrapper.DZ = 0;
             string newvalue = ApiOperations.ValidateEpayAccount(epaywrapper);
             // The validation reply is plain text, matched case-insensitively by substring in this

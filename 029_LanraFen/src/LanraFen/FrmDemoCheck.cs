@@ -45,9 +45,10 @@ namespace LanraFen
         /// of them. ssn and sTaxyear are reused across the four calls, so a value rewritten by one
         /// call is what the next call sees.
         /// </summary>
-        [DllImport("..\\FT\\NETTOPB.DLL")]
-        [return: MarshalAs(UnmanagedType.I4)]
-        public static extern int GetLanraFenReport([MarshalAs(UnmanagedType.AnsiBStr)] ref string passedString, [MarshalAs(UnmanagedType.AnsiBStr)] ref string taxYearIn, [MarshalAs(UnmanagedType.AnsiBStr)] ref string reportNumer, [MarshalAs(UnmanagedType.AnsiBStr)] ref string OutReportPath);
+        // NETTOPB.DLL is the tax program's native library; Mono cannot pass its AnsiBStr strings, so the
+        // call goes to the managed stand-in (stubs/NETTOPB).
+        public static int GetLanraFenReport(ref string passedString, ref string taxYearIn, ref string reportNumer, ref string OutReportPath) =>
+            NETTOPB.TaxProgram.GetLanraFenReport(ref passedString, ref taxYearIn, ref reportNumer, ref OutReportPath);
 
         public string BaseApiUrl = "";
         public Demographics oDemographicsFromTax = new Demographics();

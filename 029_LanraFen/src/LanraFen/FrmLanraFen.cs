@@ -144,6 +144,8 @@ namespace LanraFen
 			{
 				DotNetHandle = MainHandle;
                 BaseApiUrl = baseApiUrl;
+				ApplicationState.BaseApiUrl = baseApiUrl;
+				ApplicationState.TAXYEAR = TaxYearIn;
 				oLoggedInUserModel = loggedInUserModel;
 				oConnect = new Connect(this);
 				GetNewDockPanel();
@@ -420,6 +422,16 @@ namespace LanraFen
                 }
             }
         }
+
+		/// <summary>
+		/// Saves the session's token for this account and preparer, so the API calls that follow
+		/// (and the next start) use it.
+		/// </summary>
+		public void UpdateSFPApiToken()
+		{
+			UserAPIToken.SaveAPITokenFile(oConnect.AccountNumber, oApiGlobals.LoggedInUserUserName, oApiGlobals.oUserToken.token, oConnect.loggedInPreparer);
+			ApiOperations.SetBaseApiCall(Handle, BaseApiUrl, oConnect.AccountNumber, oApiGlobals.oUserToken.UserName, oConnect.loggedInPreparer);
+		}
 
 		public void SetLoggedInPreparer(string loggedInPreparer)
 		{
@@ -824,8 +836,9 @@ namespace LanraFen
 
         #region Event Handlers For Form
         /// <summary>
-        /// bindingSource1 starts bound to a null list. BuildCombinedTable later fills it and
-        /// rebinds the grid.
+        /// bindingSource1 starts bound to an empty list of the notification rows, so the grid's
+        /// columns find their properties (Mono resolves them only here). BuildCombinedTable later
+        /// fills it and rebinds the grid.
         /// </summary>
         private void FrmLanraFen_Load(object sender, EventArgs e)
         {
@@ -833,7 +846,7 @@ namespace LanraFen
 			NotificationsLabelImage.Image = Properties.Resources.arrowdown;
 			NotificationsLabelImage.ImageAlign = System.Drawing.ContentAlignment.MiddleRight;
 			ExtensionMethods.DoubleBuffered(dataGridView1, true);
-			bindingSource1 = new BindingSource { DataSource = sortedcombinedlist };
+			bindingSource1 = new BindingSource { DataSource = sortedcombinedlist ?? new SortableBindingList<NotificationCombined>() };
 			dataGridView1.DataSource = bindingSource1;
 		}
 
@@ -1066,9 +1079,9 @@ namespace LanraFen
 		}
 
 		#region Encrypt & Decrypt
-		[DllImport(@"..\FT\NETTOPB.DLL")]
-		[return: MarshalAsAttribute(UnmanagedType.U4)]
-		public static extern int HASPYDATANOCYDATA([MarshalAsAttribute(UnmanagedType.AnsiBStr)] ref string SSNString, [MarshalAsAttribute(UnmanagedType.U4)] ref int returnval);
+		// NETTOPB.DLL is the tax program's native library; Mono cannot pass its AnsiBStr strings, so the
+		// call goes to the managed stand-in (stubs/NETTOPB).
+		public static int HASPYDATANOCYDATA(ref string SSNString, ref int returnval) => NETTOPB.TaxProgram.HASPYDATANOCYDATA(ref SSNString, ref returnval);
 
 		/// <summary>
 		/// Adds 235, writes the sum as at least 8 uppercase hex digits, then reverses the
@@ -1217,7 +1230,7 @@ namespace LanraFen
 						{
 							SeeFilesNotification = ApplicationState.notifications.NotificationList.Any(notifications => notifications.NotificationType == 5 && notifications.UserID == iUserID);
 							SeeMessengerNotification = ApplicationState.notifications.NotificationList.Any(notifications => notifications.NotificationType == 4 && notifications.UserID == iUserID);
-							SeeConnectNotification = ApplicationState.notifications.NotificationList.Any(notifications => notifications.NotificationType == 3 || notifications.NotificationType == 1 && notifications.UserID == iUserID);
+							SeeConnectNotification = ApplicationState.notifications.NotificationList.Any(notifications => (notifications.NotificationType == 3 || notifications.NotificationType == 1) && notifications.UserID == iUserID);
 							SeeSignaturesNotification = ApplicationState.notifications.NotificationList.Any(notifications => notifications.NotificationType == 2 && notifications.UserID == iUserID);
 							SeeFormsNotification = ApplicationState.notifications.NotificationList.Any(notifications => notifications.NotificationType == 6 && notifications.UserID == iUserID);
 							SeeCertificationsNotification = ApplicationState.notifications.NotificationList.Any(notifications => notifications.NotificationType == 7 && notifications.UserID == iUserID);

@@ -358,6 +358,10 @@ namespace LanraFen
                 // keeping exactly one trailing backslash. For example, "C:\App\DDM\" becomes
                 // "C:\APP\IMPORT\".
                 sFileWithPath = startupPath.ToUpper().Replace("DDM", "IMPORT").TrimEnd('\\') + "\\";
+                // The import folder the host passed with the client, when it passed one.
+                string importPath = ApplicationState.frmLanraFen.oConnect.DataImportPath;
+                if (!string.IsNullOrEmpty(importPath))
+                    sFileWithPath = importPath.TrimEnd('\\') + "\\";
                 // Only a nine-character SSN writes the file and updates the status. Any other
                 // length skips both without a message.
                 if (sSSN.Length == 9)

@@ -22,9 +22,10 @@ namespace LanraFen
         /// Entry point of the native export library. The four strings are ANSI BSTRs passed by ref,
         /// the return value is a 32-bit int, and the code below treats zero as failure.
         /// </summary>
-        [DllImport("..\\FT\\NETTOPB.DLL")]
-        [return: MarshalAs(UnmanagedType.I4)]
-        public static extern Int32 GetLanraFenReport([MarshalAs(UnmanagedType.AnsiBStr)]ref string passedString, [MarshalAs(UnmanagedType.AnsiBStr)]ref string taxYearIn, [MarshalAs(UnmanagedType.AnsiBStr)]ref string reportNumer, [MarshalAs(UnmanagedType.AnsiBStr)]ref string OutReportPath);
+        // NETTOPB.DLL is the tax program's native library; Mono cannot pass its AnsiBStr strings, so the
+        // call goes to the managed stand-in (stubs/NETTOPB).
+        public static Int32 GetLanraFenReport(ref string passedString, ref string taxYearIn, ref string reportNumer, ref string OutReportPath) =>
+            NETTOPB.TaxProgram.GetLanraFenReport(ref passedString, ref taxYearIn, ref reportNumer, ref OutReportPath);
         public string filePath { get; private set; }
         public string filename { get; private set; }
 

@@ -298,13 +298,13 @@ namespace LanraFen
 
                 // OnPropertyChanged writes each change back to the model as it happens, so the
                 // model matches the fields when btnOk_Click posts it.
-                FirstTXT.DataBindings.Add("text", this.editClientModel, "FirstName", true, DataSourceUpdateMode.OnPropertyChanged);
-                LastTXT.DataBindings.Add("text", this.editClientModel, "LastName", true, DataSourceUpdateMode.OnPropertyChanged);
-                EntityTXT.DataBindings.Add("text", this.editClientModel, "BusinessEntity", true, DataSourceUpdateMode.OnPropertyChanged);
-                EmailTXT.DataBindings.Add("text", this.editClientModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
-                UsernameTXT.DataBindings.Add("text", this.editClientModel, "UserName", true, DataSourceUpdateMode.OnPropertyChanged);
-                ClientPortalNameTXT.DataBindings.Add("text", this.editClientModel, "ClientPortalName", true, DataSourceUpdateMode.OnPropertyChanged);
-                SSNTXT.DataBindings.Add("text", this.editClientModel, "TaxPayerID", true, DataSourceUpdateMode.OnPropertyChanged);
+                FirstTXT.DataBindings.Add("Text", this.editClientModel, "FirstName", true, DataSourceUpdateMode.OnPropertyChanged);
+                LastTXT.DataBindings.Add("Text", this.editClientModel, "LastName", true, DataSourceUpdateMode.OnPropertyChanged);
+                EntityTXT.DataBindings.Add("Text", this.editClientModel, "BusinessEntity", true, DataSourceUpdateMode.OnPropertyChanged);
+                EmailTXT.DataBindings.Add("Text", this.editClientModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
+                UsernameTXT.DataBindings.Add("Text", this.editClientModel, "UserName", true, DataSourceUpdateMode.OnPropertyChanged);
+                ClientPortalNameTXT.DataBindings.Add("Text", this.editClientModel, "ClientPortalName", true, DataSourceUpdateMode.OnPropertyChanged);
+                SSNTXT.DataBindings.Add("Text", this.editClientModel, "TaxPayerID", true, DataSourceUpdateMode.OnPropertyChanged);
                 this.chkSendOrganizer.DataBindings.Add("Checked", this.editClientModel, "EmailSendNewOrganizer", true, DataSourceUpdateMode.OnPropertyChanged);
                 this.chkSendActEmail.DataBindings.Add("Checked", this.editClientModel, "EmailSendNewAccount", true, DataSourceUpdateMode.OnPropertyChanged);
 
@@ -581,7 +581,6 @@ namespace LanraFen
             // 
             // FirstTXT
             // 
-            this.FirstTXT.DataBindings.Add(new System.Windows.Forms.Binding("Text", this.editClientPortalModelBindingSource, "FirstName", true));
             this.FirstTXT.Font = new System.Drawing.Font("Microsoft Sans Serif", 10F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
             this.FirstTXT.Location = new System.Drawing.Point(17, 29);
             this.FirstTXT.Name = "FirstTXT";

@@ -9,7 +9,7 @@ using ApiServices;
 using ObroLin;
 using LanraFen.Properties;
 using WeifenLuo.WinFormsUI.Docking;
-using static ApplicationState;
+using static LanraFen.ApplicationState;
 using Microsoft.VisualBasic;
 using static System.Environment;
 using ApiServices.Models;

@@ -8,7 +8,7 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using WeifenLuo.WinFormsUI.Docking;
-using static ApplicationState;
+using static LanraFen.ApplicationState;
 
 namespace LanraFen
 {

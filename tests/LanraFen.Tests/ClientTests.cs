@@ -1,0 +1,76 @@
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using ApiServices;
+using Xunit;
+
+namespace LanraFen.Tests
+{
+    public class ClientTests : PaneTest
+    {
+        [Fact]
+        public void A_local_folder_is_linked_to_a_portal_through_its_ddmpsp_file()
+        {
+            SignIn();
+            string client = NewClient();
+            string folder = Path.Combine(Work, "Local folder");
+            Directory.CreateDirectory(folder);
+            Pane.oConnect.ConnectSet("Local folder", Pane, Account, "Local folder", folder, folder);
+            Assert.NotNull(Tab<SFPClientNotFound>());
+
+            Tab<SFPClientNotFound>().Controls.Find("buttonLink", true).OfType<Button>().Single().PerformClick();
+            SFPSelectClient select = Tab<SFPSelectClient>();
+            ListView list = Field<ListView>(select, "FolderLVW");
+            list.Items.Cast<ListViewItem>().Single(i => i.Text == client).Selected = true;
+            Dialogs.On("Create SFP Client", f => Modals.Press(f, "Yes"));
+            Field<Button>(select, "SelectBTN").PerformClick();
+
+            Assert.True(File.Exists(Path.Combine(folder, client + ".ddmpsp")));
+            Assert.Equal(client, Pane.GetClientName());
+            Assert.NotNull(Tab<FrmFiles>());
+        }
+
+        [Fact]
+        public void Edit_client_saves_the_portal_record()
+        {
+            SignIn();
+            string client = NewClient();
+            OpenClient(client);
+
+            Field<ToolStripMenuItem>(Pane, "editClientToolStripMenuItem").PerformClick();
+            Pump();
+            SFPEditClient edit = Tab<SFPEditClient>();
+            Field<TextBox>(edit, "EmailTXT").Text = "new.address@test.example";
+            Field<Button>(edit, "btnOk").PerformClick();
+
+            Assert.Empty(Dialogs.Captions);
+            Assert.Equal("new.address@test.example", ApiOperations.GetClient(client).Email);
+            Assert.Equal(client, Pane.GetClientName());
+        }
+
+        [Fact]
+        public void Client_emails_are_sent_and_a_refusal_is_shown()
+        {
+            SignIn();
+            string client = NewClient();
+            OpenClient(client);
+
+            Field<ToolStripMenuItem>(Pane, "deleteClientToolStripMenuItem").PerformClick();
+            Field<ToolStripMenuItem>(Pane, "sendOrganizerEmailToolStripMenuItem").PerformClick();
+            Field<ToolStripMenuItem>(Pane, "sendNewFilesEmailToolStripMenuItem").PerformClick();
+            SFPSendNewFilesEmail newFiles = Tab<SFPSendNewFilesEmail>();
+            Field<TextBox>(newFiles, "txtMessage").Text = "Your return is ready.";
+            Field<Button>(newFiles, "btnOk").PerformClick();
+            Pump();
+            Assert.Empty(Dialogs.Captions);
+            Assert.Equal(client, Pane.GetClientName());
+
+            string noEmail = NewClient(email: "");
+            OpenClient(noEmail);
+            Field<ToolStripMenuItem>(Pane, "deleteClientToolStripMenuItem").PerformClick();
+            Field<ToolStripMenuItem>(Pane, "sendOrganizerEmailToolStripMenuItem").PerformClick();
+            Pump();
+            Assert.Equal(new[] { "Reset Password", "Organizer Email" }, Dialogs.Captions);
+        }
+    }
+}

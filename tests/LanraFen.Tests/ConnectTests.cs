@@ -1,0 +1,103 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using ApiServices;
+using ApiServices.Models;
+using LanraFen.SupportingForms;
+using Xunit;
+
+namespace LanraFen.Tests
+{
+    public class ConnectTests : PaneTest
+    {
+        private const string Ssn = "123450987";
+
+        /// <summary>The tax program's demographics export (report 5) of a 1040 for Ssn.</summary>
+        private void WriteTaxReturn(string returnType = "1040")
+        {
+            string[] fields = { Ssn, "Tess", "Tester", "5551234567", "tess@test.example", "01/15/1980", "", "", "", "", "", "", "1 Main St", "Springfield", "IL", "62701",
+                "", "", "", "", "", "", "", "Sangamon", returnType, "" };
+            string folder = Directory.CreateDirectory(Path.Combine(Work, "TaxData", "24")).FullName;
+            File.WriteAllLines(Path.Combine(folder, Ssn + ".5"), new[] { "Demographics", "report", "header", string.Join("\t", fields) });
+        }
+
+        private void AnswerSsn() => Dialogs.On("Confirm SSN", f => { ((InputBox)f).Value = Ssn; Modals.Press(f, "OK"); });
+
+        private int SelectedUser => Pane.oApiGlobals.SelectedUserID;
+
+        private static FrmConnect Connect()
+        {
+            FrmConnect connect = Tab<FrmConnect>();
+            connect.Activate();
+            return connect;
+        }
+
+        [Fact]
+        public void Upload_profile_sends_the_returns_demographics_to_the_portal()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            WriteTaxReturn();
+            AnswerSsn();
+            Dialogs.On("Confirm Taxpayer", f => Modals.Press(f, "Yes"));
+
+            Connect().Controls.Find("UploadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Demographics sent = ApiOperations.GetDemographics(SelectedUser.ToString());
+            Assert.Equal("Tess", sent.TaxPayer.FirstName);
+            Assert.Equal("Springfield", sent.City);
+            Assert.Equal(1, ApiOperations.GetAmount(SelectedUser.ToString()).FromTS);
+        }
+
+        [Fact]
+        public void Upload_profile_refuses_a_return_that_is_not_a_1040()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            WriteTaxReturn("1120");
+            AnswerSsn();
+            Dialogs.On("Upload Profile", f => Modals.Press(f, "OK"));
+
+            Connect().Controls.Find("UploadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.Contains("Upload Profile", Dialogs.Captions);
+            Assert.Null(ApiOperations.GetDemographics(SelectedUser.ToString()));
+        }
+
+        [Fact]
+        public void Download_profile_writes_the_clients_changes_to_the_import_file()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            WriteTaxReturn();
+            Demographics portal = new Demographics(new Filer(-1, -1, -1, "Tessa", "Tester", "", "", Ssn, "", "", "", new DateTime(1980, 1, 15)), null,
+                SelectedUser, "9 Elm St", "Springfield", "IL", "62701", false, false, true, 0m, 1, 0, "Sangamon", new System.Collections.Generic.List<Dependant>());
+            ApiOperations.PostDemographics(portal, "n");
+            AnswerSsn();
+            Dialogs.On("Personal Data Update", f => { Modals.Press(f, "Download"); if (!f.IsDisposed) f.Close(); });
+
+            Connect().Controls.Find("DownloadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.True(File.Exists(Path.Combine(ImportFolder, "12345098.7D9")), string.Join("|", Dialogs.Captions));
+            string[] lines = File.ReadAllLines(Path.Combine(ImportFolder, "12345098.7D9"));
+            Assert.Contains(lines, l => l.EndsWith("Tessa"));
+            Assert.Contains(lines, l => l.EndsWith("9 Elm St"));
+            Assert.Equal(3, ApiOperations.GetAmount(SelectedUser.ToString()).FromTS);
+        }
+
+        [Fact]
+        public void Bill_without_an_e_Pay_account_is_refused_with_the_sign_up_link()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            FrmConnect connect = Connect();
+            connect.Controls.Find("textBoxAmount", true).Single().Text = "25.00";
+
+            connect.Controls.Find("ChargeBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.Equal(new[] { "e-Pay Account" }, Dialogs.Captions);
+            Assert.Equal(0m, ApiOperations.GetAmount(SelectedUser.ToString()).AmountDue);
+        }
+    }
+}
