@@ -259,6 +259,9 @@ Public Class DorteMexBatch
         Next
 
         xmlParams = xmlParams.TrimEnd("<")
+        Using upload As New GWUpload(xmlParams, login, pw, False)
+            upload.ShowDialog()
+        End Using
     End Sub
 
     Public Function BuildScanPath(passedPath As String) As String

@@ -99,7 +99,7 @@ Partial Public Class DortemexStatus
     ''' table is repeated in the two CheckedChanged handlers below, so all three must change
     ''' together.
     ''' </summary>
-    Private Sub SetTokensNeeded()
+    Private Sub SetTokensNeeded() Handles OrgRDO.CheckedChanged, OrgLiteRDO.CheckedChanged
         If PopulateRDO.Checked Then
             If TradesCHK.Checked Then
                 TokensNeededLBL.Text = "3"
@@ -115,7 +115,7 @@ Partial Public Class DortemexStatus
         End If
     End Sub
 
-    Private Sub PopulateCHK_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub PopulateCHK_CheckedChanged(sender As Object, e As EventArgs) Handles PopulateRDO.CheckedChanged
         If PopulateRDO.Checked Then
             If TradesCHK.Checked Then
                 TokensNeededLBL.Text = "3"

@@ -76,9 +76,9 @@ Public Class GWDownload
                     Dim diagXLS As String = ""
                     IO.File.WriteAllBytes(zpath, dresultrsp.completedJob.document)
                     Using zip As ZipFile = ZipFile.Read(zpath)
-                        Dim extractBase As String = IO.Path.GetFullPath(target_path).TrimEnd("\"c) & "\"
+                        Dim extractBase As String = IO.Path.GetFullPath(target_path.Replace("\"c, IO.Path.DirectorySeparatorChar)).TrimEnd(IO.Path.DirectorySeparatorChar) & IO.Path.DirectorySeparatorChar
                         For Each e_ As ZipEntry In zip
-                            Dim entryFull As String = IO.Path.GetFullPath(IO.Path.Combine(target_path, e_.FileName))
+                            Dim entryFull As String = IO.Path.GetFullPath(IO.Path.Combine(target_path, e_.FileName).Replace("\"c, IO.Path.DirectorySeparatorChar))
                             If Not entryFull.StartsWith(extractBase, StringComparison.OrdinalIgnoreCase) Then Continue For
                             e_.Extract(target_path, ExtractExistingFileAction.OverwriteSilently)
                             If IO.Path.GetExtension(e_.FileName).ToUpper = ".XML" Then tsXML = e_.FileName

@@ -38,6 +38,7 @@ Public Class GWUpload
         pw = password
         gwJobs = passedS
         gwLite = pgwLite
+        UploadGWJobsA()
     End Sub
 
     Private Sub UploadGWJobs(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BKWorker.DoWork
@@ -225,7 +226,18 @@ Public Class GWUpload
 
         Me.Close()
     End Sub
+    ''' <summary>
+    ''' Reads the jobs of the string the batch builds: records "name|folder|type|zip|jobType| "
+    ''' joined by "&lt;", the folder relative to the data path. The folder names the client.
+    ''' </summary>
     Private Sub UploadGWJobsA()
-
+        Dim jobs As New List(Of GWJobToSend)
+        For Each record As String In gwJobs.Split("<"c)
+            Dim fields() As String = record.Split("|"c)
+            If fields.Length < 5 Then Continue For
+            jobs.Add(New GWJobToSend With {.clientName = fields(0), .encSSN = fields(1), .ZipFile = fields(3), .jobType = fields(4), .emailAddress = "",
+                     .downloadFolder = DortemexStatus.dataPath.TrimEnd("") & "" & fields(1) & "\DorteMex"})
+        Next
+        _gwJobs = jobs.ToArray
     End Sub
 End Class

@@ -1,0 +1,70 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Xml.Linq
+
+' Starts the services stand-in (stubs/DorteMexServices) on a free port for the tests, and points the
+' program's configured endpoints at it (the tests run in the test host's AppDomain, so the program's
+' .config is loaded here).
+' One stand-in serves all the tests (the configuration is loaded once); it stops with the test host.
+Public Class Services
+
+    Public ReadOnly Port As Integer
+    Private ReadOnly process As Process
+    Public Shared ReadOnly Folder As String = Path.GetDirectoryName(GetType(Services).Assembly.Location)
+    Private Shared instance As Services
+
+    Public Shared Sub Start()
+        If instance Is Nothing Then instance = New Services()
+    End Sub
+
+    Private Sub New(Optional tokens As Integer = 20)
+        Dim probe As New TcpListener(IPAddress.Loopback, 0)
+        probe.Start()
+        Port = CType(probe.LocalEndpoint, IPEndPoint).Port
+        probe.Stop()
+        process = Diagnostics.Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" --port {1} --tokens {2} --process-seconds 0",
+            Path.Combine(Folder, "DorteMexServices.exe"), Port, tokens)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        process.StandardOutput.ReadLine()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub(sender, e) If Not process.HasExited Then process.Kill()
+        UseConfig(Port)
+    End Sub
+
+    ''' <summary>
+    ''' Adds the program's .config (with the stand-in's port) to the test host's configuration (whose
+    ''' binding redirects stay) and loads it as this AppDomain's configuration.
+    ''' </summary>
+    Private Shared Sub UseConfig(port As Integer)
+        Dim config = Path.Combine(Folder, "DorteMex.test.config")
+        Dim setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
+        Dim host = If(File.Exists(setup.ConfigurationFile), XDocument.Load(setup.ConfigurationFile), New XDocument(New XElement("configuration")))
+        Dim program = XDocument.Parse(File.ReadAllText(Path.Combine(Folder, "DorteMex.exe.config")).Replace("127.0.0.1:8795", "127.0.0.1:" & port))
+        host.Root.Add(program.Root.Elements().Where(Function(e) host.Root.Element(e.Name) Is Nothing OrElse e.Name = "dllmap"))
+        host.Save(config)
+        ' Mono reads the file name from the domain's own setup (SetupInformation hands out a copy).
+        setup.ConfigurationFile = config
+        AppDomain.CurrentDomain.SetData("APP_CONFIG_FILE", config)
+        Dim manager = GetType(System.Configuration.ConfigurationManager)
+        For Each name In {"s_initState", "initState"}
+            Dim f = manager.GetField(name, BindingFlags.NonPublic Or BindingFlags.Static)
+            If f IsNot Nothing Then f.SetValue(Nothing, 0)
+        Next
+        For Each name In {"s_configSystem", "configSystem"}
+            Dim f = manager.GetField(name, BindingFlags.NonPublic Or BindingFlags.Static)
+            ' Mono keeps the loaded configuration in its config system: a new one loads the file again.
+            If f IsNot Nothing AndAlso f.GetValue(Nothing) IsNot Nothing Then f.SetValue(Nothing, Activator.CreateInstance(f.GetValue(Nothing).GetType(), True))
+        Next
+        ' Mono finds a configured contract by loading the types of every loaded assembly, and some of the
+        ' test host's fail to load; it skips an assembly it has tried once, so the first lookups may fail.
+        For i = 1 To 50
+            Try
+                Dim a As New Global.DorteMex.GWAuthorize.DorteMexAuthorizeServiceClient
+                Dim b As New Global.DorteMex.DorteMex.PrimaryServicesClient
+                Exit For
+            Catch ex As ReflectionTypeLoadException
+            End Try
+        Next
+    End Sub
+
+End Class
