@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.ComponentModel;
 using System.Diagnostics;
 using System.IO;
 using System.Xml.Serialization;
@@ -31,7 +32,8 @@ namespace BackupRestore
         public string AutomaticBackupSFPBelritecUserName { get; set; }
         public string AutomaticBackupMachineMACAddress { get; set; }
 
-        public List<string> BackupFSLocations { get; set; } = new List<string>();
+        /// <summary>The recent folders, newest first; the main window's folder list is bound to it and follows its changes.</summary>
+        public BindingList<string> BackupFSLocations { get; set; } = new BindingList<string>();
         public string LastRestoreFSPath { get; set; }
 
         public List<CustomBackupEntry> BackupCustomFiles { get; set; } = new List<CustomBackupEntry>();

@@ -122,7 +122,7 @@ namespace BackupRestore
             };
             if (!full)
             {
-                spec.PreviousBackupFilePath = log.LastSuccessfulBackupPath;
+                spec.PreviousBackupFilePath = Path.Combine(log.LastSuccessfulBackupPath, log.LastSuccessfulBackupFileName);
                 spec.PreviousBackupFileName = log.LastSuccessfulBackupFileName;
                 spec.PreviousBackupSentToSFP = log.LastSuccessfulBackupSendToSFP;
             }
@@ -149,7 +149,9 @@ namespace BackupRestore
             driver.CreateBackup();
 
             log.LastBackupDateTime = spec.BackupDateTime;
-            log.LastBackupPath = spec.ZipFilePath;
+            // The log keeps the destination folder and the archive's name apart: the watcher's window
+            // shows the folder and opens it.
+            log.LastBackupPath = Path.GetDirectoryName(spec.ZipFilePath);
             log.LastBackupFileName = driver.BackupFileName;
             log.LastBackupSendToSFP = spec.SendBackupToSFP;
             log.LastBackupCancelledDueToEmpty = driver.NothingToBackUp;
@@ -160,7 +162,7 @@ namespace BackupRestore
             if (error == null && !driver.NothingToBackUp)
             {
                 log.LastSuccessfulBackupDateTime = spec.BackupDateTime;
-                log.LastSuccessfulBackupPath = spec.ZipFilePath;
+                log.LastSuccessfulBackupPath = Path.GetDirectoryName(spec.ZipFilePath);
                 log.LastSuccessfulBackupFileName = driver.BackupFileName;
                 log.LastSuccessfulBackupSendToSFP = spec.SendBackupToSFP && sfpError == null;
                 if (full)
@@ -185,7 +187,8 @@ namespace BackupRestore
         {
             var settings = BackupSettings.Deserialize();
             var log = AutomaticBackupLog.Deserialize();
-            if (String.IsNullOrEmpty(log.LastBackupPath) || !File.Exists(log.LastBackupPath))
+            string zipFilePath = String.IsNullOrEmpty(log.LastBackupPath) || String.IsNullOrEmpty(log.LastBackupFileName) ? null : Path.Combine(log.LastBackupPath, log.LastBackupFileName);
+            if (zipFilePath == null || !File.Exists(zipFilePath))
             {
                 log.SFPError = "The last automatic backup file was not found; it cannot be sent to SFP.";
                 AutomaticBackupLog.Serialize(log);
@@ -195,8 +198,8 @@ namespace BackupRestore
             Exception sfpError = null;
             try
             {
-                var spec = BackupSpecification.ExtractAndDeserialize(log.LastBackupPath);
-                spec.ZipFilePath = log.LastBackupPath;
+                var spec = BackupSpecification.ExtractAndDeserialize(zipFilePath);
+                spec.ZipFilePath = zipFilePath;
                 BackupDriver.Upload(spec, settings.AutomaticBackupSFPBelritecUserName, true);
             }
             catch (Exception ex)
@@ -205,10 +208,12 @@ namespace BackupRestore
                 sfpError = ex;
             }
 
+            // A new time tells the watcher that this run has ended, so it reports the outcome.
+            log.LastBackupDateTime = DateTime.Now;
             log.LastBackupSendToSFP = true;
             log.SFPError = sfpError?.Message;
             log.LastBackupSFPAuthenticationResult = (sfpError as SFPException)?.Code ?? UserAuthentication.ResultCode.Authenticated;
-            if (sfpError == null && log.LastSuccessfulBackupPath == log.LastBackupPath)
+            if (sfpError == null && log.LastSuccessfulBackupFileName == log.LastBackupFileName)
                 log.LastSuccessfulBackupSendToSFP = true;
             AutomaticBackupLog.Serialize(log);
             return sfpError == null;

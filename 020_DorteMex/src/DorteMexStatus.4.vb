@@ -20,12 +20,11 @@ Partial Public Class DortemexStatus
         ' so any positive cost is refused.
         If tokensToUse > Val(TokensLeftLBL.Text) Then MsgBox("There are not enough tokens to download these jobs.", vbInformation + vbOKOnly, "Insufficient Tokens") : Exit Sub
 
-        ' Jobs are picked here by the checked state image (index 1 when CheckBoxes is on), not by
-        ' status, so a checked job that is not COMPLETED is also handed to the download dialog.
-        ' The token total above counts COMPLETED jobs only.
+        ' Jobs are picked here by the checked box (state image 1), not by status; rows whose
+        ' state image is 2 are left out. The token total above counts COMPLETED jobs only.
         Dim jobsToDL As ListViewItem() = {}
         For Each item As ListViewItem In JobsLVW.Items
-            If item.StateImageIndex = 1 Then
+            If item.Checked AndAlso item.StateImageIndex <> 2 Then
                 ' The array starts empty with upper bound -1, so the first item lands at index 0
                 ' and each later one grows the array by one.
                 ReDim Preserve jobsToDL(jobsToDL.GetUpperBound(0) + 1)

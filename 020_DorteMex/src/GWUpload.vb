@@ -227,16 +227,17 @@ Public Class GWUpload
         Me.Close()
     End Sub
     ''' <summary>
-    ''' Reads the jobs of the string the batch builds: records "name|folder|type|zip|jobType| "
-    ''' joined by "&lt;", the folder relative to the data path. The folder names the client.
+    ''' Reads the jobs of the string the batch builds: records "client|folder|type|zip|tokens| "
+    ''' joined by "&lt;", the folder being the client's DorteMex folder relative to the data path.
+    ''' The record has no client ID: the client name stands for it.
     ''' </summary>
     Private Sub UploadGWJobsA()
         Dim jobs As New List(Of GWJobToSend)
         For Each record As String In gwJobs.Split("<"c)
             Dim fields() As String = record.Split("|"c)
             If fields.Length < 5 Then Continue For
-            jobs.Add(New GWJobToSend With {.clientName = fields(0), .encSSN = fields(1), .ZipFile = fields(3), .jobType = fields(4), .emailAddress = "",
-                     .downloadFolder = DortemexStatus.dataPath.TrimEnd("") & "" & fields(1) & "\DorteMex"})
+            jobs.Add(New GWJobToSend With {.clientName = fields(0), .encSSN = fields(0), .jobType = fields(2), .ZipFile = fields(3), .emailAddress = "",
+                     .downloadFolder = DortemexStatus.dataPath.TrimEnd("\"c) & "\" & fields(1)})
         Next
         _gwJobs = jobs.ToArray
     End Sub

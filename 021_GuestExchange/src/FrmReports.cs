@@ -209,7 +209,8 @@ namespace GuestExchange
                 }
 
                 dgvReportList.AutoGenerateColumns = true;
-                dgvReportList.AutoSize = true;
+                // No AutoSize: the grid fills its panel (Dock = Fill), and under Mono a grid that both fills and
+                // sizes itself to its rows lays itself out without end.
 
                 dtReportList = Utility.ToDataTable(postResponseItem); ;
                 // Binding raises DataBindingComplete, which runs BuildLinks, and BuildLinks runs

@@ -164,8 +164,10 @@ namespace ObroLin
                             if (!IsDownload)
                             {
                                 // Verify if the upload was completed. The SDK raises progress events on
-                                // the thread pool, so the last one can arrive after Upload returns.
-                                System.Threading.SpinWait.SpinUntil(() => UploadedByteCounts.TryGetValue(progressData, out var p) && p.Uploaded == p.TotalSize, 5000);
+                                // a thread of its own, so the last one can arrive after Upload returns;
+                                // the map is shared with that thread and read only under its lock.
+                                System.Threading.SpinWait.SpinUntil(() => { lock (UploadedByteCounts) return UploadedByteCounts.TryGetValue(progressData, out var p) && p.Uploaded == p.TotalSize; }, 5000);
+                                lock (UploadedByteCounts)
                                 if (UploadedByteCounts[progressData].Uploaded != UploadedByteCounts[progressData].TotalSize)
                                 {
                                     progressData.Result = TransmissionResultState.ERRORED;
@@ -293,6 +295,7 @@ namespace ObroLin
             {
                 // The first event for a file records its total size; later events only update the
                 // transferred count.
+                lock (UploadedByteCounts)
                 if (!UploadedByteCounts.ContainsKey(FindRow)) UploadedByteCounts.Add(FindRow, new UploadedItemProgress()
                 {
                     TotalSize = Convert.ToInt64(e.TotalBytes),

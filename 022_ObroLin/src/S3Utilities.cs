@@ -217,6 +217,7 @@ namespace ObroLin
 
                             transferRequest.UploadProgressEvent += (sender, args) =>
                             {
+                                lock (UploadedByteCounts)
                                 if (!UploadedByteCounts.ContainsKey(currentFile))
                                     UploadedByteCounts.Add(currentFile, new S3Progress.UploadedItemProgress { TotalSize = args.TotalBytes, Uploaded = args.TransferredBytes });
                                 else
@@ -224,14 +225,15 @@ namespace ObroLin
                             };
 
                             fileTransferUtility.Upload(transferRequest);
-                            // The SDK raises progress events on the thread pool, so the last one can
-                            // arrive after Upload returns.
-                            System.Threading.SpinWait.SpinUntil(() => UploadedByteCounts.TryGetValue(currentFile, out var p) && p.Uploaded == p.TotalSize, 5000);
+                            // The SDK raises progress events on a thread of its own, so the last one
+                            // can arrive after Upload returns; the map is read only under its lock.
+                            System.Threading.SpinWait.SpinUntil(() => { lock (UploadedByteCounts) return UploadedByteCounts.TryGetValue(currentFile, out var p) && p.Uploaded == p.TotalSize; }, 5000);
 
                             // If no progress event was recorded for this file, the indexer throws
                             // KeyNotFoundException and the catch below marks the file ERRORED. A
                             // finished upload counts as successful only when the last reported
                             // byte count equals the total, e.g. 10485760 of 10485760.
+                            lock (UploadedByteCounts)
                             if (UploadedByteCounts[currentFile].TotalSize != UploadedByteCounts[currentFile].Uploaded)
                             {
                                 currentFile.Result = TransmissionResultState.ERRORED;

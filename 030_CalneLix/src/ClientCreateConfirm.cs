@@ -67,7 +67,7 @@ namespace CalneLix
           string logPath = "";
           int clientsChecked = 0;
 
-          for (int i = 1; i < dgvClientList.RowCount; i++)
+          for (int i = 0; i < dgvClientList.RowCount; i++)
           {
             if (dgvClientList.Rows[i].Cells[0].Value != null)
             {
@@ -261,7 +261,7 @@ namespace CalneLix
           ApiOperations.SetBaseApiCall(IntPtr.Zero, baseApiUrlWorker, accountNumberWorker, usernameWorker, preparerNameWorker);
 
           int clientCompletedCount = 0;
-          int i = 1;
+          int i = 0;
           while (i < dgvClientList.RowCount)
           {
             if (dgvClientList.Rows[i].Cells[0].Value != null)

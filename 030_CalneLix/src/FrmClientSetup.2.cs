@@ -64,13 +64,13 @@ namespace CalneLix
                     ClearDataBindings();
                     // OnPropertyChanged writes each keystroke into the model, so the model stays
                     // current without waiting for focus to leave the field.
-                    FirstTXT.DataBindings.Add("text", editClientModel, "FirstName", true, DataSourceUpdateMode.OnPropertyChanged);
-                    LastTXT.DataBindings.Add("text", editClientModel, "LastName", true, DataSourceUpdateMode.OnPropertyChanged);
-                    EntityTXT.DataBindings.Add("text", editClientModel, "BusinessEntity", true, DataSourceUpdateMode.OnPropertyChanged);
-                    EmailTXT.DataBindings.Add("text", editClientModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
-                    UsernameTXT.DataBindings.Add("text", editClientModel, "UserName", true, DataSourceUpdateMode.OnPropertyChanged);
-                    ClientPortalNameTXT.DataBindings.Add("text", editClientModel, "ClientPortalName", true, DataSourceUpdateMode.OnPropertyChanged);
-                    SSNTXT.DataBindings.Add("text", editClientModel, "TaxPayerID", true, DataSourceUpdateMode.OnPropertyChanged);
+                    FirstTXT.DataBindings.Add("Text", editClientModel, "FirstName", true, DataSourceUpdateMode.OnPropertyChanged);
+                    LastTXT.DataBindings.Add("Text", editClientModel, "LastName", true, DataSourceUpdateMode.OnPropertyChanged);
+                    EntityTXT.DataBindings.Add("Text", editClientModel, "BusinessEntity", true, DataSourceUpdateMode.OnPropertyChanged);
+                    EmailTXT.DataBindings.Add("Text", editClientModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
+                    UsernameTXT.DataBindings.Add("Text", editClientModel, "UserName", true, DataSourceUpdateMode.OnPropertyChanged);
+                    ClientPortalNameTXT.DataBindings.Add("Text", editClientModel, "ClientPortalName", true, DataSourceUpdateMode.OnPropertyChanged);
+                    SSNTXT.DataBindings.Add("Text", editClientModel, "TaxPayerID", true, DataSourceUpdateMode.OnPropertyChanged);
                     chkSendActEmail.DataBindings.Add("Checked", editClientModel, "EmailSendNewAccount", true, DataSourceUpdateMode.OnPropertyChanged);
                     chkSendOrganizer.DataBindings.Add("Checked", editClientModel, "EmailSendNewOrganizer", true, DataSourceUpdateMode.OnPropertyChanged);
                 }
@@ -88,13 +88,13 @@ namespace CalneLix
                 if (editClientModel != null)
                 {
                     ClearDataBindings();
-                    FirstTXT.DataBindings.Add("text", editClientModel, "FirstName", true, DataSourceUpdateMode.OnPropertyChanged);
-                    LastTXT.DataBindings.Add("text", editClientModel, "LastName", true, DataSourceUpdateMode.OnPropertyChanged);
-                    EntityTXT.DataBindings.Add("text", editClientModel, "BusinessEntity", true, DataSourceUpdateMode.OnPropertyChanged);
-                    EmailTXT.DataBindings.Add("text", editClientModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
-                    UsernameTXT.DataBindings.Add("text", editClientModel, "UserName", true, DataSourceUpdateMode.OnPropertyChanged);
-                    ClientPortalNameTXT.DataBindings.Add("text", editClientModel, "ClientPortalName", true, DataSourceUpdateMode.OnPropertyChanged);
-                    SSNTXT.DataBindings.Add("text", editClientModel, "TaxPayerID", true, DataSourceUpdateMode.OnPropertyChanged);
+                    FirstTXT.DataBindings.Add("Text", editClientModel, "FirstName", true, DataSourceUpdateMode.OnPropertyChanged);
+                    LastTXT.DataBindings.Add("Text", editClientModel, "LastName", true, DataSourceUpdateMode.OnPropertyChanged);
+                    EntityTXT.DataBindings.Add("Text", editClientModel, "BusinessEntity", true, DataSourceUpdateMode.OnPropertyChanged);
+                    EmailTXT.DataBindings.Add("Text", editClientModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
+                    UsernameTXT.DataBindings.Add("Text", editClientModel, "UserName", true, DataSourceUpdateMode.OnPropertyChanged);
+                    ClientPortalNameTXT.DataBindings.Add("Text", editClientModel, "ClientPortalName", true, DataSourceUpdateMode.OnPropertyChanged);
+                    SSNTXT.DataBindings.Add("Text", editClientModel, "TaxPayerID", true, DataSourceUpdateMode.OnPropertyChanged);
                     chkSendActEmail.DataBindings.Add("Checked", editClientModel, "EmailSendNewAccount", true, DataSourceUpdateMode.OnPropertyChanged);
                     chkSendOrganizer.DataBindings.Add("Checked", editClientModel, "EmailSendNewOrganizer", true, DataSourceUpdateMode.OnPropertyChanged);
 

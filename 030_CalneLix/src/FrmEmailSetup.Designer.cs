@@ -317,6 +317,7 @@ namespace CalneLix
             this.rdoUseDefaultEmail.Location = new System.Drawing.Point(8, 8);
             this.rdoUseDefaultEmail.Size = new System.Drawing.Size(200, 22);
             this.rdoUseDefaultEmail.Text = "Default sender";
+            this.rdoUseDefaultEmail.CheckedChanged += new System.EventHandler(this.radioButton1_CheckedChanged);
             this.label7.Name = "label7";
             this.label7.Location = new System.Drawing.Point(166, 84);
             this.label7.Size = new System.Drawing.Size(150, 20);

@@ -164,7 +164,8 @@ namespace CalneLix
                 bindingSource1.Add(sa);
             }
             dgvEmployeeList.AutoGenerateColumns = true;
-            dgvEmployeeList.AutoSize = true;
+            // No AutoSize: the grid fills its panel (Dock = Fill), and under Mono a grid that both fills and
+            // sizes itself to its rows lays itself out without end.
 
             // The grid is bound to a DataTable so that DefaultView.RowFilter can drive the search
             // box. Each load replaces the table, which drops any filter set on the old one.
@@ -744,10 +745,10 @@ namespace CalneLix
                     // Existing bindings must be cleared first, because adding a second binding to
                     // the same control property throws.
                     ClearDataBindings();
-                    this.FirstTXT.DataBindings.Add("text", editEmployeeModel, "First", true, DataSourceUpdateMode.OnPropertyChanged);
-                    this.LastTXT.DataBindings.Add("text", editEmployeeModel, "Last", true, DataSourceUpdateMode.OnPropertyChanged);
-                    this.txtEmail.DataBindings.Add("text", editEmployeeModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
-                    this.txtUserName.DataBindings.Add("text", editEmployeeModel, "LoginID", true, DataSourceUpdateMode.OnPropertyChanged);
+                    this.FirstTXT.DataBindings.Add("Text", editEmployeeModel, "First", true, DataSourceUpdateMode.OnPropertyChanged);
+                    this.LastTXT.DataBindings.Add("Text", editEmployeeModel, "Last", true, DataSourceUpdateMode.OnPropertyChanged);
+                    this.txtEmail.DataBindings.Add("Text", editEmployeeModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
+                    this.txtUserName.DataBindings.Add("Text", editEmployeeModel, "LoginID", true, DataSourceUpdateMode.OnPropertyChanged);
                     // The combo box's DataSource must already be set, or there is no value for
                     // SelectedValue to match. Both edit entry points call
                     // PopulateDropDownForAccesslevel before this method.
@@ -767,10 +768,10 @@ namespace CalneLix
                 if (editEmployeeModel != null) 
                 {
                     ClearDataBindings();
-                    this.FirstTXT.DataBindings.Add("text", editEmployeeModel, "First", true, DataSourceUpdateMode.OnPropertyChanged);
-                    this.LastTXT.DataBindings.Add("text", editEmployeeModel, "Last", true, DataSourceUpdateMode.OnPropertyChanged);
-                    this.txtEmail.DataBindings.Add("text", editEmployeeModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
-                    this.txtUserName.DataBindings.Add("text", editEmployeeModel, "LoginID", true, DataSourceUpdateMode.OnPropertyChanged);
+                    this.FirstTXT.DataBindings.Add("Text", editEmployeeModel, "First", true, DataSourceUpdateMode.OnPropertyChanged);
+                    this.LastTXT.DataBindings.Add("Text", editEmployeeModel, "Last", true, DataSourceUpdateMode.OnPropertyChanged);
+                    this.txtEmail.DataBindings.Add("Text", editEmployeeModel, "Email", true, DataSourceUpdateMode.OnPropertyChanged);
+                    this.txtUserName.DataBindings.Add("Text", editEmployeeModel, "LoginID", true, DataSourceUpdateMode.OnPropertyChanged);
                     this.cbEmployeeAccessLevel.DataBindings.Add("SelectedValue", editEmployeeModel, "AccessLevelValue", true, DataSourceUpdateMode.OnPropertyChanged);
 
                     // Pre-filled from the loaded email so that an unchanged email passes the

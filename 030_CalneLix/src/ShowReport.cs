@@ -66,7 +66,8 @@ namespace CalneLix
             dgvClientList.Rows.Clear();
             dgvClientList.Columns.Clear();
             dgvClientList.AutoGenerateColumns = true;
-            dgvClientList.AutoSize = true;
+            // No AutoSize: the grid fills its panel (Dock = Fill), and under Mono a grid that both fills and
+            // sizes itself to its rows lays itself out without end.
 
             dtClientList = Utility.ToDataTable(oClientListSetup);
             dgvClientList.DataSource = dtClientList;

@@ -1,7 +1,8 @@
 // Stand-in for the outside DorteMex services, which can't be had: one SOAP 1.1 responder on
 // 127.0.0.1 (basicHttpBinding, no security) for both contracts the DorteMex dialogs call.
 //  - DorteMexAuthorize (GetGWAuthData, GetGWAuthDataEncoded): signs in the one known account
-//    (--account, --password) and hands out the PrimaryServices user and password.
+//    (--account, --password, the password encoded as each operation takes it) and hands out the
+//    PrimaryServices user and password.
 //  - PrimaryServices: keeps jobs per client with their states, takes submitted zips, counts
 //    tokens and the dollar balance, completes a job after --process-seconds and, when it is
 //    downloaded, returns a result zip built from the submitted documents (the PDFs, and for a
@@ -17,7 +18,9 @@ using System.IO;
 using System.IO.Compression;
 using System.Linq;
 using System.Net;
+using System.Net.Sockets;
 using System.Text;
+using System.Threading;
 using System.Xml.Linq;
 
 namespace DorteMexServices
@@ -108,15 +111,24 @@ namespace DorteMexServices
         private XElement Authorize(XElement op)
         {
             string pw = (string)op.Element(XName.Get("pw", AuthNs)) ?? "";
-            if (op.Name.LocalName == "GetGWAuthDataEncoded")
-                pw = Encoding.ASCII.GetString(Convert.FromBase64String(pw));
-            bool ok = (int?)op.Element(XName.Get("acct", AuthNs)) == Account && pw == Password;
+            // GetGWAuthDataEncoded takes the password in Base64; GetGWAuthData takes it with each byte
+            // above 32 XORed with its 1-based position.
+            bool ok = (int?)op.Element(XName.Get("acct", AuthNs)) == Account &&
+                (op.Name.LocalName == "GetGWAuthDataEncoded" ? Encoding.ASCII.GetString(Convert.FromBase64String(pw)) == Password : pw == Xor(Password));
             XNamespace a = DcNs;
             var result = new XElement(XName.Get(op.Name.LocalName + "Result", AuthNs), new XAttribute(XNamespace.Xmlns + "a", DcNs));
             if (ok)
                 result.Add(new XElement(a + "GWAuthData", new XElement(a + "GWLite", "false"), new XElement(a + "Password", ServicePassword), new XElement(a + "UserID", ServiceUser)));
             result.Add(new XElement(a + "Status", new XElement(a + "Code", ok ? 0 : 401), new XElement(a + "Message", ok ? "OK" : "Unknown account or password")));
             return new XElement(XName.Get(op.Name.LocalName + "Response", AuthNs), result);
+        }
+
+        private static string Xor(string text)
+        {
+            byte[] b = Encoding.ASCII.GetBytes(text);
+            for (int i = 0; i < b.Length; i++)
+                if (b[i] > 32) b[i] = (byte)(b[i] ^ (i + 1));
+            return Encoding.ASCII.GetString(b);
         }
 
         private IEnumerable<XElement> SubmitJob(XElement op)
@@ -260,31 +272,75 @@ namespace DorteMexServices
                     default: Console.Error.WriteLine("Unknown option " + args[i]); return 2;
                 }
             }
-            var listener = new HttpListener();
-            listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
+            // A plain HTTP/1.1 server: each connection stays open for the client's next request (the
+            // clients reuse their connections) on its own thread.
+            var listener = new TcpListener(IPAddress.Loopback, port);
             listener.Start();
             Console.WriteLine("DorteMex services stand-in on http://127.0.0.1:" + port + "/ (PrimaryServices, DorteMexAuthorize)");
             while (true)
             {
-                HttpListenerContext ctx = listener.GetContext();
-                string reply;
-                try
-                {
-                    using (var reader = new StreamReader(ctx.Request.InputStream, Encoding.UTF8))
-                        reply = services.Handle(reader.ReadToEnd());
-                }
-                catch (Exception ex)
-                {
-                    ctx.Response.StatusCode = 500;
-                    reply = Services.Fault(ex.Message);
-                }
-                byte[] body = Encoding.UTF8.GetBytes(reply);
-                ctx.Response.ContentType = "text/xml; charset=utf-8";
-                ctx.Response.KeepAlive = false;
-                ctx.Response.ContentLength64 = body.Length;
-                ctx.Response.OutputStream.Write(body, 0, body.Length);
-                ctx.Response.Close();
+                TcpClient client = listener.AcceptTcpClient();
+                new Thread(() => Serve(services, client)) { IsBackground = true }.Start();
             }
+        }
+
+        /// <summary>Answers the SOAP requests of one connection until the client closes it.</summary>
+        private static void Serve(Services services, TcpClient client)
+        {
+            try
+            {
+                using (client)
+                using (NetworkStream stream = client.GetStream())
+                {
+                    while (true)
+                    {
+                        var headers = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+                        string line = ReadLine(stream);
+                        if (string.IsNullOrEmpty(line)) return;
+                        while (!string.IsNullOrEmpty(line = ReadLine(stream)))
+                        {
+                            int colon = line.IndexOf(':');
+                            if (colon > 0) headers[line.Substring(0, colon).Trim()] = line.Substring(colon + 1).Trim();
+                        }
+                        if (headers.ContainsKey("Expect")) Write(stream, Encoding.ASCII.GetBytes("HTTP/1.1 100 Continue\r\n\r\n"));
+                        string length;
+                        var request = new byte[headers.TryGetValue("Content-Length", out length) ? int.Parse(length, CultureInfo.InvariantCulture) : 0];
+                        for (int read = 0, n; read < request.Length; read += n)
+                            if ((n = stream.Read(request, read, request.Length - read)) == 0) return;
+                        string status = "200 OK", reply;
+                        try
+                        {
+                            reply = services.Handle(Encoding.UTF8.GetString(request));
+                        }
+                        catch (Exception ex)
+                        {
+                            status = "500 Internal Server Error";
+                            reply = Services.Fault(ex.Message);
+                        }
+                        byte[] body = Encoding.UTF8.GetBytes(reply);
+                        Write(stream, Encoding.ASCII.GetBytes("HTTP/1.1 " + status + "\r\nContent-Type: text/xml; charset=utf-8\r\nContent-Length: " + body.Length + "\r\n\r\n"));
+                        Write(stream, body);
+                    }
+                }
+            }
+            catch (IOException)
+            {
+                // The client went away.
+            }
+        }
+
+        private static string ReadLine(Stream stream)
+        {
+            var line = new StringBuilder();
+            int b;
+            while ((b = stream.ReadByte()) >= 0 && b != '\n')
+                if (b != '\r') line.Append((char)b);
+            return b < 0 && line.Length == 0 ? null : line.ToString();
+        }
+
+        private static void Write(Stream stream, byte[] bytes)
+        {
+            stream.Write(bytes, 0, bytes.Length);
         }
     }
 }

@@ -302,7 +302,8 @@ const routes = {
     if (!e) fail(404, 'No such bill.');
     Object.assign(e, b); return e;
   },
-  GetEpayHistoryList: (b, s) => db.epay.filter(e => e.FirmId === s.firm.ID && (eq(b.action, 'firmusers') || e.UserID === b.UserID)),
+  GetEpayHistoryList: (b, s) => db.epay.filter(e => e.FirmId === s.firm.ID && (eq(b.action, 'firmusers') || e.UserID === b.UserID))
+    .map(e => Object.assign({}, e, { EPayStatus: ['Not Sent', 'Sent', 'Paid', 'Cancelled'][e.EPayStatusValue] || '' })),
   GetEpayHistoryLastBillSent(b, s) {
     const list = db.epay.filter(e => e.FirmId === s.firm.ID && e.UserID === b.UserID);
     if (!list.length) fail(404, 'No bill sent.');
@@ -375,7 +376,8 @@ const routes = {
   S3UploadMetaDataOrganizer(b, s) { return uploadMeta(b, s, 6); },
   S3DownloadMetaData(b, s) {
     const key = normKey(b.path).replace(/\/?$/, '/') + b.filename;
-    const f = db.files.find(x => x.S3Key === key);
+    const f = db.files.find(x => x.S3Key === key) || db.incoming.concat(db.outgoing).reduce((a, x) => a.concat(x.files), [])
+      .find(x => normKey(x.FilePathLocation).replace(/\/?$/, '/') + x.FileName === key);
     if (!f) fail(404, 'No such file.');
     f.DownloadDate = now(); log(s.firm, s, 'Download', 'File downloaded', key, 'client');
     return 'OK';
@@ -391,8 +393,9 @@ const routes = {
   },
   DoesS3KeyExist: b => db.files.some(f => f.S3Key === normKey(b.S3Key) || f.S3Key === b.S3Key),
   GetFolderList: b => folderEntries(b.S3Key),
-  GetFillablePdfsList: () => db.files.filter(f => f.S3Key.startsWith('fillablepdfs/')).map(f => ({ Name: path.posix.basename(f.S3Key), S3Key: f.S3Key, Type: 'file', Size: String(f.Size) })),
-  GetWebFormList: () => db.files.filter(f => f.S3Key.startsWith('webformlist/')).map(f => ({ Name: path.posix.basename(f.S3Key), S3Key: f.S3Key, Type: 'file', Size: String(f.Size) })),
+  // Like a bucket listing, each list starts with its folder itself (Name equal to S3Key).
+  GetFillablePdfsList: () => [{ Name: 'fillablepdfs/', S3Key: 'fillablepdfs/', Type: 'folder', Size: '0' }].concat(db.files.filter(f => f.S3Key.startsWith('fillablepdfs/')).map(f => ({ Name: path.posix.basename(f.S3Key), S3Key: f.S3Key, Type: 'file', Size: String(f.Size) }))),
+  GetWebFormList: () => [{ Name: 'webformlist/', S3Key: 'webformlist/', Type: 'folder', Size: '0' }].concat(db.files.filter(f => f.S3Key.startsWith('webformlist/')).map(f => ({ Name: path.posix.basename(f.S3Key), S3Key: f.S3Key, Type: 'file', Size: String(f.Size) }))),
   GetHtmlForm(b) { const f = db.files.find(x => x.S3Key === b.S3Key && x.Html); if (!f) fail(404, 'No such form.'); return f.Html; },
   CopyFillablePdfsByYear(b, s) {
     if (!s.firm.ConnectFeatures.Questionnaires) fail(403, 'Questionnaires are disabled for this firm.');

@@ -157,7 +157,7 @@ namespace ApiServices.Tests
             Portal.SignIn();
             var pdfs = ApiOperations.GetFillablePdfsList("fillablepdfs/");
             Assert.Contains(pdfs, p => p.S3Key == "fillablepdfs/W4.pdf");
-            var form = ApiOperations.GetWebFormList("webformlist/").Single();
+            var form = ApiOperations.GetWebFormList("webformlist/").Single(f => f.Name != f.S3Key);
             Assert.Contains("Client intake", ApiOperations.GetHtmlForm(form.S3Key));
             string target = "firms/demofirm/Users/Clients/Doe, Jane (1234)/AFF/webforms/Intake.html";
             Assert.Contains("sent successfully", ApiOperations.CopyFillablePdfsByYear(new System.Collections.Generic.List<FillablePDF> { new FillablePDF { S3KeyFillable = form.S3Key, S3KeyFillableClient = target } }, "2025"));

@@ -27,7 +27,8 @@ namespace BackupRestore.Tests
             Assert.True(Program.RunAutomaticBackup());
             var log = AutomaticBackupLog.Deserialize();
             Assert.Null(log.Error);
-            Assert.True(File.Exists(log.LastSuccessfulBackupPath));
+            Assert.Equal(settings.AutomaticBackupFSLocation, log.LastSuccessfulBackupPath);
+            Assert.True(File.Exists(Path.Combine(log.LastSuccessfulBackupPath, log.LastSuccessfulBackupFileName)));
             Assert.StartsWith(settings.AutomaticBackupFSLocation, log.LastFullBackupPath);
             Assert.False(log.LastBackupCancelledDueToEmpty);
 

@@ -53,6 +53,27 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void BackupButton_BacksUpToTheRecentFolderPicked_WhichComesFirstInTheList()
+        {
+            string picked = SampleInstall.TempFolder(), other = SampleInstall.TempFolder();
+            var settings = BackupSettings.Deserialize();
+            settings.BackupFSLocations = new System.ComponentModel.BindingList<string> { other, picked };
+            BackupSettings.Serialize(settings);
+
+            using (var window = Open(SecurityMode.ALL))
+            {
+                Find<CheckBox>(window, "manualLocalNetworkCheck").Checked = true;
+                var folders = Find<ComboBox>(window, "manualLocalBackupPathCombo");
+                folders.SelectedIndex = 1;
+                using (SelectiveWindowTests.Closer("Backup Finished"))
+                    Find<Button>(window, "manualBackupButton").PerformClick();
+                Assert.Equal(picked, folders.Text);
+            }
+            Assert.Single(Directory.GetFiles(picked, "D19_DB_*.7z"));
+            Assert.Equal(new[] { picked, other }, BackupSettings.Deserialize().BackupFSLocations);
+        }
+
+        [Fact]
         public void ProgressWindow_EscCancelsTheBackup()
         {
             var spec = BackupTests.ManualFullBackup(SampleInstall.TempFolder());

@@ -207,7 +207,7 @@ namespace BackupRestore.Tests
             Assert.True(Program.ReuploadAutomaticBackup());
             var log = AutomaticBackupLog.Deserialize();
             Assert.Null(log.SFPError);
-            string stamp = Path.GetFileName(log.LastBackupPath).Substring("D19_DB_".Length);
+            string stamp = log.LastBackupFileName.Substring("D19_DB_".Length);
             Assert.True(ApiOperations.DoesS3KeyExist(Recovery + "D19_DB_AUTO_" + stamp));
 
             // The test's backup is taken off SFP again.

@@ -1,7 +1,10 @@
 using System;
+using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Threading;
+using System.Threading.Tasks;
 using System.Windows.Forms;
 using Xunit;
 
@@ -62,6 +65,9 @@ namespace BackupRestore.Tests
             Assert.True(condition());
         }
 
+        /// <summary>The title of the last message box answered by AnswerNextMessageBox.</summary>
+        public static string AnsweredTitle;
+
         /// <summary>Answers the next message box shown on this thread by clicking its button for the given result.</summary>
         public static void AnswerNextMessageBox(DialogResult answer)
         {
@@ -73,12 +79,49 @@ namespace BackupRestore.Tests
                     if (form.GetType().Name == "MessageBoxForm")
                     {
                         timer.Dispose();
+                        AnsweredTitle = form.Text;
                         form.DialogResult = answer;
                         return;
                     }
                 }
             };
             timer.Start();
+        }
+
+        /// <summary>
+        /// Clicks OK on the message box with this title once it shows, through xdotool on the test's X
+        /// display: the watcher shows some boxes from a throwaway AppDomain, whose forms this one can't
+        /// reach. The box's OK button sits in the middle of its bottom row.
+        /// </summary>
+        public static Task ClickOkOnScreen(string title)
+        {
+            string search = "search --onlyvisible --name \"^" + title + "$\"";
+            return Task.Run(() =>
+            {
+                string window = XDoTool(search.Replace("search", "search --sync")).Split('\n')[0];
+                for (int tries = 0; tries < 10 && XDoTool(search) != ""; tries++)
+                {
+                    var geometry = XDoTool("getwindowgeometry --shell " + window).Split('\n').Where(l => l.Contains("=")).ToDictionary(l => l.Split('=')[0], l => int.Parse(l.Split('=')[1]));
+                    XDoTool($"mousemove {geometry["X"] + geometry["WIDTH"] / 2} {geometry["Y"] + geometry["HEIGHT"] - 22} click 1");
+                    Thread.Sleep(500);
+                }
+            });
+        }
+
+        private static string XDoTool(string arguments)
+        {
+            using (var p = Process.Start(new ProcessStartInfo("timeout", "60 xdotool " + arguments) { UseShellExecute = false, RedirectStandardOutput = true }))
+            {
+                string output = p.StandardOutput.ReadToEnd();
+                p.WaitForExit();
+                return output.Trim();
+            }
+        }
+
+        /// <summary>True once BackupRestore.exe has written the whole automatic backup log.</summary>
+        public static bool LogWritten()
+        {
+            return File.Exists(AutomaticBackupLog.LogPath) && File.ReadAllText(AutomaticBackupLog.LogPath).Contains("</AutomaticBackupLog>");
         }
     }
 }

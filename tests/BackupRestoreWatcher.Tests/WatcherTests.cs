@@ -125,8 +125,80 @@ namespace BackupRestore.Tests
             Assert.Equal(Status.SFP_ERROR, Read(new AutomaticBackupLog { SFPError = "x", LastBackupSFPAuthenticationResult = SFP.UserAuthentication.ResultCode.Failed }));
             Assert.Equal(Status.OTHER_ERROR, Read(new AutomaticBackupLog { Error = "not enough space", LastBackupCancelledDueToEmpty = true }));
             Assert.Equal(Status.CANCELLED_EMPTY, Read(new AutomaticBackupLog { LastBackupCancelledDueToEmpty = true }));
-            Assert.Equal(Status.SUCCESSFUL, Read(new AutomaticBackupLog { LastBackupPath = "/b.7z" }));
+            Assert.Equal(Status.SUCCESSFUL, Read(new AutomaticBackupLog { LastBackupPath = "/b" }));
             Assert.Equal(Status.NOTHING_DONE, DomainWrappers.AutomaticBackupLog.GetAutomaticBackupLogInfo().AutomaticBackupStatus);
+        }
+
+        /// <summary>No automatic backup made yet; they go to a folder of their own, not to SFP.</summary>
+        private static BackupSettings NoAutomaticBackupYet()
+        {
+            File.Delete(AutomaticBackupLog.LogPath);
+            var settings = BackupSettings.Deserialize();
+            settings.AutomaticBackupFSLocation = SampleInstall.TempFolder();
+            settings.AutomaticBackupSFPBelritecUserName = null;
+            BackupSettings.Serialize(settings);
+            return settings;
+        }
+
+        [Fact]
+        public void BackupNow_RunsTheAutomaticBackup_AndIsRefusedAgainWithinAMinute()
+        {
+            var settings = NoAutomaticBackupYet();
+            var context = StartEnabled(NineThirtyPM);
+            AutomaticBackupStatusWindow PressBackupNow()
+            {
+                Field<MenuItem>(context, "ShowWindowItem").PerformClick();
+                var window = Field<AutomaticBackupStatusWindow>(context, "Window");
+                AnswerNextMessageBox(DialogResult.OK);
+                Field<Button>(window, "backupNowButton").PerformClick();
+                return window;
+            }
+
+            Assert.True(PressBackupNow().IsDisposed);
+            Assert.Equal("Backup in Progress...", AnsweredTitle);
+            WaitFor(() => LogWritten() && Directory.GetFiles(settings.AutomaticBackupFSLocation, "*.7z").Length == 1);
+
+            // The window closes after each Backup Now; the next one opened still refuses.
+            var again = PressBackupNow();
+            Assert.Equal("Please Wait", AnsweredTitle);
+            Assert.False(again.IsDisposed);
+            again.Close();
+            context.Shutdown();
+        }
+
+        [Fact]
+        public void StatusWindow_ShowsTheDestinationFolder_RetryUploadSendsAgainAndTheWindowShowsTheOutcome()
+        {
+            // An automatic backup written by BackupRestore itself, whose upload failed a day ago (a
+            // connection error: no sign-in is asked for); the retry signs in as a tax user the
+            // portal doesn't know.
+            var settings = NoAutomaticBackupYet();
+            Assert.True(Program.RunAutomaticBackup());
+            var log = AutomaticBackupLog.Deserialize();
+            log.LastBackupDateTime = log.LastBackupDateTime.Value.AddDays(-1);
+            log.LastBackupSendToSFP = true;
+            log.SFPError = "connection error";
+            AutomaticBackupLog.Serialize(log);
+            settings.AutomaticBackupSFPBelritecUserName = "brnobody" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            BackupSettings.Serialize(settings);
+            var context = StartEnabled(NineThirtyPM);
+            Field<MenuItem>(context, "ShowWindowItem").PerformClick();
+            var window = Field<AutomaticBackupStatusWindow>(context, "Window");
+            Application.DoEvents();
+            Assert.Equal(settings.AutomaticBackupFSLocation, Field<Control>(window, "backupOutputToFSText").Text);
+            Assert.True(Field<LinkLabel>(window, "sfpRetryLink").Visible);
+
+            var ok = ClickOkOnScreen("Upload in Progress...");
+            typeof(AutomaticBackupStatusWindow).GetMethod("sfpRetryLink_LinkClicked", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(window, new object[] { null, null });
+            WaitFor(() => ok.IsCompleted);
+            WaitFor(() => LogWritten() && AutomaticBackupLog.Deserialize().LastBackupDateTime > DateTime.Today);
+
+            log = AutomaticBackupLog.Deserialize();
+            Assert.Equal(SFP.UserAuthentication.ResultCode.Failed, log.LastBackupSFPAuthenticationResult);
+            Poll(context);
+            WaitFor(() => Field<Label>(window, "lastBackupText").Text == log.LastBackupDateTime.Value.ToString("M/dd/yy h:mm tt"));
+            Assert.Equal("Sending backup to SFP Failed.", Field<Label>(window, "sfpErrorLabel").Text);
+            context.Shutdown();
         }
 
         [Fact]
@@ -135,7 +207,7 @@ namespace BackupRestore.Tests
             AutomaticBackupLog.Serialize(new AutomaticBackupLog
             {
                 LastBackupDateTime = DateTime.Today.AddHours(-1), Error = "The drive is not ready.",
-                LastSuccessfulBackupDateTime = DateTime.Today.AddDays(-1).AddHours(23), LastSuccessfulBackupPath = "/backups/D19_DB_1.7z"
+                LastSuccessfulBackupDateTime = DateTime.Today.AddDays(-1).AddHours(23), LastSuccessfulBackupPath = "/backups/monday"
             });
             var context = StartEnabled(NineThirtyPM);
             Field<MenuItem>(context, "ShowWindowItem").PerformClick();
@@ -145,13 +217,13 @@ namespace BackupRestore.Tests
             Assert.False(Field<MenuItem>(context, "ShowWindowItem").Enabled);
             Assert.Equal("Canceled Due to Error", Field<Label>(window, "lastBackupResultText").Text);
             Assert.Equal("The automatic backup process encountered an error; no backup could be created.", Field<Label>(window, "errorLabelText").Text);
-            Assert.Equal("/backups/D19_DB_1.7z", Field<Control>(window, "backupOutputToFSText").Text);
+            Assert.Equal("/backups/monday", Field<Control>(window, "backupOutputToFSText").Text);
             Assert.Equal(NineThirtyPM.AddDays(DateTime.Now > NineThirtyPM ? 1 : 0).ToString("M/dd/yy h:mm tt"), Field<Label>(window, "nextBackupText").Text);
 
-            AutomaticBackupLog.Serialize(new AutomaticBackupLog { LastBackupDateTime = DateTime.Now, LastBackupPath = "/backups/D19_DB_2.7z" });
+            AutomaticBackupLog.Serialize(new AutomaticBackupLog { LastBackupDateTime = DateTime.Now, LastBackupPath = "/backups/tuesday" });
             Poll(context);
             WaitFor(() => Field<Label>(window, "lastBackupResultText").Text == "Successful");
-            Assert.Equal("/backups/D19_DB_2.7z", Field<Control>(window, "backupOutputToFSText").Text);
+            Assert.Equal("/backups/tuesday", Field<Control>(window, "backupOutputToFSText").Text);
 
             AnswerNextMessageBox(DialogResult.Yes);
             Field<Button>(window, "closeButton").PerformClick();

@@ -114,19 +114,90 @@ namespace CalneLix.Tests
                 useLogo.Checked = !before;
                 Assert.Equal(!before, ApiOperations.GetAccountEmailNotificationSettings("demofirm", "").UseLogo);
                 useLogo.Checked = before;
+
+                // A custom sender is saved once it has an address; going back to the default clears it.
+                Host.Field<TextBox>(tab, "txtCustomSentFrom").Text = "office@demofirm.example";
+                Host.Field<RadioButton>(tab, "rdoCustomFromEmail").Checked = true;
+                Assert.Equal("office@demofirm.example", ApiOperations.GetAccountEmailNotificationSettings("demofirm", "").CustomFromEmail);
+                Host.Field<RadioButton>(tab, "rdoUseDefaultEmail").Checked = true;
+                Assert.Equal("", ApiOperations.GetAccountEmailNotificationSettings("demofirm", "").CustomFromEmail);
             }
         }
 
         [Fact]
-        public void Billing_tab_lists_the_bills_sent()
+        public void Email_tab_edits_saves_and_previews_a_template()
         {
             var host = Host.SignIn();
-            var bill = ApiOperations.PostEpayHistory(new EpayScreenModel { FirmId = 1, UserID = 424242, Names = "Billing Test", AmountValue = 12.5m, DateSent = DateTime.Now, EPayStatusValue = 1 });
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEmailSetup>(window);
+                var editor = Host.Field<MSDN.Html.Editor.HtmlEditorControl>(tab, "htmlEditorControl1");
+                string text = "<p>" + Host.Unique("Your files are ready ") + "</p>";
+                Host.Call(tab, "btnEditExchangeClient_Click", tab, EventArgs.Empty);
+                editor.BodyHtml = text;
+                Host.Call(tab, "btnSave_Click", tab, EventArgs.Empty);
+                Assert.Equal(text, ApiOperations.GetAccountEmailSettings("demofirm", "Exchange Client Instructions").ExchangeClientIstructions);
+
+                editor.BodyHtml = "";
+                Host.Call(tab, "btnEditExchangeClient_Click", tab, EventArgs.Empty);
+                Assert.Equal(text, editor.BodyHtml);
+
+                // The preview shows the portal's e-mail for the template, under its subject.
+                Host.Call(tab, "btnResetDefaultWording_Click", tab, EventArgs.Empty);
+                using (var preview = Application.OpenForms.OfType<LanraFen.WebBrowser>().Last())
+                {
+                    Assert.Equal("You Have files from " + ApiOperations.GetAccountSettings("demofirm").FirmName, preview.Text);
+                    Assert.Equal(ApiOperations.GetClientEmailText("sendexchangeemail"), preview.Html);
+                }
+            }
+        }
+
+        [Fact]
+        public void Email_tab_keeps_the_upload_email_switch_in_the_INI_file()
+        {
+            // DMSSetup.ini sits in the install's CF folder: the program's folder, upper-cased, DDM turned into CF.
+            string folder = AppDomain.CurrentDomain.BaseDirectory.ToUpper().Replace("DDM", "CF");
+            string ini = folder + "DMSSetup.ini", made = null;
+            for (string d = folder.TrimEnd('/', '\\'); !Directory.Exists(d); d = Path.GetDirectoryName(d)) made = d;
+            Directory.CreateDirectory(folder);
+            try
+            {
+                File.WriteAllText(ini, "[CyveVan]\nSFPUploadEmailOn=1\n");
+                var host = Host.SignIn();
+                using (var window = Host.Open(host))
+                {
+                    var tab = Host.Tab<FrmEmailSetup>(window);
+                    Assert.True(Host.Field<RadioButton>(tab, "radioButtonUploadEmailYes").Checked);
+                    Host.Field<RadioButton>(tab, "radioButtonUploadEmailNo").Checked = true;
+                    Assert.Equal("0", ObroLin.IniFile.Read("SFPUploadEmailOn", ini, "CyveVan"));
+                }
+            }
+            finally
+            {
+                if (made != null) Directory.Delete(made, true); else File.Delete(ini);
+            }
+        }
+
+        [Fact]
+        public void Billing_tab_lists_resends_and_cancels_a_bill()
+        {
+            var host = Host.SignIn();
+            int user = new Random().Next(100000, 999999);
+            var bill = ApiOperations.PostEpayHistory(new EpayScreenModel { FirmId = 1, UserID = user, Names = "Billing Test", AmountValue = 12.5m, DateSent = DateTime.Now, EPayStatusValue = 1 });
+            Func<EpayScreenModel> stored = () => ApiOperations.GetEpayHistoryList(new EpayGetModel { action = "firmusers" }).Single(b => b.ID == bill.ID);
             using (var window = Host.Open(host))
             {
                 var tab = Host.Tab<FrmEpayHistory>(window);
                 var grid = Host.Field<DataGridView>(tab, "dgvEpayHistory");
-                Assert.Contains(grid.Rows.Cast<DataGridViewRow>(), r => r.Cells.Cast<DataGridViewCell>().Any(c => Convert.ToString(c.Value) == bill.ID.ToString()));
+                Action select = () => grid.CurrentCell = grid.Rows.Cast<DataGridViewRow>().First(r => r.Cells.Cast<DataGridViewCell>().Any(c => Convert.ToString(c.Value) == bill.ID.ToString())).Cells[0];
+
+                select();
+                Host.Call(tab, "btnResendBillNotification_Click", tab, EventArgs.Empty);
+                Assert.Contains(ApiOperations.GetNotifications("firmid", "1", false).NotificationList, n => n.UserID == user && n.NotificationType == 3);
+
+                select();
+                Host.Call(tab, "buttonCancelBill_Click", tab, EventArgs.Empty);
+                Assert.Equal((int)EpayStatuses.cancelled, stored().EPayStatusValue);
             }
         }
 
@@ -176,15 +247,52 @@ namespace CalneLix.Tests
         }
 
         [Fact]
-        public void Batch_create_reads_the_tax_programs_client_list()
+        public void Clients_tab_creates_the_tax_programs_clients_after_confirming()
         {
-            string data = Path.Combine(Path.GetTempPath(), "calnelix-taxdata-" + Guid.NewGuid().ToString("N"));
+            string data = Path.Combine(Path.GetTempPath(), Host.Unique("calnelix-taxdata-"));
             Directory.CreateDirectory(data);
-            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\nSmith, Ann\tAnn\tSmith\t5678\tann@example.org\n\nRoe, Bo\tBo\tRoe\t9999\t\n");
+            string first = Host.Unique("Aa"), last = Host.Unique("Zz");
+            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\n" +
+                first + ", Ann\tAnn\t" + first + "\t123455678\tann@example.org\n\n" + last + ", Bo\tBo\t" + last + "\t9999\t\n");
             Environment.SetEnvironmentVariable("NETTOPB_DATA", data);
-            List<ClientText> list = new Helpers.ReadClientsFromTxt().GetCurrentClients(0, "", "PREP1");
-            Assert.Equal(new[] { "Smith, Ann", "Roe, Bo" }, list.Select(c => c.TaxPayerFullName));
-            Assert.Equal("ann@example.org", list[0].TaxPayerEmail);
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                bool pressed = false;
+                using (SfpTests.PaneSession.Answer("ZALNETEC Client Report", f => SfpTests.PaneSession.Press(f, "Close")))
+                using (SfpTests.PaneSession.Answer("Create SFP Client List", f => { if (!pressed) { pressed = true; SfpTests.PaneSession.Press(f, "Create"); } }))
+                    Host.Call(tab, "btnTestBatchClientCreate_Click", tab, EventArgs.Empty);
+            }
+            // Every ticked client, the first row too, gets a portal named from the list.
+            Assert.Equal("ann@example.org", ApiOperations.GetClient(first + ", Ann (5678)").Email);
+            Assert.Equal(last + ", Bo (9999)", ApiOperations.GetClient(last + ", Bo (9999)").ClientPortalName);
+        }
+
+        [Fact]
+        public void Clients_tab_edits_and_deletes_a_client()
+        {
+            var host = Host.SignIn();
+            string last = Host.Unique("Edit");
+            string portal = last + ", Ed (4444)";
+            ApiOperations.CreateSFPClientPortalName(new ApiServices.Models.CreateClientPortalModel(1, portal, "Ed", last, "4444", "", last + "Ed", "", -1, true));
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvClientList");
+                Action select = () => grid.CurrentCell = grid.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == portal).Cells[0];
+
+                select();
+                Host.Call(tab, "btnEditCLient_Click", tab, EventArgs.Empty);
+                Host.Field<TextBox>(tab, "EmailTXT").Text = "ed@example.org";
+                Host.Call(tab, "btnOk_Click_1", tab, EventArgs.Empty);
+                Assert.Equal("ed@example.org", ApiOperations.GetClient(portal).Email);
+
+                select();
+                using (SfpTests.PaneSession.Answer("Delete Client", f => SfpTests.PaneSession.Press(f, "Yes")))
+                    Host.Call(tab, "btnDeleteClient_Click", tab, EventArgs.Empty);
+                Assert.DoesNotContain(ApiOperations.GetClientListSetup("demofirm", ""), c => c.ClientPortalName == portal);
+            }
         }
 
         [Fact]
@@ -209,9 +317,6 @@ namespace CalneLix.Tests
                 Host.Field<TextBox>(tab, "EmailTXT").Text = "ann@example.org";
                 string portal = Host.Field<TextBox>(tab, "ClientPortalNameTXT").Text;
                 Assert.Contains(last, portal);
-                // The fields write to the client model as the user leaves them.
-                foreach (string box in new[] { "FirstTXT", "LastTXT", "SSNTXT", "EmailTXT", "ClientPortalNameTXT", "UsernameTXT" })
-                    foreach (Binding binding in Host.Field<TextBox>(tab, box).DataBindings) binding.WriteValue();
                 Host.Call(tab, "btnOk_Click_1", tab, EventArgs.Empty);
 
                 Assert.Equal(portal, ApiOperations.GetClient(portal).ClientPortalName);
@@ -247,12 +352,7 @@ namespace CalneLix.Tests
                 Host.Call(tab, "btnAddNewEmployee_Click", tab, EventArgs.Empty);
                 var fields = new Dictionary<string, string> { { "FirstTXT", "Em" }, { "LastTXT", "Ployee" }, { "txtUserName", login },
                     { "txtEmail", login + "@demofirm.example" }, { "txtConfirmEmail", login + "@demofirm.example" } };
-                foreach (var field in fields)
-                {
-                    var box = Host.Field<TextBox>(tab, field.Key);
-                    box.Text = field.Value;
-                    foreach (Binding binding in box.DataBindings) binding.WriteValue();
-                }
+                foreach (var field in fields) Host.Field<TextBox>(tab, field.Key).Text = field.Value;
                 Host.Call(tab, "btnEmployeeOk_Click", tab, EventArgs.Empty);
                 Assert.True(stored());
 

@@ -10,19 +10,6 @@ Imports Xunit
 ' The DorteMex jobs, through the program's own code, against the services stand-in.
 Public Class JobsTests
 
-    Private Shared Function Field(form As Object, name As String) As Object
-        Return form.GetType().GetField("_" & name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
-    End Function
-
-    Private Shared Sub WaitFor(condition As Func(Of Boolean))
-        Dim deadline = Date.Now.AddSeconds(30)
-        Do While Not condition() AndAlso Date.Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Assert.True(condition())
-    End Sub
-
     ''' <summary>A client folder holding one submitted zip with a PDF.</summary>
     Private Shared Function ClientWithZip(ByRef folder As String) As String
         folder = Path.Combine(Path.GetTempPath(), "dortemex-" & Guid.NewGuid().ToString("N"))
@@ -129,13 +116,16 @@ Public Class JobsTests
         DortemexStatus.dbfPath = folder
         DortemexStatus.dataPath = folder
         ' The records DorteMexBatch builds: name|folder|type|zip|jobType| joined by "<".
-        Dim jobs = String.Format("Brown, Alice|CLIENTS\B\BROWN, ALICE|1|{0}|2| <Green, Bob|CLIENTS\G\GREEN, BOB|0|{0}|1| ", zipPath)
+        Dim jobs = String.Format("Brown, Alice|CLIENTS\B\BROWN, ALICE\DORTEMEX|1|{0}|2| <Green, Bob|CLIENTS\G\GREEN, BOB\DORTEMEX|0|{0}|1| ", zipPath)
         Using upload As New GWUpload(jobs, "gwuser", "gwpass", False)
             upload.Show()
             WaitFor(Function() CType(Field(upload, "CloseBTN"), Button).Text = "&Close")
-            Assert.Equal({"CLIENTS\B\BROWN, ALICE", "CLIENTS\G\GREEN, BOB"}, upload.uploaded)
+            Assert.Equal({"BROWN, ALICE", "GREEN, BOB"}, upload.uploaded)
         End Using
-        Assert.Equal(2, File.ReadAllLines(Path.Combine(folder, "GW.CFG")).Length)
+        ' Each job is listed with its type and the client's DorteMex folder under the data path.
+        Dim lines = File.ReadAllLines(Path.Combine(folder, "GW.CFG")).Select(Function(l) l.Split({"><"}, StringSplitOptions.None)).ToArray()
+        Assert.Equal({folder & "\CLIENTS\B\BROWN, ALICE\DORTEMEX", "ORGANIZE_TRADES"}, {lines(0)(1), lines(0)(5)})
+        Assert.Equal("ORGANIZE", lines(1)(5))
         Directory.Delete(folder, True)
     End Sub
 

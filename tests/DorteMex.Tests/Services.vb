@@ -3,10 +3,12 @@ Imports System.Net
 Imports System.Net.Sockets
 Imports System.Reflection
 Imports System.Xml.Linq
+Imports Xunit
 
 ' Starts the services stand-in (stubs/DorteMexServices) on a free port for the tests, and points the
 ' program's configured endpoints at it (the tests run in the test host's AppDomain, so the program's
-' .config is loaded here).
+' .config is loaded here). The program is the test assembly's name without ".Tests" (DorteMex, and
+' CyveVan, whose tests link this file).
 ' One stand-in serves all the tests (the configuration is loaded once); it stops with the test host.
 Public Class Services
 
@@ -36,11 +38,12 @@ Public Class Services
     ''' binding redirects stay) and loads it as this AppDomain's configuration.
     ''' </summary>
     Private Shared Sub UseConfig(port As Integer)
-        Dim config = Path.Combine(Folder, "DorteMex.test.config")
+        Dim exeName = GetType(Services).Assembly.GetName().Name.Replace(".Tests", "")
+        Dim config = Path.Combine(Folder, exeName & ".test.config")
         Dim setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
         Dim host = If(File.Exists(setup.ConfigurationFile), XDocument.Load(setup.ConfigurationFile), New XDocument(New XElement("configuration")))
-        Dim program = XDocument.Parse(File.ReadAllText(Path.Combine(Folder, "DorteMex.exe.config")).Replace("127.0.0.1:8795", "127.0.0.1:" & port))
-        host.Root.Add(program.Root.Elements().Where(Function(e) host.Root.Element(e.Name) Is Nothing OrElse e.Name = "dllmap"))
+        Dim program = XDocument.Parse(File.ReadAllText(Path.Combine(Folder, exeName & ".exe.config")).Replace("127.0.0.1:8795", "127.0.0.1:" & port))
+        host.Root.Add(program.Root.Elements().Where(Function(e) (e.Name = "system.serviceModel" AndAlso host.Root.Element(e.Name) Is Nothing) OrElse e.Name = "dllmap"))
         host.Save(config)
         ' Mono reads the file name from the domain's own setup (SetupInformation hands out a copy).
         setup.ConfigurationFile = config
@@ -57,14 +60,33 @@ Public Class Services
         Next
         ' Mono finds a configured contract by loading the types of every loaded assembly, and some of the
         ' test host's fail to load; it skips an assembly it has tried once, so the first lookups may fail.
+        Dim clients = Assembly.Load(exeName).GetTypes().
+            Where(Function(t) t.Name = "DorteMexAuthorizeServiceClient" OrElse t.Name = "PrimaryServicesClient").ToArray()
         For i = 1 To 50
             Try
-                Dim a As New Global.DorteMex.GWAuthorize.DorteMexAuthorizeServiceClient
-                Dim b As New Global.DorteMex.DorteMex.PrimaryServicesClient
+                For Each t In clients
+                    Activator.CreateInstance(t)
+                Next
                 Exit For
-            Catch ex As ReflectionTypeLoadException
+            Catch ex As TargetInvocationException When TypeOf ex.InnerException Is ReflectionTypeLoadException
             End Try
         Next
     End Sub
 
 End Class
+
+''' <summary>Reaches a dialog's controls (their WithEvents fields) and waits for its workers.</summary>
+Public Module DialogAccess
+    Public Function Field(form As Object, name As String) As Object
+        Return form.GetType().GetField("_" & name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form)
+    End Function
+
+    Public Sub WaitFor(condition As Func(Of Boolean))
+        Dim deadline = Date.Now.AddSeconds(30)
+        Do While Not condition() AndAlso Date.Now < deadline
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Assert.True(condition())
+    End Sub
+End Module

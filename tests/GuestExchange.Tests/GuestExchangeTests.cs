@@ -1,6 +1,10 @@
 using System;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Reflection;
 using System.Windows.Forms;
 using ApiServices;
 using MVCWEBAPI.Models;
@@ -134,6 +138,91 @@ namespace GuestExchange.Tests
                 using (SfpTests.PaneSession.Answer("Delete Exchange", f => SfpTests.PaneSession.Press(f, "Yes")))
                     Host.Call(tab, "btnDeleteOutgoingExchange_Click", tab, EventArgs.Empty);
                 Assert.Null(stored());
+            }
+        }
+
+        /// <summary>
+        /// A portal stand-in of the test's own (the seeded exchanges are shared with other tests), signed in
+        /// as the pane would be; stopped when disposed.
+        /// </summary>
+        private sealed class OwnPortal : IDisposable
+        {
+            private readonly Process node;
+            public readonly SfpPaneHost.PaneHost Host;
+
+            public OwnPortal()
+            {
+                var probe = new TcpListener(IPAddress.Loopback, 0);
+                probe.Start();
+                int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+                probe.Stop();
+                string server = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(OwnPortal).Assembly.Location), "../../../../../stubs/SfpPortal/server.js"));
+                var start = new ProcessStartInfo("node", "\"" + server + "\"") { UseShellExecute = false, RedirectStandardOutput = true };
+                start.EnvironmentVariables["SFP_API_PORT"] = port.ToString();
+                node = Process.Start(start);
+                node.StandardOutput.ReadLine();
+                Host = new SfpPaneHost.PaneHost("http://127.0.0.1:" + port + "/api/", "12345", "PREP1");
+                string failed = Host.SignIn("preparer1", "Secret#1");
+                Assert.True(failed == null, "sign-in: " + failed);
+                Host.CreateControl();
+            }
+
+            public void Dispose() => node.Kill();
+        }
+
+        [Fact]
+        public void Incoming_files_are_downloaded_numbered_and_deleted()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), Host.Unique("ge-in-"));
+            Directory.CreateDirectory(dir);
+            File.WriteAllText(Path.Combine(dir, "w2.pdf"), "kept");
+            using (var portal = new OwnPortal())
+            using (var window = Host.Open(portal.Host))
+            {
+                var tab = Host.Tab<FrmIncoming>(window);
+                var files = Host.Field<DataGridView>(tab, "dgvOutgoingDetails");
+                Func<string, DataGridViewRow> row = name => files.Rows.Cast<DataGridViewRow>().First(r => Convert.ToString(r.Cells[0].Value) == name);
+
+                // The guest's file, where the portal says it is (below the firms root).
+                var w2 = ApiOperations.GetIncomingExchangeFiles("demofirm", OutgoingFile.GetPart.GetUploadedFilesByExchangeID, "500").Single(f => f.FileName == "w2.pdf");
+                string key = "firms" + w2.FilePathLocation.Replace("\\", "/") + w2.FileName;
+                var creds = ApiOperations.GetTempCredentials(w2.FilePathLocation, "preparer1");
+                string source = Path.Combine(dir, "upload.tmp");
+                File.WriteAllText(source, "W-2 from the guest");
+                new S3Utilities(creds.s3TempCredentials, creds.s3bucket).UploadFiles(new System.Collections.Generic.List<UploadDownloadFileInfo> { new UploadDownloadFileInfo { S3Key = key, FilePath = source } });
+
+                files.ClearSelection();
+                row("w2.pdf").Selected = true;
+                var owner = typeof(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic).GetField("owner", BindingFlags.Instance | BindingFlags.NonPublic);
+                using (SfpTests.PaneSession.Answer("Browse For Folder", f => { ((FolderBrowserDialog)owner.GetValue(f)).SelectedPath = dir; SfpTests.PaneSession.Press(f, "OK"); }))
+                    Host.Call(tab, "btnDownloadFiles_Click", tab, EventArgs.Empty);
+                Assert.Equal("kept", File.ReadAllText(Path.Combine(dir, "w2.pdf")));
+                Assert.Equal("W-2 from the guest", File.ReadAllText(Path.Combine(dir, "w2(1).pdf")));
+
+                files.ClearSelection();
+                row("1099.pdf").Selected = true;
+                using (SfpTests.PaneSession.Answer("Delete File(s)", f => SfpTests.PaneSession.Press(f, "Yes")))
+                    Host.Call(tab, "btnDeleteFiles_Click", tab, EventArgs.Empty);
+                Assert.Equal(new[] { "w2.pdf" }, ApiOperations.GetIncomingExchangeFiles("demofirm", OutgoingFile.GetPart.GetUploadedFilesByExchangeID, "500").Select(f => f.FileName));
+            }
+        }
+
+        [Fact]
+        public void Help_tour_shows_each_page_in_turn_and_closes()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                Func<string[]> shown = () => window.Controls.OfType<Panel>().Where(p => p.Name.EndsWith("Help") && p.Visible).Select(p => p.Name).ToArray();
+                Host.Call(window, "HelpTestButton_Click", window, EventArgs.Empty);
+                foreach (string page in new[] { "Outgoing1Help", "Outgoing2Help", "Incoming1Help", "Incoming2Help", "OutgoingSummary1Help", "OutgoingSummary2Help", "SettingsHelp", "Outgoing1Help" })
+                {
+                    Assert.Equal(new[] { page }, shown());
+                    Host.Call(window, "NextHelpButton_Click", window, EventArgs.Empty);
+                }
+                Host.Call(window, "CloseHelpButton_Click", window, EventArgs.Empty);
+                Assert.Empty(shown());
+                Assert.False(Host.Field<Button>(window, "NextHelpButton").Visible);
             }
         }
     }

@@ -24,7 +24,8 @@ namespace LanraFen.Tests
     public abstract class PaneTest : IDisposable
     {
         public const string Account = "12345";
-        protected static readonly string ApiUrl = Environment.GetEnvironmentVariable("SFP_API_URL") ?? "http://127.0.0.1:61372/api/";
+        /// <summary>The portal API the pane is started against (a test may point it at a stand-in of its own).</summary>
+        protected string ApiUrl = Environment.GetEnvironmentVariable("SFP_API_URL") ?? "http://127.0.0.1:61372/api/";
         protected readonly string Work = Path.Combine(Path.GetTempPath(), "lanrafen-" + Guid.NewGuid().ToString("N").Substring(0, 8));
         protected readonly Form Host;
         protected readonly DockPanel HostDock;

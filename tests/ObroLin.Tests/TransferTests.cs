@@ -90,6 +90,31 @@ namespace ObroLin.Tests
         }
 
         /// <summary>
+        /// The SDK hands every transfer's progress events to one thread of its own and drops them
+        /// once 100 wait there. While the window's thread is busy for a moment (here a 6 second
+        /// pause), that thread must not wait on the window, or the last event of a file is lost
+        /// and a finished upload is counted as errored.
+        /// </summary>
+        [Fact]
+        public void Progress_window_counts_every_file_of_a_busy_upload()
+        {
+            var grid = Enumerable.Range(0, 40).Select(i => MakeFile("busy" + i + ".bin", 1000000 + i)).Select(p => new GridProgressData
+            {
+                FilePath = p, FileName = Path.GetFileName(p), S3Key = Prefix + Path.GetFileName(p), SizeInBytes = new FileInfo(p).Length
+            }).ToList();
+            OnWindowThread(() =>
+            {
+                using (var busy = new System.Windows.Forms.Timer { Interval = 1500 })
+                {
+                    busy.Tick += (s, e) => { busy.Stop(); Thread.Sleep(6000); };
+                    busy.Start();
+                    S3.UploadFilePB(grid);
+                }
+            });
+            Assert.All(grid, g => Assert.Equal(TransmissionResultState.SUCCESSFUL, g.Result));
+        }
+
+        /// <summary>
         /// Runs a window the way the programs do: on the one STA thread that owns every window
         /// (Mono's WinForms serves a single UI thread), where the window's workers report back
         /// through the WinForms synchronization context. The test runner's own threads carry a

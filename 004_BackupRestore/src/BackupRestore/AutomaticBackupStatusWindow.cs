@@ -9,7 +9,9 @@ namespace BackupRestore {
     public partial class AutomaticBackupStatusWindow : Form {
         private ApplicationContext Context = null;
 
-        private DateTime? TimeBackupForced = null;
+        // Kept for the watcher's whole run: the window closes after each Backup Now, and the next
+        // one opened must still see the last forced run.
+        private static DateTime? TimeBackupForced = null;
 
         public AutomaticBackupStatusWindow(ApplicationContext context) {
             InitializeComponent();
@@ -235,8 +237,7 @@ namespace BackupRestore {
         private void backupNowButton_Click(object sender, EventArgs e) {
             DateTime now = DateTime.Now;
             // Exactly one minute still counts as too soon. With a forced run at 10:00:00, a click
-            // at 10:00:45 (0.75 min) is refused and a click at 10:01:05 is allowed. The guard
-            // lives in this window instance only.
+            // at 10:00:45 (0.75 min) is refused and a click at 10:01:05 is allowed.
             if (TimeBackupForced != null && (now - TimeBackupForced)?.TotalMinutes <= 1) {
                 MessageBox.Show("Less than a minute has passed since the Automatic Backup process was last ran.  You must wait at least one minute before the automatic backup process can be ran again.",
                     "Please Wait", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
