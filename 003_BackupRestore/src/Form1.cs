@@ -1126,7 +1126,7 @@ namespace BackupRestore
         /// </summary>
         private void manualSFPLearnMoreLink_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
         {
-            System.Diagnostics.Process.Start(@"https://quillfield.example/products/securefilepro/");
+            Common.OpenDocument(@"https://quillfield.example/products/securefilepro/");
         }
 
         /// <summary>

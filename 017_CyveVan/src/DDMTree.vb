@@ -15,6 +15,32 @@ Public Class DDMTree
     ''' </summary>
     Property CurrentMouseOverNodePath As String = ""
 
+    ''' <summary>
+    ''' Mono selects a node by first expanding its closed folders, and BeforeExpand reloads a folder's
+    ''' children from disk, so a node just added there drops out of the tree and Mono fails on it. There
+    ''' the folders are opened here first and the reloaded node of the same path is selected.
+    ''' </summary>
+    Public Shadows Property SelectedNode As TreeNode
+        Get
+            Return MyBase.SelectedNode
+        End Get
+        Set(value As TreeNode)
+            If value IsNot Nothing AndAlso value.TreeView Is Me AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then
+                Dim segments As String() = value.FullPath.Split({PathSeparator}, StringSplitOptions.None)
+                Dim level As TreeNodeCollection = Nodes
+                Dim found As TreeNode = Nothing
+                For i As Integer = 0 To segments.Length - 1
+                    found = level.Cast(Of TreeNode).FirstOrDefault(Function(n) n.Text = segments(i))
+                    If found Is Nothing Then Exit For
+                    If i < segments.Length - 1 AndAlso Not found.IsExpanded Then found.Expand()
+                    level = found.Nodes
+                Next
+                If found IsNot Nothing Then value = found
+            End If
+            MyBase.SelectedNode = value
+        End Set
+    End Property
+
     Private foundFolders() As String
     Private rightMouse As Boolean
     Public Property rightButton() As Boolean

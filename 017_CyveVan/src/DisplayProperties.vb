@@ -88,7 +88,7 @@ Public Class DisplayProperties
             lines(UBound(lines)) = LineInput(CInt(logfile))
         Loop
         FileClose(CInt(logfile))
-        If lines(CInt(LineNum)).StartsWith("") Then
+        If lines(CInt(LineNum)).StartsWith(ApplicationState.filePasswordStartKey) Then
             LineNum += 1
         End If
         If LineNum > lines.GetUpperBound(0) Then

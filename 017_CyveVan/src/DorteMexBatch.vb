@@ -288,7 +288,7 @@ Public Class DorteMexBatch
             End Try
         End If
 
-        Return relPath & "\gwScan.pdf"
+        Return ApplicationState.FrmMain.dataPath.TrimEnd("\") & "\" & relPath.Replace(ApplicationState.FrmMain.dataPath.TrimEnd("\") & "\", "") & "\gwScan.pdf"
 
     End Function
     Private Sub GetTokens()

@@ -574,9 +574,9 @@ Public Class DortemexStatus
             For Each jb As job In res
 
                 Dim encSSN As String = GWDownload.decryptSSN(jb.clientId)
-                ' The path is built from the first character of the decrypted id and the client
-                ' id.
-                Dim fulPath As String = encSSN.Substring(0, 1) & "\" & jb.clientId & "\documents\" & "DorteMex"
+                ' The client's folder under the data path: the last digit of the nine-digit id,
+                ' then the client id, as the client list builds it.
+                Dim fulPath As String = ApplicationState.FrmMain.dataPath.TrimEnd("\") & "\" & Val(encSSN).ToString("000000000").Last & "\" & jb.clientId & "\documents\" & "DorteMex"
                 ' The trailing "><" leaves an empty seventh field, so the download handlers can
                 ' set pieces(6) without growing the array.
                 gwcfg(o) = jb.id.ToString & "><" & fulPath & "><" & jb.status.ToString & "><" & jb.submittedTime.ToString & "><" & jb.completedTime.ToString & "><" & jb.type & "><"
@@ -680,9 +680,9 @@ Public Class DortemexStatus
         Dim downlist(-1) As ListViewItem
 
         For Each job As ListViewItem In JobsLVW.Items
-            ' Picks items by state image 1, the checked box. Rows not "Completed" carry image 2,
-            ' so only checked completed jobs are sent, even though the loop walks every item.
-            If job.StateImageIndex = 1 Then
+            ' Picks the checked items (state image 1). Rows not "Completed" carry image 2, so only
+            ' checked completed jobs are sent, even though the loop walks every item.
+            If job.Checked AndAlso job.StateImageIndex <> 2 Then
                 ReDim Preserve downlist(downlist.GetUpperBound(0) + 1)
                 downlist(downlist.GetUpperBound(0)) = job
             End If
@@ -789,7 +789,7 @@ Public Class DortemexStatus
 
         Try
             GWAuthClient = New DorteMexAuthorizeServiceClient
-            Dim pass As String = ApplicationState.FrmMain.BBSPass
+            Dim pass As String = DorteMexBatch.Encode(ApplicationState.FrmMain.BBSPass)
             authResults = GWAuthClient.GetGWAuthData(CInt(Val(ApplicationState.FrmMain.acctNum)), pass, "XML")
         Catch ex As Exception
             MsgBox("An error occurred.  Unable to connect to DorteMex Authorization server.  Please check your netowrk connection and any security software that may be preventing communication.", vbExclamation, "Login Error")

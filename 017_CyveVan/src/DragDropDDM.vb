@@ -12,9 +12,25 @@ Public Class DragDropDDM
 
     ''' <summary>The files a drag carries (Explorer's FileDrop list).</summary>
     Public Shared Function DraggedFiles(e As DragEventArgs) As StringCollection
+        Return FileList(e.Data)
+    End Function
+
+    ''' <summary>
+    ''' The FileDrop list a drag or the clipboard holds (empty when none). Mono's
+    ''' Clipboard.GetFileDropList fails on the list Copy and Cut put there (an array) and gives
+    ''' Nothing for an empty clipboard, so Paste reads it here.
+    ''' </summary>
+    Public Shared Function FileList(data As IDataObject) As StringCollection
         Dim files As New StringCollection
-        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
-            files.AddRange(CType(e.Data.GetData(DataFormats.FileDrop), String()))
+        If data IsNot Nothing AndAlso data.GetDataPresent(DataFormats.FileDrop) Then
+            Dim list As Object = data.GetData(DataFormats.FileDrop)
+            If TypeOf list Is StringCollection Then
+                For Each f As String In CType(list, StringCollection)
+                    files.Add(f)
+                Next
+            ElseIf list IsNot Nothing Then
+                files.AddRange(CType(list, String()))
+            End If
         End If
         Return files
     End Function

@@ -107,8 +107,9 @@ Public Class CreateFilePassword
         Me.fileName = fileName
     End Sub
 
+    ''' <summary>The password line: three fields like the history records, so the list reads past it.</summary>
     Public Shared Function EncodeLine(password As String) As String
-        Return ApplicationState.filePasswordStartKey & Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(password))
+        Return ApplicationState.filePasswordStartKey & Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(password)) & ","""","""""
     End Function
 
     ''' <summary>action 0 sets password; 1 removes the password line.</summary>
@@ -155,7 +156,7 @@ Public Class EnterFilePassword
     ''' <summary>The password held in a .dat password line.</summary>
     Public Function decryptLine(line As String) As String
         Try
-            Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(line.Substring(ApplicationState.filePasswordStartKey.Length).Trim()))
+            Return System.Text.Encoding.UTF8.GetString(Convert.FromBase64String(line.Substring(ApplicationState.filePasswordStartKey.Length).Split(","c)(0).Trim()))
         Catch ex As FormatException
             Return ""
         End Try

@@ -5,8 +5,8 @@ Imports WeifenLuo.WinFormsUI.Docking
 
 ''' <summary>
 ''' The documents list pane: the files of the folder chosen in the tree, with its context menu
-''' (open, rename, delete, cut, copy, paste, status, password protection, merge, properties). The
-''' document jobs themselves are the top menu's; this pane hands the chosen items to them.
+''' (open, rename, delete, cut, copy, paste, status, password protection, merge, properties,
+''' scan). The document jobs themselves are the top menu's; this pane hands the chosen items to them.
 ''' </summary>
 Public Class FrmListView
     Inherits DockContent
@@ -25,6 +25,7 @@ Public Class FrmListView
     Friend WithEvents LVWPasswordProtection As New ToolStripMenuItem("Pass&word Protection...")
     Friend WithEvents MergePDFToolStripMenuItem As New ToolStripMenuItem("&Merge PDFs")
     Friend WithEvents PropertiesToolStripMenuItem As New ToolStripMenuItem("P&roperties")
+    Friend WithEvents ScanToolStripMenuItem As New ToolStripMenuItem("Sc&an")
 
     Public Sub New()
         Text = "Documents"
@@ -33,7 +34,10 @@ Public Class FrmListView
         CloseButtonVisible = False
         LVWContextMenu.Items.AddRange(New ToolStripItem() {OpenToolStripMenuItem2, RenameToolStripMenuItem2, DeleteToolStripMenuItem2, New ToolStripSeparator,
                                       CutToolStripMenuItem, CopyToolStripMenuItem, PasteToolStripMenuItem, CopyToLocationToolStripMenuItem, EmailToolStripMenuItem,
-                                      New ToolStripSeparator, StatusToolStripMenuItem, LVWPasswordProtection, MergePDFToolStripMenuItem, PropertiesToolStripMenuItem})
+                                      New ToolStripSeparator, StatusToolStripMenuItem, LVWPasswordProtection, MergePDFToolStripMenuItem, PropertiesToolStripMenuItem, ScanToolStripMenuItem})
+        ' Scans into the chosen document's folder (the top menu's list-view scans).
+        ScanToolStripMenuItem.DropDownItems.Add("Use Scanner Bed", Nothing, Sub(s, e) If DdmListView1.SelectedItems.Count > 0 Then TopMenu.UseScannerBedToolStripLV(s, e))
+        ScanToolStripMenuItem.DropDownItems.Add("Use Document Feeder", Nothing, Sub(s, e) If DdmListView1.SelectedItems.Count > 0 Then TopMenu.UseDocumentFeederToolStripLV(s, e))
         ' The columns follow DDMListView.ListViewColumns.
         DdmListView1.View = View.Details
         DdmListView1.FullRowSelect = True
@@ -77,12 +81,26 @@ Public Class FrmListView
             If TopMenu.CheckPassword(fileName) > 0 Then Continue For
             If fileName.ToUpper.EndsWith(".DLF") Then TopMenu.GetDLFName(fileName)
             Try
-                Process.Start(New ProcessStartInfo(fileName) With {.UseShellExecute = True})
+                OpenDocument(fileName)
                 TopMenu.AddDatInfo(item.SubItems(5).Text, 0, "Document Opened")
             Catch ex As Exception
                 MsgBox("Unable to open " & Path.GetFileName(fileName) & ": " & ex.Message, MsgBoxStyle.Exclamation, "Open Document")
             End Try
         Next
+    End Sub
+
+    ''' <summary>
+    ''' Opens a document in the program the system keeps for its type. Mono hands no document to the
+    ''' shell (it refuses a file that is not a program), so there it goes to the desktop's opener:
+    ''' DOCUMENT_OPENER, else xdg-open.
+    ''' </summary>
+    Public Shared Sub OpenDocument(fileName As String)
+        If Type.GetType("Mono.Runtime") Is Nothing Then
+            Process.Start(New ProcessStartInfo(fileName) With {.UseShellExecute = True})
+        Else
+            Dim opener As String = Environment.GetEnvironmentVariable("DOCUMENT_OPENER")
+            Process.Start(If(String.IsNullOrEmpty(opener), "xdg-open", opener), """" & fileName.Replace("\"c, Path.DirectorySeparatorChar) & """")
+        End If
     End Sub
 
     Private Sub OpenToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles OpenToolStripMenuItem2.Click

@@ -259,12 +259,21 @@ Public Class FrmMain
     Public Sub IntializeSFPView()
         Try
             Dim url As String = Configuration.ConfigurationManager.AppSettings("SfpApiUrl")
+            If String.IsNullOrEmpty(url) Then url = Environment.GetEnvironmentVariable("SFP_API_URL")
             Dim user As New ApiServices.Models.LoggedInUserModel With {.AccountNumber = CInt(Val(acctNum))}
             Dim pane As New LanraFen.FrmLanraFen(url, Handle, user, ApplicationState.DDMFLDRS, dataPath,
                                                  If(ApplicationState.SelectedDDM = ApplicationState.WhichDDM.ArchiveCabinet, "ar", "wc"), ApplicationState.TAXYEAR)
             ApplicationState.FrmLanraFen = pane
             My.Forms.FrmSFPInterface.Host(pane)
             pane.oConnect.ConnectCheckFirmAndLogin(pane, acctNum, Nothing)
+            ' The pane opens on the sign-up page (no portal account), the login page or the choose-a-client note.
+            If Not pane.oConnect.bFirmHasSFPAccount Then
+                pane.oConnect.ShowSFPSignUp()
+            ElseIf Not pane.oConnect.bPortalLoginStatus Then
+                pane.oConnect.ShowSFPLoginPage(True, "")
+            Else
+                pane.oConnect.ShowSFPSelectClientMessage()
+            End If
             ApplicationState.FrmTreeView.PortalLoginStatusLBL.Text = If(pane.oConnect.bPortalLoginStatus, "Logged in", "Logged out")
             ApplicationState.FrmTreeView.LogInOutLink.Text = If(pane.oConnect.bPortalLoginStatus, "Log Out", "Log In")
         Catch ex As Exception
@@ -319,6 +328,21 @@ Public Class FrmMain
     Private Sub BGWorkerGetDirs_DoWork(sender As Object, e As DoWorkEventArgs) Handles BGWorkerGetDirs.DoWork
         LoadSearchList()
     End Sub
+
+    ''' <summary>The function keys the menu names: F1 help, F2 new cabinet, F3 new drawer, F4 new folder.</summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As Message, keyData As Keys) As Boolean
+        Dim top As FrmTopMenu = ApplicationState.FrmTopMenu
+        Dim item As ToolStripItem = Nothing
+        Select Case keyData
+            Case Keys.F1 : item = top.HelpSystemF1ToolStripMenuItem
+            Case Keys.F2 : item = top.NewCabinetF2ToolStripMenuItem
+            Case Keys.F3 : item = top.NewDrawerF3ToolStripMenuItem
+            Case Keys.F4 : item = top.NewFolderF4ToolStripMenuItem
+        End Select
+        If item Is Nothing Then Return MyBase.ProcessCmdKey(msg, keyData)
+        item.PerformClick()
+        Return True
+    End Function
 
     Private Sub FrmMain_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         My.Settings.Save()

@@ -234,8 +234,8 @@ Partial Public Class FrmTopMenu
             FileOpen(iFile, snName, OpenMode.Output)
             FileClose(iFile)
 
-            ' The quotes keep a path with spaces together as one argument to the shell.
-            Process.Start("""" & snName & """")
+            ' Opened in the editor the system keeps for text files.
+            FrmListView.OpenDocument(snName)
         Catch ex As Exception
             MsgBox("Unable to create file: " & ex.Message & ".", MsgBoxStyle.Critical, "File Error")
         End Try
@@ -429,11 +429,13 @@ Partial Public Class FrmTopMenu
         ms = Clipboard.GetData("Preferred DropEffect")
 
         If ms IsNot Nothing Then
+            ' Mono hands back the very stream Cut wrote, still at its end: read it from the start.
+            ms.Position = 0
             ms.Read(bytes, 0, bytes.Length)
         End If
 
         Dim test As System.Collections.Specialized.StringCollection
-        test = Clipboard.GetFileDropList()
+        test = DragDropDDM.FileList(Clipboard.GetDataObject())
 
         ' With no file-drop list, the paste falls back to folders held by the SFP files window. If
         ' that window is Nothing, nothing is pasted.

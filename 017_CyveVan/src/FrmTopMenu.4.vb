@@ -389,6 +389,7 @@ Partial Public Class FrmTopMenu
             filename = Mid(path, index)
         Else
             index = path.IndexOf("\\") 'tests for UNC name
+            If index < 0 Then index = path.IndexOf("/") 'a rooted path on Mono
             filename = Mid(path, index + 1)
         End If
 

@@ -55,6 +55,13 @@ Partial Public Class FrmTopMenu
         ARCHIVERBTN.Visible = Not archive
         ViewArchive.Visible = Not archive
         ViewWorkingCabinet.Visible = archive
+        ' The setup items the designer leaves hidden or off: custom folders, e-mail, update manager,
+        ' the full-tree refresh and the other views.
+        CustomFoldersToolStripMenuItem.Enabled = True
+        EmailToolStripMenuItem1.Enabled = True
+        For Each item As ToolStripItem In New ToolStripItem() {EmailToolStripMenuItem1, UpdateManagerToolStripMenuItem, RefreshFullTreeToolStripMenuItem, TabViewToolStripMenuItem}
+            item.Visible = True
+        Next
         If DdmTree1 IsNot Nothing Then
             If archive Then
                 SetToolStripLevel(DdmTree1.SelectedNode, If(DdmTree1.SelectedNode Is Nothing, 0, DdmTree1.SelectedNode.Level))
@@ -154,7 +161,10 @@ Partial Public Class FrmTopMenu
     End Sub
 
     Private Sub SFPSetupOptionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SFPSetupOptionsToolStripMenuItem.Click
-        If ApplicationState.FrmLanraFen IsNot Nothing Then ApplicationState.FrmLanraFen.CallCalneLixfromConnect("")
+        ' The settings window needs a signed-in preparer: signed out, the pane's login page is shown.
+        Dim pane = ApplicationState.FrmLanraFen
+        If pane Is Nothing Then Exit Sub
+        If pane.oConnect.bPortalLoginStatus Then pane.CallCalneLixfromConnect("") Else pane.oConnect.ShowSFPLoginPage(True, "")
     End Sub
 
     Private Sub TSB_Scan_Click(sender As Object, e As EventArgs) Handles TSB_Scan.Click

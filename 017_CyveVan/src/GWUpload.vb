@@ -30,7 +30,7 @@ Partial Public Class GWUpload
         login = userName
         pw = password
         gwJobs = passedS
-
+        UploadGWJobsA()
     End Sub
 
     ''' <summary>
@@ -170,8 +170,23 @@ Partial Public Class GWUpload
         Me.Close()
     End Sub
 
+    ''' <summary>
+    ''' Reads the jobs of the string DorteMexJob and DorteMexBatch build: records
+    ''' "client|folder|type|zip|tokens|e-mail|client ID" joined by "&lt;", the folder being the client's
+    ''' DorteMex folder relative to the data path. A batch record has no e-mail or ID: its client
+    ''' name stands for the ID (the batch matches the uploaded ones by name).
+    ''' </summary>
     Private Sub UploadGWJobsA()
-
+        Dim jobs As New List(Of GWJobToSend)
+        For Each record As String In gwJobs.Split("<"c)
+            Dim fields() As String = record.Split("|"c)
+            If fields.Length < 5 Then Continue For
+            jobs.Add(New GWJobToSend With {.clientName = fields(0), .jobType = fields(2), .ZipFile = fields(3),
+                     .emailAddress = If(fields.Length > 5, fields(5).Trim(), ""),
+                     .encSSN = If(fields.Length > 6 AndAlso fields(6) <> "", fields(6), fields(0)),
+                     .downloadFolder = ApplicationState.FrmMain.dataPath.TrimEnd("\"c) & "\" & fields(1)})
+        Next
+        _gwJobs = jobs.ToArray()
     End Sub
 
 End Class

@@ -4,12 +4,12 @@ Imports System.Text
 ''' <summary>
 ''' Stand-in for the TWAIN scanner dialog (a device: no scanner here). It "scans" one blank page
 ''' per sheet into a new PDF in the chosen folder, under the name the user types (sScanFileName is
-''' its full path), as the scanner driver would hand the pages over.
+''' its file name, which the callers join to the folder), as the scanner driver would hand the pages over.
 ''' </summary>
 Public Class Scan
     Inherits Form
 
-    ''' <summary>The PDF written by the last scan ("" when none).</summary>
+    ''' <summary>The name of the PDF written by the last scan ("" when none).</summary>
     Public sScanFileName As String = ""
     Private ReadOnly folder As String
     Private ReadOnly NameTXT As New TextBox With {.Location = New Point(12, 32), .Width = 260, .Text = "Scan"}
@@ -57,7 +57,7 @@ Public Class Scan
         Try
             Dim sides As Integer = Math.Max(1, pages) * If(duplex, 2, 1)
             File.WriteAllBytes(target, BlankPdf(sides))
-            sScanFileName = target
+            sScanFileName = Path.GetFileName(target)
             Return 0
         Catch ex As Exception
             MsgBox("The scan could not be saved: " & ex.Message, MsgBoxStyle.Critical, "Scan")

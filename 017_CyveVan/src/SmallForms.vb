@@ -169,7 +169,7 @@ Public Class Backup
     Private ReadOnly TargetTXT As New TextBox With {.Location = New Point(12, 52), .Width = 330}
     Friend WithEvents BrowseBTN As New Button With {.Text = "...", .Location = New Point(348, 50), .Width = 30}
     Friend WithEvents OKBTN As New Button With {.Text = "&Backup", .Location = New Point(222, 84)}
-    Private ReadOnly CancelBTN As New Button With {.Text = "&Close", .Location = New Point(303, 84), .DialogResult = DialogResult.Cancel}
+    Friend WithEvents CancelBTN As New Button With {.Text = "&Close", .Location = New Point(303, 84), .DialogResult = DialogResult.Cancel}
     Private ReadOnly StatusLBL As New Label With {.Location = New Point(12, 88), .AutoSize = True}
 
     ''' <summary>Asks whether an existing file is overwritten; the dialog by default.</summary>
@@ -202,18 +202,23 @@ Public Class Backup
         End Get
     End Property
 
+    ''' <summary>The window is shown modeless (beside the manager), so Close closes it itself.</summary>
+    Private Sub CancelBTN_Click(sender As Object, e As EventArgs) Handles CancelBTN.Click
+        Close()
+    End Sub
+
     Private Sub BrowseBTN_Click(sender As Object, e As EventArgs) Handles BrowseBTN.Click
         Using dlg As New FolderBrowserDialog With {.SelectedPath = TargetTXT.Text}
             If dlg.ShowDialog(Me) = DialogResult.OK Then TargetTXT.Text = dlg.SelectedPath
         End Using
     End Sub
 
-    ''' <summary>Copies SourceFolder into target\(folder name); returns the number of files written.</summary>
+    ''' <summary>Copies SourceFolder into target\(the tree folder's name, e.g. the client); returns the number of files written.</summary>
     Public Function RunBackup(target As String) As Integer
         Dim source As String = SourceFolder.TrimEnd("\"c, "/"c)
         Dim answerAll As BackupOverwrite.OverwriteResult? = Nothing
         Dim count As Integer = 0
-        Dim dest As String = Path.Combine(target, Path.GetFileName(source))
+        Dim dest As String = Path.Combine(target, nodePath.Split({"\"c}, StringSplitOptions.RemoveEmptyEntries).Last())
         For Each f As String In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
             Dim t As String = Path.Combine(dest, f.Substring(source.Length).TrimStart("\"c, "/"c))
             Directory.CreateDirectory(Path.GetDirectoryName(t))

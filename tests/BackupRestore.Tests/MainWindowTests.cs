@@ -53,6 +53,27 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void LearnMore_OpensTheProductPage()
+        {
+            // The desktop's opener is a script that writes down what it was given.
+            string dir = SampleInstall.TempFolder(), opened = Path.Combine(dir, "opened.txt"), opener = Path.Combine(dir, "opener.sh");
+            File.WriteAllText(opener, "#!/bin/sh\necho \"$1\" > '" + opened + "'\n");
+            Process.Start("chmod", "+x " + opener).WaitForExit();
+            string before = Environment.GetEnvironmentVariable("DOCUMENT_OPENER");
+            Environment.SetEnvironmentVariable("DOCUMENT_OPENER", opener);
+            try
+            {
+                using (var window = Open(SecurityMode.ALL))
+                    typeof(Form1).GetMethod("manualSFPLearnMoreLink_LinkClicked", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(window, new object[] { null, null });
+                var wait = Stopwatch.StartNew();
+                while (!File.Exists(opened) && wait.Elapsed < TimeSpan.FromSeconds(10))
+                    System.Threading.Thread.Sleep(100);
+                Assert.StartsWith("https://", File.ReadAllText(opened));
+            }
+            finally { Environment.SetEnvironmentVariable("DOCUMENT_OPENER", before); }
+        }
+
+        [Fact]
         public void BackupButton_BacksUpToTheRecentFolderPicked_WhichComesFirstInTheList()
         {
             string picked = SampleInstall.TempFolder(), other = SampleInstall.TempFolder();

@@ -37,7 +37,12 @@ Public Class JobsTests
                                                    done.Set()
                                                End Sub
         Assert.True(SingleInstanceListener.SendToFirstInstance({"123456789", "x y"}))
-        Assert.True(done.WaitOne(5000))
+        ' The first start raises it on its windows' thread when it has one: pump that thread meanwhile.
+        Dim deadline = Date.Now.AddSeconds(5)
+        Do Until done.WaitOne(20) OrElse Date.Now > deadline
+            Application.DoEvents()
+        Loop
+        Assert.True(done.WaitOne(0))
         Assert.Equal({"123456789", "x y"}, received)
         SingleInstanceListener.PortFile = defaultPortFile
         ' The first start then shows that client.
@@ -105,7 +110,7 @@ Public Class JobsTests
         Dim pdf = Path.Combine(main.WCDataPath, "duplex.pdf")
         Using scanner As New Scan()
             Assert.Equal(0L, scanner.StartScan(3, pdf, True))
-            Assert.Equal(pdf, scanner.sScanFileName)
+            Assert.Equal(Path.GetFileName(pdf), scanner.sScanFileName)
         End Using
         Dim reader As New iTextSharp.text.pdf.PdfReader(pdf)
         Assert.Equal(6, reader.NumberOfPages)
@@ -120,7 +125,8 @@ Public Class JobsTests
         Dim target = Path.Combine(main.taxDir, "BACKUP")
         Using backup As New Backup(tree.SelectedNode.FullPath)
             Assert.Equal(1, backup.RunBackup(target))
-            Dim copy = Directory.GetFiles(target, "Engagement letter.txt", SearchOption.AllDirectories).Single()
+            Dim copy = Path.Combine(target, "Smith, John (6789)", "2024", "Engagement letter.txt")
+            Assert.True(File.Exists(copy))
             File.WriteAllText(copy, "kept")
             backup.AskOverwrite = Function(f) BackupOverwrite.OverwriteResult.No
             Assert.Equal(0, backup.RunBackup(target))

@@ -1,0 +1,88 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports CyveVan
+Imports Ionic.Zip
+Imports Xunit
+
+' The documents manager's DorteMex jobs, through its dialogs as the program joins them, on the sample
+' folder and against the services stand-in.
+Public Class DorteMexTests
+
+    ''' <summary>The job list (GW.CFG) split into its fields.</summary>
+    Private Shared Function JobList(main As FrmMain) As String()()
+        Return File.ReadAllLines(Path.Combine(main.dbfPath, "GW.CFG")).Select(Function(l) l.Split({"><"}, StringSplitOptions.None)).ToArray()
+    End Function
+
+    ''' <summary>A client's DorteMex folder under the data path holding the zip of one scanned PDF.</summary>
+    Private Shared Function ZipIn(main As FrmMain, relative As String) As String
+        Dim folder = main.dataPath & relative
+        Directory.CreateDirectory(folder)
+        File.WriteAllBytes(folder & "\W2.pdf", Scan.BlankPdf(1))
+        Using zip As New ZipFile
+            zip.AddFile(folder & "\W2.pdf", "")
+            zip.Save(folder & "\gwtosend.zip")
+        End Using
+        Return folder & "\gwtosend.zip"
+    End Function
+
+    Private Shared Function Upload(jobs As String) As String()
+        Using dialog As New GWUpload(jobs, "gwuser", "gwpass")
+            dialog.Show()
+            WaitFor(Function() CType(Field(dialog, "CloseBTN"), Button).Text = "&Close")
+            Return dialog.uploaded
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub SingleJobFromTheTreeIsSentForTheClientWithItsType()
+        Services.Start()
+        Dim main = LoadMain()
+        Dim zip = ZipIn(main, "9\00ECB570\documents\DorteMex")
+        ' The string DorteMexJob builds: folder|DorteMex path|add-on code|zip|tokens|e-mail|client ID.
+        Dim uploaded = Upload("Smith, John (6789)|9\00ECB570\DOCUMENTS\DORTEMEX|1|" & zip & "|2|me@firm.example|00ECB570")
+        Assert.Equal({"00ECB570"}, uploaded)
+        Dim job = JobList(main).Single()
+        Assert.Equal({main.dataPath & "9\00ECB570\DOCUMENTS\DORTEMEX", "Pending", "ORGANIZE_TRADES"}, {job(1), job(2), job(5)})
+    End Sub
+
+    <Fact>
+    Public Sub BatchUploadSendsEveryClientUnderItsName()
+        Services.Start()
+        Dim main = LoadMain()
+        Dim green = ZipIn(main, "GREEN, BOB\DorteMex")
+        Dim white = ZipIn(main, "WHITE, AMY\DorteMex")
+        ' The records DorteMexBatch builds (name|DorteMex path|type|zip|tokens| ), joined by "<".
+        Dim uploaded = Upload("GREEN, BOB|GREEN, BOB\DORTEMEX|2|" & green & "|2| <WHITE, AMY|WHITE, AMY\DORTEMEX|0|" & white & "|1| ")
+        ' The batch takes the uploaded clients off its list by these names.
+        Assert.Equal({"GREEN, BOB", "WHITE, AMY"}, uploaded)
+        Assert.Equal({"POPULATE", "ORGANIZE"}, JobList(main).Select(Function(j) j(5)))
+    End Sub
+
+    <Fact>
+    Public Sub StatusScreenMarksAFinishedJobCompletedAndItsResultDownloadsAgainOnRequest()
+        Services.Start()
+        Dim main = LoadMain()
+        Dim zip = ZipIn(main, "1\C996EDA3\documents\DorteMex")
+        Upload("Jones, Mary (4321)|1\C996EDA3\documents\DorteMex|0|" & zip & "|1||C996EDA3")
+        Dim status As New DortemexStatus
+        Try
+            ' The screen's start signs in and checks the pending jobs (as Refresh does).
+            status.Show()
+            WaitFor(Function() JobList(main).Single()(2) = "Completed")
+            Dim jobs = CType(Field(status, "JobsLVW"), ListView)
+            WaitFor(Function() jobs.Items.Count = 1 AndAlso jobs.Items(0).SubItems(2).Text = "Completed")
+            ' Download, then download again after the results are gone.
+            For Each attempt In {1, 2}
+                Dim result = main.dataPath & "1\C996EDA3\documents\DorteMex\W2.pdf"
+                File.Delete(result)
+                Using download As New GWDownload({jobs.Items(0)}, "gwuser", "gwpass")
+                    download.Show()
+                    WaitFor(Function() CType(Field(download, "DownloadLBL"), Label).Text = "Download Complete")
+                End Using
+                Assert.True(File.Exists(result))
+            Next
+        Finally
+            status.Dispose()
+        End Try
+    End Sub
+End Class

@@ -1,0 +1,251 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports CyveVan
+Imports WeifenLuo.WinFormsUI.Docking
+Imports Xunit
+
+' The cabinet tree, the views, the portal items and the setup jobs of the top menu, run through its
+' own handlers on the sample folder; the program's input boxes and messages are answered as a user would.
+Public Class TreeViewsSetupTests
+
+    Public Sub New()
+        ' The portal stand-in (the program reads it from its .config, which the test host lacks).
+        If Environment.GetEnvironmentVariable("SFP_API_URL") Is Nothing Then Environment.SetEnvironmentVariable("SFP_API_URL", "http://127.0.0.1:61372/api/")
+    End Sub
+
+    Private Shared Function Field(form As Object, name As String) As Object
+        Dim t As Type = form.GetType()
+        Do
+            For Each n In {"_" & name, name}
+                Dim f = t.GetField(n, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+                If f IsNot Nothing Then Return f.GetValue(form)
+            Next
+            t = t.BaseType
+        Loop
+    End Function
+
+    Private Shared Sub Click(name As String)
+        DirectCast(Field(ApplicationState.FrmTopMenu, name), ToolStripItem).PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Answers the dialogs the program opens (on any thread) until disposed: the first with a text box gets
+    ''' the next of texts typed in; each is closed with its first button. What they said is kept in Shown.
+    ''' </summary>
+    Private Class Answering
+        Implements IDisposable
+        Public ReadOnly Shown As New List(Of String)
+        Private ReadOnly texts As Queue(Of String)
+        Private ReadOnly timer As New Threading.Timer(AddressOf Tick)
+
+        Public Sub New(ParamArray texts As String())
+            Me.texts = New Queue(Of String)(texts)
+            timer.Change(100, 100)
+        End Sub
+
+        Private Sub Tick(state As Object)
+            Dim dlg = Application.OpenForms.Cast(Of Form).LastOrDefault(Function(f) f.Modal)
+            If dlg Is Nothing Then Exit Sub
+            ' A dialog closing meanwhile, or this helper disposed, ends the tick quietly.
+            Try
+                timer.Change(-1, -1)
+                dlg.Invoke(Sub()
+                           Dim all = Descendants(dlg).ToList()
+                           SyncLock Shown
+                               ' A message box draws its text: it is read from the dialog's own fields.
+                               Dim own = dlg.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.DeclaredOnly).Where(Function(f) f.FieldType Is GetType(String))
+                               Shown.Add(String.Join(" ", all.OfType(Of Label).Select(Function(l) l.Text).Concat(own.Select(Function(f) CStr(f.GetValue(dlg))))))
+                           End SyncLock
+                           Dim box = all.OfType(Of TextBox).FirstOrDefault()
+                           If box IsNot Nothing AndAlso texts.Count > 0 Then box.Text = texts.Dequeue()
+                           Dim ok = all.OfType(Of Button).FirstOrDefault()
+                           If ok IsNot Nothing Then ok.PerformClick() Else dlg.Close()
+                       End Sub)
+                timer.Change(100, 100)
+            Catch ex As Exception When TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is InvalidOperationException
+            End Try
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            timer.Dispose()
+        End Sub
+    End Class
+
+    Private Shared Iterator Function Descendants(c As Control) As IEnumerable(Of Control)
+        For Each child As Control In c.Controls
+            Yield child
+            For Each d In Descendants(child)
+                Yield d
+            Next
+        Next
+    End Function
+
+    Private Shared Function RootTexts(tree As TreeView) As String()
+        Return tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).OrderBy(Function(t) t).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ArchiveViewAndBackSwitchTheCabinetShown()
+        Dim main = LoadMain()
+        Click("ViewArchive")
+        Assert.Equal(ApplicationState.WhichDDM.ArchiveCabinet, ApplicationState.SelectedDDM)
+        Assert.Equal({"CLIENTS"}, RootTexts(main.DdmTree1))
+        Assert.Equal("Archive Cabinet", ApplicationState.FrmTreeView.Text)
+        Click("ViewWorkingCabinet")
+        Assert.Equal(ApplicationState.WhichDDM.WorkingCabinet, ApplicationState.SelectedDDM)
+        Assert.Equal(3, main.DdmTree1.Nodes.Count)
+    End Sub
+
+    <Fact>
+    Public Sub NewCabinetDrawerAndFolderAreMadeWhereChosen()
+        Dim main = LoadMain()
+        Click("ViewArchive")
+        Dim tree = main.DdmTree1
+        Assert.NotEqual(IntPtr.Zero, tree.Handle)
+        Using New Answering("Estates", "Trusts", "Docs")
+            Click("TSB_New_Cabinet")
+            Click("TSB_New_Drawer")
+            Click("TSB_New_Folder")
+        End Using
+        Assert.True(Directory.Exists(Path.Combine(main.extPath, "Estates", "Trusts", "Docs")))
+        Assert.Equal("Estates\Trusts\Docs", tree.SelectedNode.FullPath)
+        ' A name already in the cabinet is refused and chosen instead.
+        Dim answers As New Answering("CLIENTS")
+        Using answers
+            Click("TSB_New_Cabinet")
+        End Using
+        Assert.Contains(answers.Shown, Function(s) s.Contains("already exists"))
+        Assert.Equal("CLIENTS", tree.SelectedNode.FullPath)
+        Click("ViewWorkingCabinet")
+    End Sub
+
+    <Fact>
+    Public Sub RefreshFullTreeShowsFoldersMadeOutsideTheManager()
+        Dim main = LoadMain()
+        Click("ViewArchive")
+        Directory.CreateDirectory(Path.Combine(main.extPath, "Payroll"))
+        Assert.DoesNotContain("Payroll", RootTexts(main.DdmTree1))
+        Click("RefreshFullTreeToolStripMenuItem")
+        Assert.Contains("Payroll", RootTexts(main.DdmTree1))
+        Click("ViewWorkingCabinet")
+    End Sub
+
+    <Fact>
+    Public Sub CustomFoldersAreAddedToEveryClient()
+        Dim main = LoadMain()
+        main.MySyncContext = New WindowsFormsSynchronizationContext()
+        Dim answers As New Answering()
+        Using answers
+            Call New CustomFolders().BuildAllDirectory(main.dataPath)
+            Dim deadline = Date.Now.AddSeconds(20)
+            Do While answers.Shown.Count = 0 AndAlso Date.Now < deadline
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+        End Using
+        Assert.Contains(answers.Shown, Function(s) s.Contains("custom folders have been added"))
+        For Each client In Directory.GetDirectories(main.WCDataPath, "*", SearchOption.TopDirectoryOnly).SelectMany(Function(d) Directory.GetDirectories(d))
+            Assert.True(Directory.Exists(Path.Combine(client, "documents", "2024", "Returns")), client)
+            Assert.True(Directory.Exists(Path.Combine(client, "documents", "Correspondence")), client)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub OtherViewsDockThePanesAsNamed()
+        Dim main = LoadMain()
+        Dim portal As DockContent = ApplicationState.DockPanel1.Contents.OfType(Of FrmSFPInterface).Single()
+        Click("TVVerticalToolStripMenuItem")
+        Assert.Equal(DockState.DockLeft, ApplicationState.FrmTreeView.DockState)
+        Assert.Equal(DockState.DockRight, portal.DockState)
+        Click("TVHorizontalToolStripMenuItem")
+        Assert.Equal(DockState.DockBottom, portal.DockState)
+        Click("TVTabOnlyToolStripMenuItem")
+        Assert.Equal(DockState.Document, ApplicationState.FrmTreeView.DockState)
+        Assert.Equal(DockState.Document, portal.DockState)
+        Assert.Equal(DockState.Document, ApplicationState.FrmListView.DockState)
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveButtonOffersTheWorkingCabinetClients()
+        Dim main = LoadMain()
+        main.OpenClient("123456789")
+        Click("ARCHIVERBTN")
+        Dim archive = Application.OpenForms.OfType(Of DDMARCV.DDMARCV).Last()
+        Dim clients As TreeView = Field(archive, "ClientTVW")
+        Assert.Equal({"Acme Corporation (3333)", "Jones, Mary (4321)", "Smith, John (6789)"}, RootTexts(clients))
+        Assert.Equal("Smith, John (6789)", clients.SelectedNode.Text)
+        archive.Close()
+    End Sub
+
+    <Fact>
+    Public Sub PortalPaneOpensOnItsLoginOrClientPageAndSettings()
+        Dim main = LoadMain()
+        main.IntializeSFPView()
+        Dim pane = ApplicationState.FrmLanraFen
+        Assert.NotNull(pane)
+        Assert.True(pane.oConnect.bFirmHasSFPAccount)
+        If Not pane.oConnect.bPortalLoginStatus Then
+            Assert.NotNull(pane.oConnect.LoginPage)
+            ' Signed out, Setup > SFP Settings shows the login page; signed in, it opens the settings window (030).
+            Click("SFPSetupOptionsToolStripMenuItem")
+            Assert.Empty(Application.OpenForms.OfType(Of CalneLix.CalneLix)())
+            pane.oConnect.LoginPage.Login("preparer1", "Secret#1")
+        End If
+        Click("SFPSetupOptionsToolStripMenuItem")
+        Dim settings = Application.OpenForms.OfType(Of CalneLix.CalneLix).Last()
+        settings.Close()
+    End Sub
+
+    <Fact>
+    Public Sub SetupOptionsKeepTheDorteMexLogin()
+        LoadMain()
+        ApplicationState.DMSSetup = Path.Combine(ApplicationState.exeDir, "DMSSetup.INI")
+        Using options As New SetupOptions()
+            options.Show()
+            DirectCast(Field(options, "AcctTXT"), TextBox).Text = "12345"
+            DirectCast(Field(options, "PwdTXT"), TextBox).Text = "pa ss"
+            DirectCast(Field(options, "OKBTN"), Button).PerformClick()
+        End Using
+        Assert.Contains("ACCT=12345", File.ReadAllText(Path.Combine(ApplicationState.exeDir, "PatchManager.INI")))
+        Assert.DoesNotContain("pa ss", File.ReadAllText(Path.Combine(ApplicationState.exeDir, "PatchManager.INI")))
+        Using again As New SetupOptions()
+            again.Show()
+            Assert.Equal("12345", DirectCast(Field(again, "AcctTXT"), TextBox).Text)
+            Assert.Equal("pa ss", DirectCast(Field(again, "PwdTXT"), TextBox).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EmailSetupChoosesTheTaxProgramsMail()
+        Dim settings = GetType(EmailSetup).Assembly.GetType("CyveVan.My.MySettings").GetProperty("Default").GetValue(Nothing)
+        Dim before As Boolean = settings.emailusesmtp
+        Using setup As New EmailSetup()
+            setup.Show()
+            DirectCast(Field(setup, "SMTPCHK"), CheckBox).Checked = Not before
+            DirectCast(Field(setup, "SaveBTN"), Button).PerformClick()
+        End Using
+        Assert.Equal(Not before, CBool(settings.emailusesmtp))
+        settings.emailusesmtp = before
+    End Sub
+
+    <Fact>
+    Public Sub UpdateManagerListsTheReleaseNotesNewestFirst()
+        LoadMain()
+        File.WriteAllLines(Path.Combine(ApplicationState.exeDir, "SERVPACK", "NOTES", "SP2.txt"), {"Service Pack 2.txt", "Release Date: 2025-01-20"})
+        Using manager As New UpdateManager()
+            Dim notes As ListView = Field(manager, "UpdateNotes")
+            Assert.Equal({"Service Pack 2", "Service Pack 1"}, notes.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+            Assert.Equal("2025-01-20", notes.Items(0).SubItems(1).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HelpOpensTheTopicOfTheCabinetShown()
+        LoadMain()
+        Dim log = Path.Combine(Path.GetTempPath(), "cyvevan-help-" & Guid.NewGuid().ToString("N") & ".log")
+        Environment.SetEnvironmentVariable("NETTOPB_HELPLOG", log)
+        Click("TSB_Help")
+        Assert.StartsWith("help 11459", File.ReadAllText(log))
+    End Sub
+End Class
