@@ -1,13 +1,11 @@
 using System;
 using System.Collections.Generic;
-using System.Diagnostics;
 using System.Linq;
 
 namespace BackupRestore
 {
     /// <summary>
-    /// Lookups for the pricing file names in the PR folder: "&lt;FED|ORG|PRF|state&gt;.&lt;type&gt;[.nnn]", and the
-    /// opening of a folder or web page in the program the system keeps for it.
+    /// Lookups for the pricing file names in the PR folder: "&lt;FED|ORG|PRF|state&gt;.&lt;type&gt;[.nnn]".
     /// </summary>
     public static class Common
     {
@@ -25,21 +23,6 @@ namespace BackupRestore
         public static bool IsState(string code)
         {
             return code != null && States.Contains(code);
-        }
-
-        /// <summary>
-        /// Opens a folder or web address through the shell. Mono hands neither to the shell (it refuses what
-        /// is not a program), so there it goes to the desktop's opener: DOCUMENT_OPENER, else xdg-open.
-        /// </summary>
-        public static void OpenDocument(string target)
-        {
-            if (Type.GetType("Mono.Runtime") == null)
-                Process.Start(target);
-            else
-            {
-                string opener = Environment.GetEnvironmentVariable("DOCUMENT_OPENER");
-                Process.Start(string.IsNullOrEmpty(opener) ? "xdg-open" : opener, "\"" + target.Trim('"') + "\"");
-            }
         }
     }
 }

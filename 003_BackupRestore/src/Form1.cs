@@ -1126,7 +1126,7 @@ namespace BackupRestore
         /// </summary>
         private void manualSFPLearnMoreLink_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
         {
-            Common.OpenDocument(@"https://quillfield.example/products/securefilepro/");
+            ObroLin.Desktop.OpenDocument(@"https://quillfield.example/products/securefilepro/");
         }
 
         /// <summary>

@@ -32,7 +32,7 @@ Public Class CreateExcelFile
             Next
             workbookPart.Workbook.Save()
         End Using
-        OpenDocument(fileName)
+        ObroLin.Desktop.OpenDocument(fileName)
     End Sub
 
     ''' <summary>Writes the tables as an HTML report (title, then one table each) to fileName.</summary>

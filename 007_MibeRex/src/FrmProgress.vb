@@ -92,7 +92,7 @@ Public Overloads Function ShowDialog(ByVal pHnd As IntPtr, ByVal sPassStringToDL
                 ' Plain concatenation, so sPathSend must already end with a path separator.
                 s = sPathSend.Trim + "SchBatch.html"
 
-                OpenDocument(s)
+                ObroLin.Desktop.OpenDocument(s)
 
                 mainWindow.iAmSaving = True
 

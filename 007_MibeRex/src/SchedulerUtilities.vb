@@ -49,20 +49,6 @@ Public Module SchedulerUtilities
         Return Nothing
     End Function
 
-    ''' <summary>
-    ''' Opens a document (a report, a workbook) in the program the system keeps for its type. Mono
-    ''' cannot hand a document to the shell (it refuses a file that is not a program), so there it
-    ''' goes to the desktop's opener: DOCUMENT_OPENER, else xdg-open.
-    ''' </summary>
-    Public Sub OpenDocument(ByVal fileName As String)
-        If Type.GetType("Mono.Runtime") Is Nothing OrElse Environment.OSVersion.Platform <> PlatformID.Unix Then
-            Process.Start(fileName)
-        Else
-            Dim opener As String = Environment.GetEnvironmentVariable("DOCUMENT_OPENER")
-            Process.Start(If(String.IsNullOrEmpty(opener), "xdg-open", opener), """" & fileName.Replace("\"c, IO.Path.DirectorySeparatorChar) & """")
-        End If
-    End Sub
-
     <DllImport("..\FT\NETTOPB.DLL", EntryPoint:="SendBelritecEmail")>
     Private Function SendBelritecEmailBStr(<MarshalAs(UnmanagedType.AnsiBStr)> ByRef SU70 As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef PrepName As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef EmailTo As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef EmailFrom As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef EmailSubject As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef EmailText As String, <MarshalAs(UnmanagedType.AnsiBStr)> ByRef sPassStringToDLL As String) As Integer
     End Function

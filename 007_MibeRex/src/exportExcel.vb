@@ -232,7 +232,7 @@ Module exportExcel
             Try
                 CreateExcelFile.CreateXMLDocument(DT1, htmlFileName, mainForm1.ItemsFile.DirectoryName & "\", sH1text.ToString)
                 If IsNothing(Environment.GetEnvironmentVariable("BelritecHosted")) Then
-                    OpenDocument(htmlFileName)
+                    ObroLin.Desktop.OpenDocument(htmlFileName)
                 Else
                     ' These commands work on the cloud version only
                     Process.Start(Application.StartupPath.TrimEnd("\"c) + "\googleloginbrowser.exe", "file://" & htmlFileName)

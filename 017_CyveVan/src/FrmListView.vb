@@ -81,26 +81,12 @@ Public Class FrmListView
             If TopMenu.CheckPassword(fileName) > 0 Then Continue For
             If fileName.ToUpper.EndsWith(".DLF") Then TopMenu.GetDLFName(fileName)
             Try
-                OpenDocument(fileName)
+                ObroLin.Desktop.OpenDocument(fileName)
                 TopMenu.AddDatInfo(item.SubItems(5).Text, 0, "Document Opened")
             Catch ex As Exception
                 MsgBox("Unable to open " & Path.GetFileName(fileName) & ": " & ex.Message, MsgBoxStyle.Exclamation, "Open Document")
             End Try
         Next
-    End Sub
-
-    ''' <summary>
-    ''' Opens a document in the program the system keeps for its type. Mono hands no document to the
-    ''' shell (it refuses a file that is not a program), so there it goes to the desktop's opener:
-    ''' DOCUMENT_OPENER, else xdg-open.
-    ''' </summary>
-    Public Shared Sub OpenDocument(fileName As String)
-        If Type.GetType("Mono.Runtime") Is Nothing Then
-            Process.Start(New ProcessStartInfo(fileName) With {.UseShellExecute = True})
-        Else
-            Dim opener As String = Environment.GetEnvironmentVariable("DOCUMENT_OPENER")
-            Process.Start(If(String.IsNullOrEmpty(opener), "xdg-open", opener), """" & fileName.Replace("\"c, Path.DirectorySeparatorChar) & """")
-        End If
     End Sub
 
     Private Sub OpenToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles OpenToolStripMenuItem2.Click

@@ -235,7 +235,7 @@ Partial Public Class FrmTopMenu
             FileClose(iFile)
 
             ' Opened in the editor the system keeps for text files.
-            FrmListView.OpenDocument(snName)
+            ObroLin.Desktop.OpenDocument(snName)
         Catch ex As Exception
             MsgBox("Unable to create file: " & ex.Message & ".", MsgBoxStyle.Critical, "File Error")
         End Try

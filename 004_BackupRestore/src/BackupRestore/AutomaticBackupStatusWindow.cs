@@ -214,7 +214,7 @@ namespace BackupRestore {
             try {
                 // Any failure to open the folder, such as a missing or inaccessible path, is shown
                 // to the user rather than thrown.
-                Common.OpenDocument("\"" + backupOutputToFSText.Text + "\"");
+                ObroLin.Desktop.OpenDocument("\"" + backupOutputToFSText.Text + "\"");
             } catch (Exception) {
                 MessageBox.Show("The automatic backup output folder could not be opened.  Make sure that it exists and is accessible from your user account and computer.",
                     "Unable to Open Automatic Backup Output Folder",
