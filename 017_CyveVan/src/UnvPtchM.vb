@@ -48,7 +48,8 @@ Public Class UnvPtchM
     Private connectInfo As connectionInfo
     Private filesToGet() As String
 
-    Const defaultSite As String = "http://patches.example"
+    ' The patch server: the setting PatchSite in PTCHMGR2.exe.config, else the site the code names.
+    Private Shared ReadOnly defaultSite As String = If(System.Configuration.ConfigurationManager.AppSettings("PatchSite"), "http://patches.example")
     Const port As Long = 80
     Const Max_Buffer As Long = 4096
 
@@ -523,7 +524,7 @@ Public Class UnvPtchM
                     ' download here
                     Dim uri As New Uri(defaultSite.Trim() & "/" & connectInfo.serverDir.Trim & "/" & filename.Trim)
                     AddHandler localFile.DownloadProgressChanged, AddressOf DownloadProgressCallback
-                    localFile.DownloadFileAsync(uri, localFileName)
+                    localFile.DownloadFile(uri, localFileName)
                     ' [[ trace
                     Trace.WriteLine(localFileName & " created.")
                     ' ]]

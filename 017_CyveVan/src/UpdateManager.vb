@@ -33,7 +33,8 @@ Public Class UpdateManager
 
         ' TrimEnd gives exactly one backslash whether or not exeDir ends with one.
         Dim srcFolder As String = ApplicationState.exeDir.TrimEnd("\"c) & "\SERVPACK\NOTES"
-        For Each foundFile As String In My.Computer.FileSystem.GetFiles(srcFolder, FileIO.SearchOption.SearchTopLevelOnly, "*.txt")
+        ' The patch manager installs its notes as <patch>.TXT; off Windows the pattern's case counts.
+        For Each foundFile As String In My.Computer.FileSystem.GetFiles(srcFolder, FileIO.SearchOption.SearchTopLevelOnly, "*.txt", "*.TXT")
             objListViewItem = New ListViewItem
 
             Dim sr As System.IO.StreamReader = My.Computer.FileSystem.OpenTextFileReader(foundFile)

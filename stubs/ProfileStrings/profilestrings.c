@@ -1,7 +1,9 @@
 /* Stand-in for Windows' INI-file calls in kernel32.dll (GetPrivateProfileString,
  * WritePrivateProfileString), built as libprofilestrings.so and mapped by the program's .config
  * (<dllmap dll="kernel32">). Paths may hold backslashes; they become slashes. Section and key
- * names match without regard to case. Strings are 8-bit (Mono marshals them as UTF-8). */
+ * names match without regard to case. Strings are 8-bit (Mono marshals them as UTF-8). Also the
+ * string and memory copies the patch manager's (UnvPtchM) callback makes: lstrlenA, lstrcpyA,
+ * RtlMoveMemory. */
 #include <ctype.h>
 #include <stdio.h>
 #include <stdlib.h>
@@ -119,3 +121,7 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
 }
 
 int WritePrivateProfileStringA(const char *s, const char *k, const char *v, const char *f) { return WritePrivateProfileString(s, k, v, f); }
+
+int lstrlenA(const char *s) { return s ? (int)strlen(s) : 0; }
+char *lstrcpyA(char *dest, const char *src) { return strcpy(dest, src ? src : ""); }
+void RtlMoveMemory(void *dest, const void *src, size_t n) { memmove(dest, src, n); }

@@ -266,6 +266,40 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
+    Public Sub SignHandsThePdfToTheSigningProgramAndNotesIt()
+        Dim folder = OpenFolder("Jones")
+        File.WriteAllBytes(Path.Combine(folder, "8879.pdf"), Scan.BlankPdf(1))
+        Top.RefreshListView()
+        SelectDocuments("8879.pdf")
+        ' The signing program (008) beside the tests, as beside the program: the setting SignProgram, added
+        ' to the test host's loaded configuration (Mono's); the pad is the stand-in's.
+        Const hidden = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static Or Reflection.BindingFlags.Instance
+        Dim system = GetType(Configuration.ConfigurationManager).GetProperty("ConfigurationSystem", hidden).GetValue(Nothing)
+        Dim settings = CType(system.GetType().GetProperty("Configuration", hidden).GetValue(system), Configuration.Configuration).AppSettings.Settings
+        settings.Add("SignProgram", Path.Combine(Path.GetDirectoryName(GetType(DocumentsTests).Assembly.Location), "WelraRio.exe"))
+        Environment.SetEnvironmentVariable("STANDIN_SIGNATURE_PAD", "TopazCOM3")
+        ' The user sees the form in the signing program, then ends it.
+        Dim opened As Boolean
+        Dim user = Threading.Tasks.Task.Run(Sub()
+                                                 For i = 1 To 60
+                                                     opened = XDoTool("search --onlyvisible --name ""Signature Stamp - 8879.pdf""") <> ""
+                                                     If opened Then Exit For
+                                                     Threading.Thread.Sleep(500)
+                                                 Next
+                                                 Process.Start("pkill", "-f ""WelraRio.exe CyveVan""").WaitForExit()
+                                             End Sub)
+        Try
+            Click(Top, "TSB_Sign")
+        Finally
+            settings.Remove("SignProgram")
+        End Try
+        user.Wait()
+        Assert.True(opened)
+        Assert.Contains(File.ReadAllLines(Path.Combine(folder, "8879.dat")), Function(l) l.StartsWith("""Document Signed"""))
+        Assert.Empty(prompts.Captions)
+    End Sub
+
+    <Fact>
     Public Sub MergeReportsThePdfLibrarysLockedLicence()
         Dim folder = OpenFolder("Jones")
         Dim first = Path.Combine(folder, "a.pdf")

@@ -15,12 +15,18 @@ Public Module Sample
     Public Function CopySample() As String
         Dim target = Path.Combine(Path.GetTempPath(), "cyvevan-" & Guid.NewGuid().ToString("N"))
         Dim source = Path.Combine(RepoRoot(), "stubs", "CyveVanSample")
-        For Each f In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
-            Dim t = Path.Combine(target, f.Substring(source.Length + 1))
-            Directory.CreateDirectory(Path.GetDirectoryName(t))
-            File.Copy(f, t)
-        Next
+        ' cp keeps the sample's folder links (the patch manager names SERVPACK in three cases).
+        Process.Start("cp", "-r """ & source & """ """ & target & """").WaitForExit()
         Return target
+    End Function
+
+    ''' <summary>Runs xdotool on the tests' display (the other programs' windows); returns what it prints.</summary>
+    Public Function XDoTool(args As String) As String
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit(5000)
+            Return output
+        End Using
     End Function
 
     ''' <summary>The main window (not shown) with the sample's setup read and its panes loaded.</summary>

@@ -241,6 +241,60 @@ Public Class TreeViewsSetupTests
     End Sub
 
     <Fact>
+    Public Sub UpdateRunsThePatchManagerWhichInstallsTheNewerPatchAndItsNote()
+        LoadMain()
+        Dim ddm As String = ApplicationState.exeDir
+        ' The patch manager and its host installed beside the notes, as the tax program has them.
+        Dim config As String = New DirectoryInfo(Path.GetDirectoryName(GetType(Sample).Assembly.Location)).Parent.Name
+        Dim built As String = Path.Combine(RepoRoot(), "017_CyveVan", "PTCHMGR2", "bin", config, "net48")
+        For Each f In Directory.GetFiles(built)
+            File.Copy(f, Path.Combine(ddm, Path.GetFileName(f)))
+        Next
+        File.Copy(GetType(FrmMain).Assembly.Location, Path.Combine(ddm, "CyveVan.exe"))
+        ' The patch server stand-in on a free port, serving patch 2 of DM (the sample holds patch 1).
+        Dim patches As String = Path.Combine(ApplicationState.FrmMain.taxDir, "patches")
+        Directory.CreateDirectory(Path.Combine(patches, "DM"))
+        File.WriteAllText(Path.Combine(patches, "DM", "DM2400002.RTP"), "RN2400002.TXT" & vbLf & "Update 2.txt" & vbLf & "Release Date: 2025-02-01" & vbLf)
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        File.WriteAllText(Path.Combine(ddm, "PTCHMGR2.EXE.config"), File.ReadAllText(Path.Combine(built, "PTCHMGR2.EXE.config")).Replace("127.0.0.1:8796", "127.0.0.1:" & port))
+        Dim serverStart As New ProcessStartInfo("node", """" & Path.Combine(RepoRoot(), "stubs", "PatchServer", "server.js") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        serverStart.EnvironmentVariables("PATCH_SERVER_PORT") = port.ToString()
+        serverStart.EnvironmentVariables("PATCH_SERVER_DIR") = patches
+        Dim note As String = Path.Combine(ddm, "SERVPACK", "NOTES", "DM2400002.TXT")
+        Using server As Process = Process.Start(serverStart)
+            Try
+                Using manager As New UpdateManager()
+                    manager.Show()
+                    DirectCast(Field(manager, "UpdateButton"), Button).PerformClick()
+                End Using
+                ' The user clicks Get Updates (enabled once the server has answered): the centre of the button,
+                ' designed at (301, 164) 75x23 in a 470x200 window, which the fonts here scale.
+                Dim until As Date = Date.Now.AddSeconds(60)
+                Do Until File.Exists(note) OrElse Date.Now > until
+                    Dim window As String = XDoTool("search --onlyvisible --name ""^Documents Manager$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault()
+                    Dim size = Text.RegularExpressions.Regex.Match(If(window Is Nothing, "", XDoTool("getwindowgeometry " & window)), "Geometry: (\d+)x(\d+)")
+                    If size.Success Then XDoTool(String.Format("mousemove --window {0} {1} {2} click 1", window, CInt(size.Groups(1).Value) * 338 \ 470, CInt(size.Groups(2).Value) * 175 \ 200))
+                    Threading.Thread.Sleep(1000)
+                Loop
+                Threading.Thread.Sleep(1000)
+            Finally
+                Process.Start("pkill", "-f """ & ddm & "/*PTCHMGR2""").WaitForExit()
+                server.Kill()
+            End Try
+            Assert.True(File.Exists(Path.Combine(ddm, "SERVPACK", "Archive", "DM2400002.RTP")))
+            Assert.Contains("downloaded DM/DM2400002.RTP by 123456", server.StandardOutput.ReadToEnd())
+        End Using
+        Using manager As New UpdateManager()
+            manager.Show()
+            Dim notes As ListView = Field(manager, "UpdateNotes")
+            Assert.Equal({"Update 2", "Service Pack 1"}, notes.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub HelpOpensTheTopicOfTheCabinetShown()
         LoadMain()
         Dim log = Path.Combine(Path.GetTempPath(), "cyvevan-help-" & Guid.NewGuid().ToString("N") & ".log")
