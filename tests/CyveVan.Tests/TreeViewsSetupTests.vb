@@ -255,10 +255,7 @@ Public Class TreeViewsSetupTests
         Dim patches As String = Path.Combine(ApplicationState.FrmMain.taxDir, "patches")
         Directory.CreateDirectory(Path.Combine(patches, "DM"))
         File.WriteAllText(Path.Combine(patches, "DM", "DM2400002.RTP"), "RN2400002.TXT" & vbLf & "Update 2.txt" & vbLf & "Release Date: 2025-02-01" & vbLf)
-        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port As Integer = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
-        probe.Stop()
+        Dim port As Integer = Services.FreePort()
         File.WriteAllText(Path.Combine(ddm, "PTCHMGR2.EXE.config"), File.ReadAllText(Path.Combine(built, "PTCHMGR2.EXE.config")).Replace("127.0.0.1:8796", "127.0.0.1:" & port))
         Dim serverStart As New ProcessStartInfo("node", """" & Path.Combine(RepoRoot(), "stubs", "PatchServer", "server.js") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         serverStart.EnvironmentVariables("PATCH_SERVER_PORT") = port.ToString()

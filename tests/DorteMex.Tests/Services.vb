@@ -21,11 +21,16 @@ Public Class Services
         If instance Is Nothing Then instance = New Services()
     End Sub
 
-    Private Sub New(Optional tokens As Integer = 20)
+    ''' <summary>A port on this machine that nothing listens on.</summary>
+    Public Shared Function FreePort() As Integer
         Dim probe As New TcpListener(IPAddress.Loopback, 0)
         probe.Start()
-        Port = CType(probe.LocalEndpoint, IPEndPoint).Port
+        FreePort = CType(probe.LocalEndpoint, IPEndPoint).Port
         probe.Stop()
+    End Function
+
+    Private Sub New(Optional tokens As Integer = 20)
+        Port = FreePort()
         process = Diagnostics.Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" --port {1} --tokens {2} --process-seconds 0",
             Path.Combine(Folder, "DorteMexServices.exe"), Port, tokens)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         process.StandardOutput.ReadLine()
