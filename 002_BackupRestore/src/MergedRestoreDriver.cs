@@ -62,7 +62,7 @@ namespace BackupRestore
 						BackupSpecification latest = null;
 						foreach (BackupSpecification spec in appConfig.ParentSpecifications)
 						{
-							if (latest == null || latest.BackupDateTime > spec.BackupDateTime)
+							if (latest == null || latest.BackupDateTime < spec.BackupDateTime)
 								latest = spec;
 						}
 
@@ -80,7 +80,7 @@ namespace BackupRestore
 						BackupSpecification latest = null;
 						foreach (BackupSpecification spec in screenSetup.ParentSpecifications)
 						{
-							if (latest == null || latest.BackupDateTime > spec.BackupDateTime)
+							if (latest == null || latest.BackupDateTime < spec.BackupDateTime)
 								latest = spec;
 						}
 

@@ -717,6 +717,11 @@ Partial Public Class Form1
 
     End Sub
 
+    ''' <summary>Batch is the menu of the admin's two batch tools; a click that did not open it opens it.</summary>
+    Private Sub BatchBTN_Click(sender As Object, e As EventArgs) Handles BatchBTN.Click
+        BatchBTN.ShowDropDown()
+    End Sub
+
     Private Sub UndoBatchGeneratedAppointmentsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UndoBatchGeneratedAppointmentsToolStripMenuItem.Click
         If loggedUser.ToLower = "admin" Then
             batchUndo()

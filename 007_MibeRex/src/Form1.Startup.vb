@@ -286,12 +286,19 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' Pauses the file watcher for a second, so that the burst of change notices one save makes
-    ''' reloads the appointment file once.
+    ''' reloads the appointment file once. What another program wrote meanwhile raises no notice
+    ''' (under Mono even a read raises one and starts a pause), so it is loaded when the pause ends.
     ''' </summary>
     Private Sub FileWatcherPauseBW_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles FileWatcherPauseBW.DoWork
+        Dim written As Date = File.GetLastWriteTimeUtc(ItemsFile.FullName)
         FileSystemWatcher1.EnableRaisingEvents = False
         Threading.Thread.Sleep(1000)
         FileSystemWatcher1.EnableRaisingEvents = True
+        e.Result = File.GetLastWriteTimeUtc(ItemsFile.FullName) <> written
+    End Sub
+
+    Private Sub FileWatcherPauseBW_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles FileWatcherPauseBW.RunWorkerCompleted
+        If e.Error Is Nothing AndAlso CBool(e.Result) AndAlso Not iAmSaving Then LoadSCH()
     End Sub
 
     ''' <summary>Checks or unchecks every preparer; the preparer view follows.</summary>

@@ -75,6 +75,11 @@ Public Class FrmSettings
         settings.ConfirmedApptColor = ConfirmedColorBTN.BackColor.ToArgb.ToString
         settings.GroupAppointmentColor = GroupColorBTN.BackColor
         Save(mainWindow.schedDir, mainWindow.loggedUser, settings)
+        ' The calendar takes the new time scale on the hour it shows, as Setup keeps its offset.
+        Dim minutes As Integer = Form1.SchedulerIncrementMinutes(IncrementsCMB.SelectedIndex)
+        Dim offset As Integer = mainWindow.Calendar1.TimeUnitsOffset * CInt(mainWindow.Calendar1.TimeScale) \ minutes
+        mainWindow.Calendar1.TimeScale = CType(minutes, CalendarTimeScale)
+        mainWindow.Calendar1.TimeUnitsOffset = offset
         DialogResult = DialogResult.OK
         Close()
     End Sub

@@ -33,13 +33,13 @@ Public Class RecurrencePattern
         AutoSize = True
         AutoSizeMode = AutoSizeMode.GrowAndShrink
         Padding = New Padding(10)
-        Dim flow As New FlowLayoutPanel With {.FlowDirection = FlowDirection.TopDown, .AutoSize = True}
-        Dim days As New FlowLayoutPanel With {.AutoSize = True}
+        Dim flow As New FlowLayoutPanel With {.FlowDirection = FlowDirection.TopDown, .AutoSize = True, .WrapContents = False}
+        Dim days As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False}
         days.Controls.AddRange(DayCHKs)
-        Dim endRow As New FlowLayoutPanel With {.AutoSize = True}
+        Dim endRow As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False}
         endRow.Controls.Add(New Label With {.Text = "End by", .AutoSize = True, .Anchor = AnchorStyles.Left})
         endRow.Controls.Add(EndDTP)
-        Dim buttons As New FlowLayoutPanel With {.AutoSize = True}
+        Dim buttons As New FlowLayoutPanel With {.AutoSize = True, .WrapContents = False}
         buttons.Controls.AddRange({OKBTN, PreviewBTN, RemoveBTN, CancelBTN})
         flow.Controls.AddRange({DailyRB, days, WeeklyRB, MonthlyRB, MonthlyCMB, endRow, buttons})
         Controls.Add(flow)

@@ -88,9 +88,9 @@ Partial Public Class FrmTopMenu
                 MsgBox(name & " already exists.", MsgBoxStyle.Exclamation, dialogTitle)
                 Exit Sub
             End If
+            ' The rebuild also reads the new folders into the search list.
             ReBuildFullTree(True)
             DdmTree1.selectTreeNodeFromPath("CLIENTS\" & name.Substring(0, 1).ToUpper & "\" & name, False)
-            AddToDirectorySearchList(folder, Nothing, folder, FileType.Dirtype, "CLIENTS\" & name.Substring(0, 1).ToUpper & "\" & name)
             ApplicationState.FrmMain._telemetryLogger.LogAddTag("Client Added", name)
         Catch ex As Exception
             MsgBox("Unable to create the client: " & ex.Message & ".", MsgBoxStyle.Critical, "Folder Error")
@@ -156,8 +156,11 @@ Partial Public Class FrmTopMenu
         TSB_Help.PerformClick()
     End Sub
 
+    ''' <summary>Signed in, takes the saved token's session afresh from the portal and saves it; signed out (or refused), the pane's login page.</summary>
     Private Sub RefreshSSOCredentialsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RefreshSSOCredentialsToolStripMenuItem.Click
-        If ApplicationState.FrmLanraFen IsNot Nothing Then ApplicationState.FrmLanraFen.UpdateSFPApiToken()
+        Dim pane = ApplicationState.FrmLanraFen
+        If pane Is Nothing Then Exit Sub
+        If pane.oConnect.bPortalLoginStatus AndAlso pane.oConnect.LoginSFPCheck() Then pane.UpdateSFPApiToken() Else pane.oConnect.ShowSFPLoginPage(True, "")
     End Sub
 
     Private Sub SFPSetupOptionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SFPSetupOptionsToolStripMenuItem.Click
@@ -181,7 +184,7 @@ Partial Public Class FrmTopMenu
         End Get
     End Property
 
-    ''' <summary>Signs the chosen PDF with the signature pad through the signing program, then notes it in the history.</summary>
+    ''' <summary>Signs the chosen PDF with the signature pad through the signing program; a signed PDF is noted in the history.</summary>
     Private Sub TSB_Sign_Click(sender As Object, e As EventArgs) Handles TSB_Sign.Click
         If DdmListView1.SelectedItems.Count <> 1 OrElse Not DdmListView1.SelectedItems(0).SubItems(5).Text.ToUpper.EndsWith(".PDF") Then
             MsgBox("Please select one PDF document to sign.", MsgBoxStyle.Exclamation, "Sign")
@@ -190,10 +193,12 @@ Partial Public Class FrmTopMenu
         Dim fileName As String = DdmListView1.SelectedItems(0).SubItems(5).Text
         If CheckPassword(fileName) > 0 Then Exit Sub
         Try
+            Dim unsigned As Byte() = File.ReadAllBytes(fileName)
             Using signer As Process = Process.Start(New ProcessStartInfo(SignProgram, "CyveVan """ & fileName & """") With {.UseShellExecute = False})
                 signer.WaitForExit()
             End Using
-            AddDatInfo(fileName, 0, "Document Signed")
+            ' The signing program saves the signed PDF over the chosen one: unchanged, nothing was signed.
+            If Not File.ReadAllBytes(fileName).SequenceEqual(unsigned) Then AddDatInfo(fileName, 0, "Document Signed")
             RefreshListView()
         Catch ex As Exception
             MsgBox("Unable to start the signing program: " & ex.Message, MsgBoxStyle.Critical, "Sign")

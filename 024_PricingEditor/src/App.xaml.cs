@@ -3,7 +3,8 @@ using System.Windows;
 
 namespace PricingEditor {
 	/// <summary>
-	/// Start of the pricing editor: PricingEditor.exe pricingPath product package [record] [mode].
+	/// Start of the pricing editor: PricingEditor.exe pricingPath product package [record] [mode],
+	/// or PricingEditor.exe groups|history pricingFile.
 	/// Organizer (ORG*) and proforma (PRF) products open the print-order window, all others the
 	/// client pricing window. The windows show themselves and shut the program down when closed.
 	/// </summary>
@@ -11,8 +12,17 @@ namespace PricingEditor {
 		protected override void OnStartup(StartupEventArgs e) {
 			base.OnStartup(e);
 			string[] args = e.Args;
+			// PricingEditor.exe groups|history pricingFile: the group editor or the revision
+			// history of one XML pricing file. Both windows hide when closed, which ends the program.
+			if (args.Length == 2 && (args[0].Equals("groups", StringComparison.OrdinalIgnoreCase) || args[0].Equals("history", StringComparison.OrdinalIgnoreCase))) {
+				var pricingData = new PricingData { filePath = args[1], data = BridaVia.TaxDev.Files.Pricing.PricingTools.loadPricing(args[1]) };
+				Window window = args[0].Equals("groups", StringComparison.OrdinalIgnoreCase) ? (Window)new Grouper(pricingData) : new PricingComparer(pricingData);
+				window.IsVisibleChanged += (sender, visible) => { if (!window.IsVisible) Shutdown(); };
+				window.Show();
+				return;
+			}
 			if (args.Length < 3) {
-				MessageBox.Show("Usage: PricingEditor.exe pricingPath product package [record] [mode]", "Pricing Editor");
+				MessageBox.Show("Usage: PricingEditor.exe pricingPath product package [record] [mode]\nor: PricingEditor.exe groups|history pricingFile", "Pricing Editor");
 				Shutdown();
 				return;
 			}

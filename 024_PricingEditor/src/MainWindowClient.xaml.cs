@@ -123,7 +123,7 @@ namespace PricingEditor {
             try {
                 // An empty ddmode keeps the default order. Any error here is ignored so startup
                 // continues.
-                if (!ddmode.Equals("")) formOrder.SelectedItem = FindName(ddmode);
+                if (!ddmode.Equals("")) formOrder.SelectedItem = formOrder.Items.Cast<CustomDropDownItem>().First(x => x.Equals(ddmode));
             } catch { }
 
             //after all that is done, let's attempt to do basic selection

@@ -18,12 +18,14 @@ namespace SignatureStamp
         private readonly CommandLine _commandLine;
         private readonly TopazPad _topaz;
         private readonly Scriptel _scriptel;
+        private readonly SetupOptions _setupOptions = new SetupOptions();
         private bool TopazConnected;
         private bool ScriptelConnected;
 
         private Button cmdApplySig;
         private Button cmdClear;
         private Button cmdClose;
+        private Button cmdSetup;
         private PictureBox PbSignature;
 
         public SignatureCapture() : this(Environment.GetCommandLineArgs().Skip(1).ToArray())
@@ -181,11 +183,23 @@ namespace SignatureStamp
 
         private void CmdClose_Click(object sender, EventArgs e) => CloseSigPad();
 
+        /// <summary>
+        /// The Setup the pad messages point to; a saved setup is probed again.
+        /// </summary>
+        private void CmdSetup_Click(object sender, EventArgs e)
+        {
+            if (_setupOptions.ShowDialog(this) != DialogResult.OK)
+                return;
+            CloseDevices();
+            StartCapture();
+        }
+
         private void InitializeComponent()
         {
             cmdApplySig = new Button();
             cmdClear = new Button();
             cmdClose = new Button();
+            cmdSetup = new Button();
             PbSignature = new PictureBox();
             ((System.ComponentModel.ISupportInitialize)PbSignature).BeginInit();
             SuspendLayout();
@@ -226,6 +240,15 @@ namespace SignatureStamp
             cmdClose.Text = "&Cancel";
             cmdClose.Click += CmdClose_Click;
             // 
+            // cmdSetup
+            // 
+            cmdSetup.Location = new Point(12, 192);
+            cmdSetup.Name = "cmdSetup";
+            cmdSetup.Size = new Size(75, 23);
+            cmdSetup.TabIndex = 3;
+            cmdSetup.Text = "S&etup";
+            cmdSetup.Click += CmdSetup_Click;
+            // 
             // SignatureCapture
             // 
             ClientSize = new Size(418, 227);
@@ -233,6 +256,7 @@ namespace SignatureStamp
             Controls.Add(cmdClear);
             Controls.Add(cmdApplySig);
             Controls.Add(cmdClose);
+            Controls.Add(cmdSetup);
             FormBorderStyle = FormBorderStyle.FixedSingle;
             MaximizeBox = false;
             MinimizeBox = false;

@@ -169,7 +169,18 @@ namespace main.belritec.taxdev.screen
             FixedLengthRecord left2 = (FixedLengthRecord)(object)left;
             FixedLengthRecord right2 = (FixedLengthRecord)(object)right;
 
-            // Every record pair is currently reported as matching.
+            // The records match when their bytes, as FixedLengthRecordIO writes them, are equal.
+            MemoryStream leftBytes = new MemoryStream();
+            MemoryStream rightBytes = new MemoryStream();
+            new FixedLengthRecordIO<T>().Write(left, leftBytes);
+            new FixedLengthRecordIO<T>().Write(right, rightBytes);
+
+            if (!leftBytes.ToArray().SequenceEqual(rightBytes.ToArray()))
+            {
+                this.OnComparisonFailure(new FixedLengthFileComparisonMismatchArgs("Record {0} differs", index));
+                return false;
+            }
+
             return true;
         }
 

@@ -3,7 +3,7 @@ using System;
 namespace BridaVia.TaxDev.Files.LD
 {
     /// <summary>
-    /// Leader dots are parsed and written back but are not drawn.
+    /// Leader dots: a row of DotLength dots, one per column.
     /// </summary>
     public class LDLeaderDots : LDElement
     {
@@ -37,6 +37,11 @@ namespace BridaVia.TaxDev.Files.LD
         #region Methods
         public override void Render(System.Drawing.Graphics g, System.Drawing.Brush b)
         {
+            // One dot in the middle of each of the DotLength columns, 30 pixels apart.
+            for (int i = 0; i < DotLength; i++)
+            {
+                g.FillEllipse(b, this.X + i * 30 + 13, this.Y - 2, 4, 4);
+            }
         }
 
         /// <summary>

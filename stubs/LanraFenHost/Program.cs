@@ -43,9 +43,16 @@ namespace LanraFenHost
             pane.Show(dockPanel, DockState.Document);
 
             pane.oConnect.ConnectCheckFirmAndLogin(pane, account, null);
-            // Without a session the client is only remembered; the login page opens it after sign-in.
+            // Without a session the client is only remembered; the login page opens it after sign-in,
+            // and the host then passes its folders again, as a click on the client in 017's tree does.
             if (args.Length > 4)
-                OpenClient(pane, account, args[4]);
+                OpenClient(pane, account, args[4], dataPath);
+            if (args.Length > 4 && !pane.oConnect.bPortalLoginStatus)
+            {
+                EventHandler signedIn = null;
+                signedIn = (sender, e) => { if (pane.oConnect.bPortalLoginStatus) { Application.Idle -= signedIn; OpenClient(pane, account, args[4], dataPath); } };
+                Application.Idle += signedIn;
+            }
             if (!pane.oConnect.bFirmHasSFPAccount)
                 pane.oConnect.ShowSFPSignUp();
             else if (!pane.oConnect.bPortalLoginStatus)
@@ -55,15 +62,16 @@ namespace LanraFenHost
             return pane;
         }
 
-        /// <summary>Opens the client of a local client folder, as the host's tree does on a click.</summary>
-        public static void OpenClient(FrmLanraFen pane, string account, string clientFolder)
+        /// <summary>Opens the client of a local client folder, as the host's tree does on a click,
+        /// with the tax program's import folder (&lt;data path&gt;/IMPORT) for profile downloads.</summary>
+        public static void OpenClient(FrmLanraFen pane, string account, string clientFolder, string dataPath)
         {
             string folder = Path.GetFullPath(clientFolder).TrimEnd(Path.DirectorySeparatorChar);
             string link = Directory.GetFiles(folder, "*.ddmpsp").FirstOrDefault();
             string portalName = link != null ? Path.GetFileNameWithoutExtension(link) : Path.GetFileName(folder);
             ApplicationState.DdmTreeSelectedClientFolder = Path.GetFileName(folder);
             ApplicationState.DdmTreeSelectedClientFolderPath = folder;
-            pane.oConnect.ConnectSet(portalName, pane, account, Path.GetFileName(folder), folder, folder);
+            pane.oConnect.ConnectSet(portalName, pane, account, Path.GetFileName(folder), folder, folder, false, "", "", "", Path.Combine(dataPath, "IMPORT"));
         }
     }
 }

@@ -67,7 +67,7 @@ function clientModel(c) {
     ExistingPortalName: c.ClientPortalName, ExistingLogin: c.UserName, BusinessEntity: c.BusinessEntity || '', LoginID: c.UserName, IsConnectUser: !!c.IsConnectUser };
 }
 function employeeModel(u) {
-  return { Name: u.First + ' ' + u.Last, AccessLevelID: u.AccessLevelValue === 1 ? 'admin' : 'preparer', LoginID: u.LoginID, Email: u.Email, Activated: !!u.Activated,
+  return { Name: u.First + ' ' + u.Last, AccessLevelID: u.AccessLevelValue === 1 || u.AccessLevelValue === 4 ? 'admin' : 'preparer', LoginID: u.LoginID, Email: u.Email, Activated: !!u.Activated,
     ID: u.ID, First: u.First, Last: u.Last, bShowAccess: true, bShowAccessEnabled: u.AccessLevelValue !== 1, AccessLevelValue: u.AccessLevelValue };
 }
 function folderEntries(prefix) {

@@ -227,12 +227,13 @@ namespace ProScript
       open = false;
       PadSurface closing = surface;
       surface = null;
+      // Dispose, not Close: Mono ignores Close on a window that a later modal dialog disabled.
       if (closing != null && !closing.IsDisposed)
       {
         if (closing.InvokeRequired)
-          closing.BeginInvoke((Action)closing.Close);
+          closing.BeginInvoke((Action)closing.Dispose);
         else
-          closing.Close();
+          closing.Dispose();
       }
     }
 
@@ -264,8 +265,10 @@ namespace ProScript
     {
       if (!PadStandIn.Scriptel)
         throw new IOException("The Scriptel pad was detached.");
-      if (events.TryTake(out Action<IInputListener> next, 100) && open && listener != null)
-        next(listener);
+      // The pad hands over one event at a time, in order, however many threads read it.
+      lock (events)
+        if (events.TryTake(out Action<IInputListener> next, 100) && open && listener != null)
+          next(listener);
     }
 
     /// <summary>A stroke given by a test, in pad screen coordinates.</summary>

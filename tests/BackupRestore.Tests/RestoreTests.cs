@@ -59,33 +59,44 @@ namespace BackupRestore.Tests
         [Fact]
         public void DeltaChain_IsListedMergedAndRestoredWithTheNewestCopy()
         {
+            const string per = SampleInstall.Root + "/PER/MENUEXFD.PER";
             string folder = SampleInstall.TempFolder();
-            string original = File.ReadAllText(BackupTests.ReturnFile);
+            string original = File.ReadAllText(BackupTests.ReturnFile), originalPer = File.ReadAllText(per);
+            File.WriteAllText(per, "first setup");
             var full = BackupTests.ManualFullBackup(folder);
             BackupTests.Run(full);
-            System.Threading.Thread.Sleep(1100);
-            File.WriteAllText(BackupTests.ReturnFile, "second version");
-            var delta = new BackupSpecification { BackupDescription = "Automatic Backup", IsDeltaBackup = true, BackupFSDestination = folder, PreviousBackupFilePath = full.ZipFilePath };
-            BackupTests.Run(delta);
-            Assert.Equal(new[] { "123456789" }, delta.BackupReturns.Select(r => r.Id));
+            var chain = new[] { full };
+            foreach (string version in new[] { "second", "third" })
+            {
+                System.Threading.Thread.Sleep(1100);
+                File.WriteAllText(BackupTests.ReturnFile, version + " version");
+                File.WriteAllText(per, version + " setup");
+                var delta = new BackupSpecification { BackupDescription = "Automatic Backup", IsDeltaBackup = true, BackupFSDestination = folder, PreviousBackupFilePath = chain.Last().ZipFilePath };
+                BackupTests.Run(delta);
+                Assert.Equal(new[] { "123456789" }, delta.BackupReturns.Select(r => r.Id));
+                chain = chain.Concat(new[] { delta }).ToArray();
+            }
             File.WriteAllText(BackupTests.ReturnFile, "changed after the backups");
+            File.WriteAllText(per, "changed after the backups");
 
             // The main window walks the chain back from the chosen delta backup to the full one.
-            var chosen = BackupSpecification.ExtractAndDeserialize(delta.ZipFilePath);
-            chosen.ZipFilePath = delta.ZipFilePath;
+            var chosen = BackupSpecification.ExtractAndDeserialize(chain[2].ZipFilePath);
+            chosen.ZipFilePath = chain[2].ZipFilePath;
             using (var window = new Form1())
             {
                 var merge = typeof(Form1).GetMethod("BuildMergedRestoreSpecification", BindingFlags.NonPublic | BindingFlags.Instance);
                 var merged = (MergedSpecification)merge.Invoke(window, new object[] { chosen });
-                Assert.Equal(new[] { delta.ZipFilePath, full.ZipFilePath }, merged.SourceSpecifications.Select(s => s.ZipFilePath));
+                Assert.Equal(chain.AsEnumerable().Reverse().Select(s => s.ZipFilePath), merged.SourceSpecifications.Select(s => s.ZipFilePath));
                 Assert.Equal(2, merged.BackupReturns.Count);
 
                 // Oldest first, so the newest copy is extracted last.
                 var restore = RestoreAll(merged, merged.SourceSpecifications.AsEnumerable().Reverse().ToArray());
                 Restore(new MergedRestoreDriver(restore));
             }
-            Assert.Equal("second version", File.ReadAllText(BackupTests.ReturnFile));
+            Assert.Equal("third version", File.ReadAllText(BackupTests.ReturnFile));
+            Assert.Equal("third setup", File.ReadAllText(per));
             File.WriteAllText(BackupTests.ReturnFile, original);
+            File.WriteAllText(per, originalPer);
         }
     }
 }

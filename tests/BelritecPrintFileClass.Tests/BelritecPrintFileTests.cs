@@ -65,6 +65,31 @@ namespace BelritecPrintFileClass.Tests
 		}
 
 		[Test]
+		public void SavedEncryptedFileReadsBackToTheSameFormsAndFields()
+		{
+			var original = new BelritecPrintFile(SamplePath, "2015");
+			var path = Path.Combine(_dir, "00ECB570.PI6");
+			original.save(path);
+			Assert.AreNotEqual(File.ReadAllBytes(SamplePath).Take(22), File.ReadAllBytes(path).Take(22));
+
+			var copy = new BelritecPrintFile(path, "2016");
+
+			Assert.AreEqual(original.NameOnReturn, copy.NameOnReturn);
+			Assert.AreEqual(original.orgHeaderType, copy.orgHeaderType);
+			Assert.AreEqual(original.orgHeaderEmail, copy.orgHeaderEmail);
+			CollectionAssert.AreEqual(original.MessagePages, copy.MessagePages);
+			CollectionAssert.AreEqual(original.Forms.Keys, copy.Forms.Keys);
+			foreach (var key in original.Forms.Keys)
+			{
+				BelritecPrintFileForm a = original.Forms[key], b = copy.Forms[key];
+				Assert.AreEqual(new[] { a.eNumber, a.instanceNumber, a.flags, a.category, a.groupID, a.extra },
+					new[] { b.eNumber, b.instanceNumber, b.flags, b.category, b.groupID, b.extra }, key);
+				Assert.AreEqual(a.Fields.Values.Select(f => new { f.FieldId, f.FieldData, f.Row, f.Column, f.FontType, f.EFType }),
+					b.Fields.Values.Select(f => new { f.FieldId, f.FieldData, f.Row, f.Column, f.FontType, f.EFType }), key);
+			}
+		}
+
+		[Test]
 		public void NegativeFieldLengthEndsTheFormAndLaterIdsReplaceEarlierOnes()
 		{
 			var writer = new PrintFileWriter();

@@ -65,6 +65,11 @@ namespace BridaVia.TaxDev.Files.LD.Tests
                 // The 20-column line at row 3, column 5 runs from x 138 to 738 at y 135.
                 Assert.Equal(Color.Black.ToArgb(), bmp.GetPixel(400, 135).ToArgb());
                 Assert.Equal(Color.White.ToArgb(), bmp.GetPixel(400, 160).ToArgb());
+                // The 12 leader dots at row 7, column 5: one in each column, from x 150 to 480 at y 350.
+                Assert.Equal(Color.Black.ToArgb(), bmp.GetPixel(150, 350).ToArgb());
+                Assert.Equal(Color.Black.ToArgb(), bmp.GetPixel(480, 350).ToArgb());
+                Assert.Equal(Color.White.ToArgb(), bmp.GetPixel(165, 350).ToArgb());
+                Assert.Equal(Color.White.ToArgb(), bmp.GetPixel(510, 350).ToArgb());
             }
 
             var landscape = new LDFile();

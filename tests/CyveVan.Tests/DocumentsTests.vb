@@ -266,7 +266,7 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
-    Public Sub SignHandsThePdfToTheSigningProgramAndNotesIt()
+    Public Sub SignHandsThePdfToTheSigningProgramAndNotesOnlyASignedOne()
         Dim folder = OpenFolder("Jones")
         File.WriteAllBytes(Path.Combine(folder, "8879.pdf"), Scan.BlankPdf(1))
         Top.RefreshListView()
@@ -278,7 +278,7 @@ Public Class DocumentsTests
         Dim settings = CType(system.GetType().GetProperty("Configuration", hidden).GetValue(system), Configuration.Configuration).AppSettings.Settings
         settings.Add("SignProgram", Path.Combine(Path.GetDirectoryName(GetType(DocumentsTests).Assembly.Location), "WelraRio.exe"))
         Environment.SetEnvironmentVariable("STANDIN_SIGNATURE_PAD", "TopazCOM3")
-        ' The user sees the form in the signing program, then ends it.
+        ' The user sees the form in the signing program, then ends it unsigned.
         Dim opened As Boolean
         Dim user = Threading.Tasks.Task.Run(Sub()
                                                  For i = 1 To 60
@@ -288,14 +288,23 @@ Public Class DocumentsTests
                                                  Next
                                                  Process.Start("pkill", "-f ""WelraRio.exe CyveVan""").WaitForExit()
                                              End Sub)
+        Dim signer = Path.Combine(main.taxDir, "sign.sh")
+        Dim history = Path.Combine(folder, "8879.dat")
         Try
+            Click(Top, "TSB_Sign")
+            user.Wait()
+            Assert.True(opened)
+            Assert.False(File.Exists(history) AndAlso File.ReadAllText(history).Contains("""Document Signed"""))
+            ' A signing program that saves the signed PDF over the chosen one.
+            File.WriteAllText(signer, "#!/bin/sh" & vbLf & "echo '%signed' >> ""$2""" & vbLf)
+            Process.Start("chmod", "+x " & signer).WaitForExit()
+            settings("SignProgram").Value = signer
+            SelectDocuments("8879.pdf")
             Click(Top, "TSB_Sign")
         Finally
             settings.Remove("SignProgram")
         End Try
-        user.Wait()
-        Assert.True(opened)
-        Assert.Contains(File.ReadAllLines(Path.Combine(folder, "8879.dat")), Function(l) l.StartsWith("""Document Signed"""))
+        Assert.Contains(File.ReadAllLines(history), Function(l) l.StartsWith("""Document Signed"""))
         Assert.Empty(prompts.Captions)
     End Sub
 

@@ -121,6 +121,17 @@ Public Class TreeViewsSetupTests
     End Sub
 
     <Fact>
+    Public Sub AddClientListsTheNewClientOnceInTheSearch()
+        LoadMain()
+        Click("ViewArchive")
+        Using New Answering("Green, Bob")
+            Click("AddClientBTN")
+        End Using
+        Assert.Single(ApplicationState.DirectorySearchList, Function(d) d.FileName = "Green, Bob")
+        Click("ViewWorkingCabinet")
+    End Sub
+
+    <Fact>
     Public Sub RefreshFullTreeShowsFoldersMadeOutsideTheManager()
         Dim main = LoadMain()
         Click("ViewArchive")
@@ -195,6 +206,30 @@ Public Class TreeViewsSetupTests
         Click("SFPSetupOptionsToolStripMenuItem")
         Dim settings = Application.OpenForms.OfType(Of CalneLix.CalneLix).Last()
         settings.Close()
+    End Sub
+
+    <Fact>
+    Public Sub RefreshSSOCredentialsTakesTheSessionAfreshOrShowsTheLoginPage()
+        Dim main = LoadMain()
+        main.IntializeSFPView()
+        Dim pane = ApplicationState.FrmLanraFen
+        If Not pane.oConnect.bPortalLoginStatus Then pane.oConnect.LoginPage.Login("preparer1", "Secret#1")
+        ' Signed in again elsewhere: the refresh takes that session's token from the portal.
+        ApiServices.ApiOperations.SetBaseApiCall(pane.Handle, pane.BaseApiUrl, pane.oConnect.AccountNumber, "preparer1", pane.oConnect.loggedInPreparer)
+        Dim code As String = ""
+        Dim session = ApiServices.ApiOperations.AuthenticateUser("preparer1", "Secret#1", code)
+        Click("RefreshSSOCredentialsToolStripMenuItem")
+        Assert.True(pane.oConnect.bPortalLoginStatus)
+        Assert.Equal(session.oUserToken.token, pane.oApiGlobals.oUserToken.token)
+        ' The portal forgets it: the login page. Signed out, the same.
+        ApiServices.ApiOperations.RemoveDDMPreparer(pane.oConnect.loggedInPreparer)
+        Dim shown = pane.oConnect.LoginPage
+        Click("RefreshSSOCredentialsToolStripMenuItem")
+        Assert.False(pane.oConnect.bPortalLoginStatus)
+        Assert.NotSame(shown, pane.oConnect.LoginPage)
+        shown = pane.oConnect.LoginPage
+        Click("RefreshSSOCredentialsToolStripMenuItem")
+        Assert.NotSame(shown, pane.oConnect.LoginPage)
     End Sub
 
     <Fact>

@@ -95,10 +95,11 @@ Partial Public Class SchedulerTests
             d.LastNameTXT.Text = "Weekly"
             d.Show()
             Dim previewed As Integer
-            Dim lastFirst As Boolean
+            Dim lastFirst, buttonsShown As Boolean
             Scheduler.Answering(Sub(f)
                                     Dim pattern = TryCast(f, RecurrencePattern)
                                     If pattern IsNot Nothing Then
+                                        buttonsShown = {pattern.OKBTN, pattern.PreviewBTN, pattern.RemoveBTN, pattern.CancelBTN}.All(Function(b) pattern.RectangleToScreen(pattern.ClientRectangle).Contains(b.RectangleToScreen(b.ClientRectangle)))
                                         pattern.WeeklyRB.Checked = True
                                         pattern.EndDTP.Value = start.Date.AddDays(21)
                                         pattern.PreviewBTN.PerformClick()
@@ -115,6 +116,7 @@ Partial Public Class SchedulerTests
                                 End Sub, Sub() d.RecurrenceBTN.PerformClick())
             Assert.Equal(4, previewed)
             Assert.True(lastFirst)
+            Assert.True(buttonsShown)
             Assert.Equal(Color.Green, d.RecurrenceBTN.ForeColor)
             d.TBSaveAppt.PerformClick()
             Dim series = s.OnDisk.Where(Function(a) a.lastName = "Weekly").ToList
@@ -136,6 +138,62 @@ Partial Public Class SchedulerTests
             Loop
             Assert.Contains("Fay", Shown(s))
         End Using
+    End Sub
+
+    ''' <summary>
+    ''' The program itself, installed beside its schedule folder: another program reads Appts.sch
+    ''' and then adds Fay; a second start with her client ID opens her new appointment in the
+    ''' running window, Ctrl+S saves it and SHUTDOWN closes the window.
+    ''' </summary>
+    <Fact>
+    Public Sub TheRunningProgramReloadsWhatAnotherProgramReadsAndThenWrites()
+        Dim root As String = Path.Combine(Path.GetTempPath, "mibrex-" & Guid.NewGuid.ToString("N"))
+        Dim bin As String = Path.Combine(root, "bin"), sch As String = Path.Combine(root, "schedule", "Appts.sch")
+        Directory.CreateDirectory(bin)
+        Directory.CreateDirectory(Path.GetDirectoryName(sch))
+        For Each f In Directory.GetFiles(Path.GetDirectoryName(GetType(Form1).Assembly.Location))
+            File.Copy(f, Path.Combine(bin, Path.GetFileName(f)))
+        Next
+        Scheduler.WriteAppointments(Path.GetDirectoryName(sch), {Scheduler.Appt(0, "jane", "Ann", "Smith", Scheduler.Today9.AddDays(-1), 60, "")})
+        Dim start = Function(args As String)
+                        Dim info As New ProcessStartInfo("mono", "MibeRex.exe " & args) With {.WorkingDirectory = bin, .UseShellExecute = False}
+                        info.EnvironmentVariables("TMPDIR") = root
+                        info.EnvironmentVariables("LANG") = "en_US.UTF-8"
+                        Return Process.Start(info)
+                    End Function
+        Dim xdotool = Function(args As String)
+                          Dim watch = Stopwatch.StartNew
+                          Do
+                              Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                                  Dim output As String = p.StandardOutput.ReadToEnd
+                                  p.WaitForExit()
+                                  If output <> "" OrElse Not args.StartsWith("search") OrElse watch.ElapsedMilliseconds > 30000 Then Return output
+                              End Using
+                              Threading.Thread.Sleep(200)
+                          Loop
+                      End Function
+        Dim main As Process = start("jane START")
+        Try
+            xdotool("search --onlyvisible --name ""^MibeRex - jane$""")
+            Threading.Thread.Sleep(2000)
+            File.ReadAllBytes(sch) ' under Mono a read is a change notice too: the window reloads and pauses its watcher
+            Threading.Thread.Sleep(300)
+            Dim fay = Scheduler.Appt(1, "jane", "Fay", "Other", Scheduler.Today9.AddDays(1), 30, "987654321")
+            File.AppendAllText(sch, New FileHelpers.FileHelperEngine(Of CYAppointment)().WriteString({fay}), System.Text.Encoding.ASCII)
+            Threading.Thread.Sleep(3000)
+            start("jane 987654321").WaitForExit(30000)
+            xdotool("search --onlyvisible --name ""Appointment Detail""")
+            Threading.Thread.Sleep(1000)
+            xdotool("key ctrl+s")
+            Threading.Thread.Sleep(1000)
+            start("SHUTDOWN").WaitForExit(30000)
+            main.WaitForExit(30000)
+        Finally
+            If Not main.HasExited Then main.Kill()
+        End Try
+        Dim disk = New FileHelpers.FileHelperEngine(Of CYAppointment)(System.Text.Encoding.ASCII).ReadFile(sch)
+        Directory.Delete(root, True)
+        Assert.Equal({"Ann", "Fay", "Fay"}, disk.Select(Function(a) a.firstName.Trim))
     End Sub
 
     <Fact>

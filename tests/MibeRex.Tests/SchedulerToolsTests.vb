@@ -43,6 +43,7 @@ Partial Public Class SchedulerTests
                                     End If
                                 End Sub, Sub() s.Main.SetupBTN.PerformClick())
             Assert.Equal(CalendarTimeScale.ThirtyMinutes, s.Main.Calendar1.TimeScale)
+            Assert.Equal(-8 * 2, s.Main.Calendar1.TimeUnitsOffset) ' still 8:00 AM at the top, now in half hours
             Assert.Contains("8:00 AM", File.ReadAllText(Path.Combine(s.Folder, "jane.dsh")))
             s.Main.Close()
             Dim again As New Form1 With {.StartArguments = {"jane", "START"}}
@@ -132,6 +133,8 @@ Partial Public Class SchedulerTests
     Public Sub AdminBatchCopiesTheRangeToNextYearAndUndoRemovesIt()
         Environment.SetEnvironmentVariable("DOCUMENT_OPENER", "true")
         Using s As New Scheduler("admin")
+            s.Main.BatchBTN.PerformClick()
+            Assert.True(s.Main.BatchBTN.DropDown.Visible)
             Scheduler.Answering(Sub(f)
                                     Dim batch = TryCast(f, FrmBatchSchedule)
                                     If batch IsNot Nothing Then

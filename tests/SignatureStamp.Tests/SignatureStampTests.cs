@@ -2,9 +2,11 @@ using System;
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
+using Microsoft.Win32;
 using ProScript;
 using SignaturePadTests;
 using SignaturePads;
+using WelraRio;
 using Xunit;
 
 [assembly: CollectionBehavior(DisableTestParallelization = true)]
@@ -13,9 +15,16 @@ namespace SignatureStamp.Tests
 {
   public class SignatureStampTests : IDisposable
   {
+    private const string Key = @"SOFTWARE\BridaVia\DDM\eSig";
     private readonly string file = Path.Combine(Path.GetTempPath(), "stamp-" + Guid.NewGuid().ToString("N") + ".sig");
+    private readonly bool hadSettings = Registry.CurrentUser.OpenSubKey(Key) != null;
 
-    public void Dispose() => File.Delete(file);
+    public void Dispose()
+    {
+      File.Delete(file);
+      if (!hadSettings)
+        Registry.CurrentUser.DeleteSubKeyTree(Key, false);
+    }
 
     private SignatureCapture Start(string pad, Modals modals)
     {
@@ -67,6 +76,29 @@ namespace SignatureStamp.Tests
         Assert.Equal("TrueTrue1010TrueTrue6040TrueFalse6040", record[0]);
         Assert.Equal("Qk", record[1].Substring(0, 2));
         Assert.False(device.IsOpen());
+      }
+    }
+
+    [Fact]
+    public void SetupFindsAUsbPadWhereNoPortIsSaved()
+    {
+      Registry.SetValue(@"HKEY_CURRENT_USER\" + Key, "ComPort", "999");
+      using (var modals = new Modals().On("Setup Options", f =>
+      {
+        ((SetupOptions)f).USBRDO.Checked = true;
+        Modals.Click(f, "cmdOK");
+      }))
+      {
+        SignatureCapture capture = Start("Topaz", modals);
+        Modals.PumpUntil(() => modals.Captions.Contains("No Compatible Signature Device Detected"));
+        Modals.Click(capture, "cmdSetup");
+        var pad = Modals.Find<Topaz.SigPlusNET>(capture, "SigPlusNet1");
+        pad.StandInStroke(new Point(20, 20), new Point(90, 70));
+        Modals.Click(capture, "cmdApplySig");
+
+        Assert.Equal(DialogResult.OK, capture.DialogResult);
+        Assert.StartsWith("SIGPLUS-STANDIN\n", File.ReadAllText(file));
+        Assert.Equal("0", Registry.GetValue(@"HKEY_CURRENT_USER\" + Key, "ComPort", null));
       }
     }
 

@@ -44,17 +44,23 @@ namespace SignaturePadTests
         {
           if (!handler.Item1(form))
             continue;
-          handled.Add(form);
-          Captions.Add(form.Text);
+          Answered(form);
           form.BeginInvoke(handler.Item2, form);
         }
         else
         {
-          handled.Add(form);
-          Captions.Add(form.Text);
+          Answered(form);
           form.Close();
         }
       }
+    }
+
+    /// <summary>A window shown again once hidden (a dialog the program reuses) is answered again.</summary>
+    private void Answered(Form form)
+    {
+      handled.Add(form);
+      Captions.Add(form.Text);
+      form.VisibleChanged += (s, e) => { if (!form.Visible) handled.Remove(form); };
     }
 
     public static void PumpUntil(Func<bool> done, int milliseconds = 10000)

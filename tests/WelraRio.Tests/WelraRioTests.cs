@@ -100,6 +100,53 @@ namespace WelraRio.Tests
     }
 
     [Fact]
+    public void ScriptelSignerAfterNextGetsThePadsInk()
+    {
+      PadStandIn.Attached = "Scriptel";
+      var page = new PDFPage(new[] { "CyveVan", WritePdf() });
+      ProScript.Device device = ProScript.DeviceManager.GetAttachedDevices()[0];
+      int captures = 0;
+      using (var modals = new Modals(page).On("Scriptel pad (stand-in)", f => { }).On("Preparer Signature Capture", f =>
+      {
+        var preview = Modals.Find<PictureBox>(f, "PbSignature");
+        device.StandInStroke(new Point(10, 10), new Point(60, 40));
+        try { Modals.PumpUntil(() => preview.Image != null, 3000); }
+        catch (TimeoutException) { }
+        Modals.Click(f, preview.Image == null ? "cmdClose" : ++captures == 1 ? "cmdNext" : "cmdApplySig");
+      }, f => device.IsOpen() && !((SignatureCapture)f).nextFlag))
+      {
+        page.Show();
+        var fields = Modals.Find<ListBox>(page, "lstFields");
+        Modals.PumpUntil(() => fields.Items.Count == 2);
+        Modals.Click(page, "cmdSign");
+        Assert.Equal(new[] { "Signed", "Signed" }, fields.Items.Cast<ListBoxField>().Select(f => f.SignedState));
+        Assert.False(device.IsOpen());
+      }
+      page.Close();
+    }
+
+    [Fact]
+    public void SetupShowsAndKeepsThePadFoundOnItsPort()
+    {
+      PadStandIn.Attached = "TopazCOM3";
+      var capture = new SignatureCapture();
+      bool shown = false;
+      using (var modals = new Modals(capture).On("Setup Options", f =>
+      {
+        shown = ((SetupOptions)f).COMRDO.Checked && ((SetupOptions)f).ComTXT.Text == "3";
+        Modals.Click(f, "cmdOK");
+      }))
+      {
+        capture.Show();
+        Modals.PumpUntil(() => Modals.Find<Topaz.SigPlusNET>(capture, "SigPlusNet1") != null);
+        ((ToolStripMenuItem)capture.MainMenuStrip.Items[0]).DropDownItems[0].PerformClick();
+        Assert.True(shown);
+        Assert.Equal("3", Registry.GetValue(@"HKEY_CURRENT_USER\" + Key, "ComPort", null));
+        Modals.Click(capture, "cmdClose");
+      }
+    }
+
+    [Fact]
     public void NoPadShowsNoDeviceThenTheSetup()
     {
       PadStandIn.Attached = "";

@@ -95,14 +95,16 @@ namespace main.belritec.taxdev.screen.Tests
         }
 
         [Fact]
-        public void CompareMatchesEqualCountsAndReportsDifferentSizes()
+        public void CompareMatchesEqualFilesAndReportsChangedRecordsAndDifferentSizes()
         {
-            string one = Write("one.scr", new byte[16384]);
-            string two = Write("two.scr", new byte[16384], new byte[16384]);
+            string one = Write("one.scr", new byte[16384], Screen<ScreenRecordRaw>(16));
+            string two = Write("two.scr", new byte[16384]);
             var left = new FixedLengthRecordFile<ScreenRecordRaw>(one);
 
-            Assert.True(left.Compare(Write("one-b.scr", Screen<ScreenRecordRaw>(16))));
+            Assert.True(left.Compare(Write("one-b.scr", new byte[16384], Screen<ScreenRecordRaw>(16))));
             Assert.Empty(left.ComparisonFailures);
+            Assert.False(left.Compare(Write("one-c.scr", new byte[16384], Screen<ScreenRecordRaw>(15))));
+            Assert.Equal("Record 1 differs", left.ComparisonFailures.Single());
             Assert.False(left.Compare(two));
             Assert.Equal(one + " and " + two + " are of different sizes", left.ComparisonFailures.Single());
         }

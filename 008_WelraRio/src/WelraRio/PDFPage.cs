@@ -21,6 +21,7 @@ namespace WelraRio
 
         private readonly CommandLine _commandLine;
         private PDFLibrary _pdf;
+        private SignatureCapture _capture;
         private readonly Dictionary<int, FormFields> _fields = new Dictionary<int, FormFields>();
         private readonly Dictionary<FormFields, Image> _signatures = new Dictionary<FormFields, Image>();
         private int _page = 1;
@@ -124,18 +125,18 @@ namespace WelraRio
             lstFields.SelectedItem = item;
             ShowPage(field.PageNumber);
             ScrollTo(field);
-            using (var capture = new SignatureCapture())
-            {
-                capture.ShowDialog(this);
-                if (capture.sigImage == null)
-                    return false;
-                Stamp(field, capture.sigImage);
-                item.SignedState = "Signed";
-                lstFields.Items[lstFields.Items.IndexOf(item)] = item;
-                ShowPage(field.PageNumber);
-                ScrollTo(field);
-                return capture.nextFlag;
-            }
+            // One capture window for every signer: after Next it keeps the pad open for the next one.
+            SignatureCapture capture = _capture ?? (_capture = new SignatureCapture());
+            capture.sigImage = null;
+            capture.ShowDialog(this);
+            if (capture.sigImage == null)
+                return false;
+            Stamp(field, capture.sigImage);
+            item.SignedState = "Signed";
+            lstFields.Items[lstFields.Items.IndexOf(item)] = item;
+            ShowPage(field.PageNumber);
+            ScrollTo(field);
+            return capture.nextFlag;
         }
 
         private void ScrollTo(FormFields field)

@@ -25,7 +25,6 @@ namespace WelraRio
 
         private void SetupOptions_Load(object sender, EventArgs e)
         {
-            UserSettings.GetUserSettings();
             COMRDO.Checked = Convert.ToBoolean(Properties.Settings.Default.UseCom);
             USBRDO.Checked = !COMRDO.Checked;
             ComTXT.Text = Properties.Settings.Default.ComPort.ToString();

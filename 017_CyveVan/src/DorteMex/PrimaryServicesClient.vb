@@ -1,3 +1,20 @@
+''' <summary>
+''' Makes a blocking service call with no synchronization context on the calling thread. Under Mono
+''' the HTTP stack goes on with a request on the context of the thread that started it; a window's
+''' thread, blocked in the call, never runs that part, so the call waited out its timeout.
+''' </summary>
+Friend Module ServiceCalls
+    Friend Function WithoutWindowContext(Of T)(ByVal serviceCall As Func(Of T)) As T
+        Dim context As System.Threading.SynchronizationContext = System.Threading.SynchronizationContext.Current
+        System.Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+        Try
+            Return serviceCall()
+        Finally
+            System.Threading.SynchronizationContext.SetSynchronizationContext(context)
+        End Try
+    End Function
+End Module
+
 Namespace DorteMex
 
     ''' <summary>
@@ -54,7 +71,7 @@ Namespace DorteMex
         ''' </summary>
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function DorteMex_PrimaryServices_getUsageReport(ByVal request As getUsageReport) As getUsageReportResponse Implements PrimaryServices.getUsageReport
-            Return MyBase.Channel.getUsageReport(request)
+            Return WithoutWindowContext(Function() Channel.getUsageReport(request))
         End Function
 
         Public Function getUsageReport(ByVal reportOptions As reportOptions) As usageReportRsp
@@ -70,7 +87,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function registerClient(ByVal request As registerClient) As registerClientResponse Implements PrimaryServices.registerClient
-            Return MyBase.Channel.registerClient(request)
+            Return WithoutWindowContext(Function() Channel.registerClient(request))
         End Function
 
         ''' <summary>
@@ -88,7 +105,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function DorteMex_PrimaryServices_downloadResult(ByVal request As downloadResult) As downloadResultResponse Implements PrimaryServices.downloadResult
-            Return MyBase.Channel.downloadResult(request)
+            Return WithoutWindowContext(Function() Channel.downloadResult(request))
         End Function
 
         Public Function downloadResult(ByVal job As job) As downloadResultRsp
@@ -100,7 +117,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function submitJob(ByVal request As submitJob) As submitJobResponse Implements PrimaryServices.submitJob
-            Return MyBase.Channel.submitJob(request)
+            Return WithoutWindowContext(Function() Channel.submitJob(request))
         End Function
 
         ''' <summary>
@@ -118,7 +135,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function DorteMex_PrimaryServices_getJobStatus(ByVal request As getJobStatus) As getJobStatusResponse Implements PrimaryServices.getJobStatus
-            Return MyBase.Channel.getJobStatus(request)
+            Return WithoutWindowContext(Function() Channel.getJobStatus(request))
         End Function
 
         Public Function getJobStatus(ByVal jobQueryCriteria As jobQueryCriteria) As jobStatusQueryRsp
@@ -130,7 +147,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function getTokenInfo(ByVal request As getTokenInfo) As getTokenInfoResponse Implements PrimaryServices.getTokenInfo
-            Return MyBase.Channel.getTokenInfo(request)
+            Return WithoutWindowContext(Function() Channel.getTokenInfo(request))
         End Function
 
         ''' <summary>
@@ -144,7 +161,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function updateClient(ByVal request As updateClient) As updateClientResponse Implements PrimaryServices.updateClient
-            Return MyBase.Channel.updateClient(request)
+            Return WithoutWindowContext(Function() Channel.updateClient(request))
         End Function
 
         Public Function updateClient(ByVal client As client, ByVal preferenceTemplate As preferenceTemplate) As updateClientRsp
@@ -157,7 +174,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function DorteMex_PrimaryServices_unregisterClient(ByVal request As unregisterClient) As unregisterClientResponse Implements PrimaryServices.unregisterClient
-            Return MyBase.Channel.unregisterClient(request)
+            Return WithoutWindowContext(Function() Channel.unregisterClient(request))
         End Function
 
         Public Function unregisterClient(ByVal client As client) As unregisterClientRsp
@@ -169,7 +186,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function isClientRegistered(ByVal request As isClientRegistered) As isClientRegisteredResponse Implements PrimaryServices.isClientRegistered
-            Return MyBase.Channel.isClientRegistered(request)
+            Return WithoutWindowContext(Function() Channel.isClientRegistered(request))
         End Function
 
         ''' <summary>
@@ -186,7 +203,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function DorteMex_PrimaryServices_markJobDownloaded(ByVal request As markJobDownloaded) As markJobDownloadedResponse Implements PrimaryServices.markJobDownloaded
-            Return MyBase.Channel.markJobDownloaded(request)
+            Return WithoutWindowContext(Function() Channel.markJobDownloaded(request))
         End Function
 
         ''' <summary>
@@ -202,7 +219,7 @@ Namespace DorteMex
 
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function DorteMex_PrimaryServices_echo(ByVal request As echo) As echoResponse Implements PrimaryServices.echo
-            Return MyBase.Channel.echo(request)
+            Return WithoutWindowContext(Function() Channel.echo(request))
         End Function
 
         ''' <summary>

@@ -38,11 +38,11 @@ Namespace GWAuthorize
         End Sub
 
         Public Function GetGWAuthData(ByVal acct As Integer, ByVal pw As String, ByVal format As String) As WsOutput Implements IDorteMexAuthorizeService.GetGWAuthData
-            Return MyBase.Channel.GetGWAuthData(acct, pw, format)
+            Return WithoutWindowContext(Function() Channel.GetGWAuthData(acct, pw, format))
         End Function
 
         Public Function GetGWAuthDataEncoded(ByVal acct As Integer, ByVal pw As String, ByVal format As String) As WsOutput Implements IDorteMexAuthorizeService.GetGWAuthDataEncoded
-            Return MyBase.Channel.GetGWAuthDataEncoded(acct, pw, format)
+            Return WithoutWindowContext(Function() Channel.GetGWAuthDataEncoded(acct, pw, format))
         End Function
     End Class
 End Namespace

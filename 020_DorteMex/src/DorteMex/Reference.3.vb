@@ -15,7 +15,7 @@ Namespace DorteMex
     Partial Public Class PrimaryServicesClient
         <System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Advanced)>
         Public Function DorteMex_PrimaryServices_getBalance(ByVal request As getBalance) As getBalanceResponse Implements PrimaryServices.getBalance
-            Return MyBase.Channel.getBalance(request)
+            Return WithoutWindowContext(Function() Channel.getBalance(request))
         End Function
 
         Public Function getBalance() As creditBalanceRsp

@@ -323,6 +323,65 @@ namespace main.belritec.prt.printfilecomparer
 
 		public void save(string printFileLocation)
 		{
+			var ascii = new ASCIIEncoding();
+			var ms = new MemoryStream();
+			using (BinaryWriter binaryWriter = new BinaryWriter(ms, ascii))
+			{
+				// The header: the name, ten unused bytes, the type and the e-mail, padded to 1300 bytes.
+				byte[] header = Enumerable.Repeat((byte)' ', printFileHeaderSize).ToArray();
+				ascii.GetBytes((NameOnReturn ?? "").PadRight(headerNameLength).Substring(0, headerNameLength)).CopyTo(header, 0);
+				ascii.GetBytes((orgHeaderType ?? "").PadRight(headerTypeLength).Substring(0, headerTypeLength)).CopyTo(header, headerNameLength + 10);
+				ascii.GetBytes((orgHeaderEmail ?? "").PadRight(headerEmailLength).Substring(0, headerEmailLength)).CopyTo(header, headerNameLength + 10 + headerTypeLength);
+				binaryWriter.Write(header);
+
+				foreach (BelritecPrintFileForm form in Forms.Values)
+				{
+					// Each record starts with the offset of the next one, counted from 1, filled in
+					// once the record is written.
+					long start = ms.Position;
+					byte[] formName = ascii.GetBytes(form.FormName);
+					binaryWriter.Write(0);
+					binaryWriter.Write((Int16)form.eNumber);
+					binaryWriter.Write((Int16)formName.Length);
+					binaryWriter.Write((Int16)form.flags);
+					binaryWriter.Write((Int16)form.category);
+					binaryWriter.Write((Int16)form.groupID);
+					binaryWriter.Write((Int16)form.extra);
+					binaryWriter.Write(formName);
+
+					foreach (BelritecPrintFileField field in form.Fields.Values)
+					{
+						byte[] fieldId = ascii.GetBytes(field.FieldId);
+						byte[] fieldData = ascii.GetBytes(field.FieldData);
+						binaryWriter.Write((Int16)Math.Round(field.Row * 100));
+						binaryWriter.Write((Int16)Math.Round(field.Column * 100));
+						binaryWriter.Write((Int16)fieldData.Length);
+						binaryWriter.Write((Int16)fieldId.Length);
+						binaryWriter.Write((Int16)0);
+						binaryWriter.Write(new byte[] { (byte)field.EFType, 0, (byte)field.FontType, 0 });
+						binaryWriter.Write((Int16)0);
+						binaryWriter.Write(fieldId);
+						binaryWriter.Write(fieldData);
+					}
+
+					long end = ms.Position;
+					ms.Position = start;
+					binaryWriter.Write((int)end + 1);
+					ms.Position = end;
+				}
+				// A zero offset ends the file.
+				binaryWriter.Write(0);
+			}
+			byte[] fileByteArray = ms.ToArray();
+
+			//print files with an extension ending in 6 or higher are encrypted
+			if (Convert.ToInt32(printFileLocation.Substring(printFileLocation.Length - 1, 1)) >= 6)
+			{
+				TwoFish.InitializeTwoFishLibrary();
+				fileByteArray = new TwoFish().EncryptBufferToBuffer(fileByteArray);
+				TwoFish.DestroyTwoFishLibrary();
+			}
+			File.WriteAllBytes(printFileLocation, fileByteArray);
 		}
 	}
 

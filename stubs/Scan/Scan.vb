@@ -1,3 +1,5 @@
+' Stand-in for the TWAIN scanner and its scan dialog (a device that can't be had here), compiled into
+' 017 (CyveVan) and 020 (DorteMex). It writes blank PDF pages, two a sheet when scanning both sides.
 Imports System.IO
 Imports System.Text
 
@@ -47,7 +49,13 @@ Public Class Scan
             MsgBox(name & " already exists.", MsgBoxStyle.Exclamation, "Scan")
             Exit Sub
         End If
-        If StartScan(CInt(PagesNUD.Value), target, False) = 0 Then
+#If CYVEVAN Then
+        ' Both sides as chosen in 017's Setup > Options (its DMSSetup.INI); 020 opens no scan dialog.
+        Dim duplex As Boolean = IniFile.Read(ApplicationState.DMSSetup, "CyveVan", "Duplex", "0") <> "0"
+#Else
+        Dim duplex As Boolean = False
+#End If
+        If StartScan(CInt(PagesNUD.Value), target, duplex) = 0 Then
             DialogResult = DialogResult.OK
         End If
     End Sub
@@ -90,28 +98,5 @@ Public Class Scan
         Next
         sb.Append("trailer" & vbLf & "<< /Size " & (objects.Count + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & xref & vbLf & "%%EOF" & vbLf)
         Return Encoding.ASCII.GetBytes(sb.ToString())
-    End Function
-End Class
-
-''' <summary>Asks the DorteMex job type of a batch (0 to 3).</summary>
-Public Class GWBatchJobType
-    Inherits Form
-
-    Private ReadOnly TypeCMB As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Location = New Point(12, 12), .Width = 200}
-    Private ReadOnly OKBTN As New Button With {.Text = "&OK", .Location = New Point(137, 44), .DialogResult = DialogResult.OK}
-
-    Public Sub New(currentType As Long)
-        Text = "Job Type"
-        FormBorderStyle = FormBorderStyle.FixedDialog
-        StartPosition = FormStartPosition.CenterParent
-        ClientSize = New Size(224, 79)
-        TypeCMB.Items.AddRange(New Object() {"Populate", "Organize", "Populate and Trades", "Organize and Trades"})
-        TypeCMB.SelectedIndex = CInt(Math.Max(0, Math.Min(3, currentType)))
-        Controls.AddRange(New Control() {TypeCMB, OKBTN})
-        AcceptButton = OKBTN
-    End Sub
-
-    Public Function getJobType() As Long
-        Return TypeCMB.SelectedIndex
     End Function
 End Class
