@@ -171,7 +171,8 @@ Public Class DorteMexBatch
 
 
         Dim client As String = BatchTVW.SelectedNode.Text
-        Dim path As String = BuildScanPath(BatchTVW.SelectedNode.Text)
+        ' The client's folder: Clients\<letter>\<client> under the data path.
+        Dim path As String = BuildScanPath("Clients\" & BatchTVW.SelectedNode.FullPath)
 
         If path = "ERROR" Then
             Exit Sub
@@ -245,7 +246,7 @@ Public Class DorteMexBatch
             End Using
 
 
-            gwFilePath = gwFilePath.ToUpper.Replace(ApplicationState.FrmMain.dataPath.ToUpper.TrimEnd("\") & "\", "")
+            gwFilePath = Replace(gwFilePath, ApplicationState.FrmMain.dataPath.TrimEnd("\") & "\", "")
             Dim gwSingleString As String = item.Text & "|" & gwFilePath & "|" & item.SubItems(3).Text & "|" & gwSendFile & "|" & gwJobType.ToString & "| <"
             gwBatchString += gwSingleString
             numUploaded += 1

@@ -85,10 +85,10 @@ Public Class DorteMexJob
         Dim gwPath As String
         gwPath = ApplicationState.FrmTreeView.DdmTree1.SelectedNode.FullPath
         gwPath = ApplicationState.FrmTreeView.DdmTree1.GetClientFoldersPathFromNode(ApplicationState.FrmTreeView.DdmTree1.SelectedNode) & "\DorteMex"
-        ' Makes the path relative to dataPath, ignoring case, and leaves it in upper case. For
-        ' example, with dataPath "C:\Data" and folder "C:\Data\Smith\DorteMex", this gives
-        ' "\SMITH\DORTEMEX", and the next line gives "SMITH\DORTEMEX".
-        gwPath = gwPath.ToUpper.Replace(ApplicationState.FrmMain.dataPath.ToUpper, "")
+        ' Makes the path relative to dataPath, ignoring case (Option Compare Text). For example,
+        ' with dataPath "C:\Data" and folder "C:\Data\Smith\DorteMex", this gives "\Smith\DorteMex",
+        ' and the next line gives "Smith\DorteMex".
+        gwPath = Replace(gwPath, ApplicationState.FrmMain.dataPath, "")
         gwPath = gwPath.TrimStart("\")
 
         'create the directory if it doesn't exist
@@ -161,9 +161,7 @@ Public Class DorteMexJob
                     MsgBox(fn & " is password protected and cannot be submitted in a DorteMex job.  Please first remove the password and then try to upload.", MsgBoxStyle.Critical, "Password Protected")
                     Continue For
                 End If
-                ' Stored in upper case, like the scan path, so both Contains checks compare
-                ' upper-case text.
-                FilestosubmitLBX.Items.Add(fn.ToUpper())
+                FilestosubmitLBX.Items.Add(fn)
             End If
         Next
         AddFilesDLG.FileName = ""
@@ -311,8 +309,8 @@ Public Class DorteMexJob
     Private Sub ScanBTN_Click(sender As Object, e As EventArgs) Handles ScanBTN.Click
         Dim currPage As Long = 1
         Dim gw As DorteMexBatch = New DorteMexBatch()
-        ' Upper-cased so it matches list entries and so the "GWSCAN" replace below finds its text.
-        Dim gwScan As String = gw.BuildScanPath(selectedClientFolder).ToUpper()
+        ' The scan goes to the client's DorteMex folder, as the job's zip does.
+        Dim gwScan As String = gw.BuildScanPath(ApplicationState.FrmTreeView.DdmTree1.GetClientFoldersPathFromNode(ApplicationState.FrmTreeView.DdmTree1.SelectedNode))
 
         If gwScan = "ERROR" Then
             Exit Sub
@@ -328,11 +326,11 @@ Public Class DorteMexJob
                 ' Finds the first unused "gwScan(n)" name for the earlier scan. For example, if
                 ' C:\DATA\GWSCAN.PDF and C:\DATA\gwScan(1).PDF exist, the old file becomes
                 ' gwScan(2).PDF.
-                Do Until My.Computer.FileSystem.FileExists(gwScan.Replace("GWSCAN", "gwScan(" & cntr.ToString & ")")) = False
+                Do Until My.Computer.FileSystem.FileExists(gwScan.Replace("gwScan", "gwScan(" & cntr.ToString & ")")) = False
                     cntr += 1
                 Loop
                 Try
-                    Rename(gwScan, gwScan.Replace("GWSCAN", "gwScan(" & cntr.ToString & ")"))
+                    Rename(gwScan, gwScan.Replace("gwScan", "gwScan(" & cntr.ToString & ")"))
                 Catch ex As Exception
                     MsgBox("Unable to rename " & gwScan & " the file may locked or in use.", MsgBoxStyle.Exclamation, "Rename Error")
                     Exit Sub

@@ -370,9 +370,7 @@ Public Class DortemexStatus
                         Exit For
                     End If
                     If TypePassword.hasPassword(newfile, ApplicationState.FileType.PDF) = False Then
-                        ' Paths are stored upper-cased, while the duplicate test above compares
-                        ' the name as the dialog returned it.
-                        FilestosubmitLBX.Items.Add(newfile.ToUpper)
+                        FilestosubmitLBX.Items.Add(newfile)
                         edited = True
                     Else
                         MsgBox(newfile & " is password protected and cannot be submitted in a DorteMex job.  Please first remove the password and then try to upload.", vbCritical, "Password Protected")
@@ -390,22 +388,21 @@ Public Class DortemexStatus
             MsgBox("You must select a client to build a job for before adding files.", vbCritical, "No client Selected")
         Else
             Dim wci As WhichClientCMBItem = CType(WhichClientCMB.SelectedItem, WhichClientCMBItem)
-            Dim filepath As String = GWB.BuildScanPath(wci.Path).ToUpper
+            Dim filepath As String = GWB.BuildScanPath(wci.Path)
             ' BuildScanPath signals failure with the text "ERROR".
             If filepath <> "ERROR" Then
                 If FilestosubmitLBX.Items.Contains(filepath) = False Then
                     If My.Computer.FileSystem.FileExists(filepath) Then
                         Dim scanNumber As Long = 1
                         ' An existing scan file is moved to the lowest free gwScan(n) name, e.g.
-                        ' GWSCAN.PDF becomes gwScan(1).PDF, or gwScan(2).PDF if that one exists,
-                        ' so the new scan can reuse the fixed path. Replace is case-sensitive,
-                        ' which is why the path was upper-cased above.
-                        While My.Computer.FileSystem.FileExists(filepath.Replace("GWSCAN", "gwScan(" & scanNumber.ToString & ")"))
+                        ' gwScan.pdf becomes gwScan(1).pdf, or gwScan(2).pdf if that one exists,
+                        ' so the new scan can reuse the fixed path.
+                        While My.Computer.FileSystem.FileExists(filepath.Replace("gwScan", "gwScan(" & scanNumber.ToString & ")"))
                             scanNumber += 1
                         End While
                         Try
-                            Rename(filepath, filepath.Replace("GWSCAN", "gwScan(" & scanNumber.ToString & ")"))
-                            FilestosubmitLBX.Items.Add(filepath.Replace("GWSCAN", "gwScan(" & scanNumber.ToString & ")"))
+                            Rename(filepath, filepath.Replace("gwScan", "gwScan(" & scanNumber.ToString & ")"))
+                            FilestosubmitLBX.Items.Add(filepath.Replace("gwScan", "gwScan(" & scanNumber.ToString & ")"))
                         Catch ex As Exception
                             MsgBox("Unable to rename " & filepath & " the file may locked or in use.", vbExclamation, "Rename Error")
                             Exit Sub
@@ -509,7 +506,7 @@ Public Class DortemexStatus
 
         Dim hideComplete As Boolean = ShowCompleteCHK.Checked
         If My.Computer.FileSystem.FileExists(ApplicationState.FrmMain.dbfPath.TrimEnd("\") & "\GW.CFG") Then
-            Dim lines() As String = Split(My.Computer.FileSystem.ReadAllText(ApplicationState.FrmMain.dbfPath.TrimEnd("\") & "\GW.CFG"), vbCrLf)
+            Dim lines() As String = File.ReadAllLines(ApplicationState.FrmMain.dbfPath.TrimEnd("\") & "\GW.CFG")
             ReDim gwJobs(lines.GetUpperBound(0))
             gwJobs = lines
 

@@ -51,7 +51,8 @@ Public Class GWDownload
                         Dim pstrings() As String = pathstring.Split("\")
                         For Each ps As String In pstrings
                             cp = cp & ps & "\"
-                            If j > 3 Then
+                            ' Every level below the drive is made; those that exist fail quietly.
+                            If j > 0 Then
                                 Try
                                     MkDir(cp.TrimEnd("\"))
                                 Catch ex As Exception

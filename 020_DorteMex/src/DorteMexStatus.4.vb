@@ -493,7 +493,8 @@ Partial Public Class DortemexStatus
 
     Private Sub ADDMBTN_Click(sender As Object, e As EventArgs) Handles ADDMBTN.Click
         Try
-            Process.Start(exeDir.TrimEnd("\") & "\drakedm.exe")
+            ' The documents manager (017's CyveVan.exe) is installed beside this program.
+            Process.Start(IO.Path.Combine(exeDir, "CyveVan.exe"))
         Catch ex As Exception
             MsgBox("Unable to start ZendaTor Manger.", MsgBoxStyle.Critical, "Load DDM")
         End Try

@@ -200,8 +200,7 @@ Partial Public Class DortemexStatus
                     Exit For
                 End If
                 If Not TypePassword.hasPassword(itm, FileType.PDF) Then
-                    ' Paths are stored in upper case.
-                    FilestosubmitLBX.Items.Add(itm.ToUpper)
+                    FilestosubmitLBX.Items.Add(itm)
                     edited = True
                 Else
                     MsgBox(itm & " is password protected and cannot be submitted in a DorteMex job.  Please first remove the password and then try to upload.", vbCritical + vbOKOnly, "Password Protected")
@@ -224,27 +223,26 @@ Partial Public Class DortemexStatus
         End If
         Dim selectedClient As WhichClientCMBItem = CType(WhichClientCMB.SelectedItem, WhichClientCMBItem)
 
-        Dim scanPathName As String = DorteMexBatch.BuildScanPath(selectedClient.Path).ToUpper
+        Dim scanPathName As String = DorteMexBatch.BuildScanPath(selectedClient.Path)
 
-        ' BuildScanPath signals failure with the text "ERROR", compared here after upper-casing.
+        ' BuildScanPath signals failure with the text "ERROR".
         If scanPathName = "ERROR" Then
             Exit Sub
         End If
 
         ' An existing scan is moved to the first free numbered name, so the new scan can reuse the
-        ' base name. For example, if GWSCAN.PDF and GWSCAN(1).PDF exist, i ends at 2 and the old
-        ' file becomes gwScan(2).PDF. The FileExists checks rely on Windows paths being
-        ' case-insensitive.
+        ' base name. For example, if gwScan.pdf and gwScan(1).pdf exist, i ends at 2 and the old
+        ' file becomes gwScan(2).pdf.
         If My.Computer.FileSystem.FileExists(scanPathName) Then
             'Find the first filename not already used
             Dim i As Long = 1
-            While My.Computer.FileSystem.FileExists(scanPathName.Replace("GWSCAN", "GWSCAN(" & i.ToString & ")"))
+            While My.Computer.FileSystem.FileExists(scanPathName.Replace("gwScan", "gwScan(" & i.ToString & ")"))
                 i += 1
             End While
             Try
-                Rename(scanPathName, scanPathName.Replace("GWSCAN", "gwScan(" & i.ToString & ")"))
+                Rename(scanPathName, scanPathName.Replace("gwScan", "gwScan(" & i.ToString & ")"))
                 If FilestosubmitLBX.Items.Contains(scanPathName) Then
-                    FilestosubmitLBX.Items.Add(scanPathName.Replace("GWSCAN", "GWSCAN(" & i.ToString & ")"))
+                    FilestosubmitLBX.Items.Add(scanPathName.Replace("gwScan", "gwScan(" & i.ToString & ")"))
                 End If
             Catch ex As Exception
                 MsgBox("Unable to rename " & scanPathName & " the file may locked or in use.", vbExclamation,
@@ -368,7 +366,8 @@ Partial Public Class DortemexStatus
         If My.Computer.FileSystem.FileExists(dbfPath.TrimEnd("\") & "\GW.CFG") Then
             filerdr = My.Computer.FileSystem.ReadAllText(dbfPath.TrimEnd("\") & "\GW.CFG")
             Dim fileContents As String()
-            fileContents = Split(filerdr, vbCrLf)
+            ' The lines end in CR LF or, as written under Mono, in LF alone.
+            fileContents = filerdr.Split({vbCrLf, vbLf}, StringSplitOptions.None)
             ReDim gwJobs(fileContents.GetUpperBound(0))
             gwJobs = fileContents
 

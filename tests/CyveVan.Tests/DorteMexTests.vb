@@ -39,38 +39,39 @@ Public Class DorteMexTests
         Dim main = LoadMain()
         Dim zip = ZipIn(main, "9\00ECB570\documents\DorteMex")
         ' The string DorteMexJob builds: folder|DorteMex path|add-on code|zip|tokens|e-mail|client ID.
-        Dim uploaded = Upload("Smith, John (6789)|9\00ECB570\DOCUMENTS\DORTEMEX|1|" & zip & "|2|me@firm.example|00ECB570")
+        Dim uploaded = Upload("Smith, John (6789)|9\00ECB570\documents\DorteMex|1|" & zip & "|2|me@firm.example|00ECB570")
         Assert.Equal({"00ECB570"}, uploaded)
         Dim job = JobList(main).Single()
-        Assert.Equal({main.dataPath & "9\00ECB570\DOCUMENTS\DORTEMEX", "Pending", "ORGANIZE_TRADES"}, {job(1), job(2), job(5)})
+        Assert.Equal({main.dataPath & "9\00ECB570\documents\DorteMex", "Pending", "ORGANIZE_TRADES"}, {job(1), job(2), job(5)})
     End Sub
 
     <Fact>
     Public Sub BatchUploadSendsEveryClientUnderItsName()
         Services.Start()
         Dim main = LoadMain()
-        Dim green = ZipIn(main, "GREEN, BOB\DorteMex")
-        Dim white = ZipIn(main, "WHITE, AMY\DorteMex")
+        Dim green = ZipIn(main, "Clients\G\GREEN, BOB\DorteMex")
+        Dim white = ZipIn(main, "Clients\W\WHITE, AMY\DorteMex")
         ' The records DorteMexBatch builds (name|DorteMex path|type|zip|tokens| ), joined by "<".
-        Dim uploaded = Upload("GREEN, BOB|GREEN, BOB\DORTEMEX|2|" & green & "|2| <WHITE, AMY|WHITE, AMY\DORTEMEX|0|" & white & "|1| ")
+        Dim uploaded = Upload("GREEN, BOB|Clients\G\GREEN, BOB\DorteMex|2|" & green & "|2| <WHITE, AMY|Clients\W\WHITE, AMY\DorteMex|0|" & white & "|1| ")
         ' The batch takes the uploaded clients off its list by these names.
         Assert.Equal({"GREEN, BOB", "WHITE, AMY"}, uploaded)
         Assert.Equal({"POPULATE", "ORGANIZE"}, JobList(main).Select(Function(j) j(5)))
     End Sub
 
     <Fact>
-    Public Sub StatusScreenMarksAFinishedJobCompletedAndItsResultDownloadsAgainOnRequest()
+    Public Sub StatusScreenListsEveryJobMarksFinishedOnesCompletedAndDownloadsAgainOnRequest()
         Services.Start()
         Dim main = LoadMain()
         Dim zip = ZipIn(main, "1\C996EDA3\documents\DorteMex")
         Upload("Jones, Mary (4321)|1\C996EDA3\documents\DorteMex|0|" & zip & "|1||C996EDA3")
+        Upload("Acme Corporation (3333)|3\01321A60\documents\DorteMex|0|" & ZipIn(main, "3\01321A60\documents\DorteMex") & "|1||01321A60")
         Dim status As New DortemexStatus
         Try
-            ' The screen's start signs in and checks the pending jobs (as Refresh does).
+            ' The screen's start signs in and checks the pending jobs (as Refresh does); every job is listed.
             status.Show()
-            WaitFor(Function() JobList(main).Single()(2) = "Completed")
+            WaitFor(Function() JobList(main).All(Function(j) j(2) = "Completed"))
             Dim jobs = CType(Field(status, "JobsLVW"), ListView)
-            WaitFor(Function() jobs.Items.Count = 1 AndAlso jobs.Items(0).SubItems(2).Text = "Completed")
+            WaitFor(Function() jobs.Items.Count = 2 AndAlso jobs.Items.Cast(Of ListViewItem).All(Function(i) i.SubItems(2).Text = "Completed"))
             ' Download, then download again after the results are gone.
             For Each attempt In {1, 2}
                 Dim result = main.dataPath & "1\C996EDA3\documents\DorteMex\W2.pdf"
@@ -84,5 +85,22 @@ Public Class DorteMexTests
         Finally
             status.Dispose()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub BatchScanLandsInTheClientsFolder()
+        Services.Start()
+        Dim main = LoadMain()
+        Directory.CreateDirectory(main.dataPath & "Clients\G\GREEN, BOB")
+        Using batch As New DorteMexBatch
+            Dim run = Sub(name As String, args As Object()) GetType(DorteMexBatch).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(batch, args)
+            ' The window's start short of its sign-in (the client list and the tokens), then Scan for a client.
+            run("DorteMexBatch_Shown", {batch, EventArgs.Empty})
+            run("GetTokens", {})
+            Dim clients = CType(Field(batch, "BatchTVW"), TreeView)
+            clients.SelectedNode = clients.Nodes("G").Nodes("GREEN, BOB")
+            run("ScanBTN_Click", {Nothing, EventArgs.Empty})
+        End Using
+        Assert.True(File.Exists(main.dataPath & "Clients\G\GREEN, BOB\DorteMex\gwScan.pdf"))
     End Sub
 End Class

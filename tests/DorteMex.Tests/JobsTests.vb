@@ -57,6 +57,31 @@ Public Class JobsTests
     End Sub
 
     <Fact>
+    Public Sub EveryJobUploadedIsListedOnTheStatusTab()
+        Services.Start()
+        Dim tax = TaxFolder()
+        Environment.SetEnvironmentVariable("BELRITEC_TAXDIR", tax)
+        Dim folder As String = Nothing
+        Dim zipPath = ClientWithZip(folder)
+        Using status As New DortemexStatus
+            status.Show()
+            WaitFor(Function() CType(Field(status, "WhichClientCMB"), ComboBox).Items.Count = 3)
+            ' Two jobs sent: each adds its line to the job list (GW.CFG).
+            Dim jobs = {"111111111", "222222222"}.Select(Function(ssn) New GWJobToSend With {.encSSN = GWDownload.encryptSSN(ssn),
+                .clientName = ssn, .jobType = "0", .ZipFile = zipPath, .downloadFolder = folder}).ToList()
+            Using upload As New GWUpload(jobs, "gwuser", "gwpass", False)
+                upload.Show()
+                WaitFor(Function() CType(Field(upload, "CloseBTN"), Button).Text = "&Close")
+            End Using
+            CType(Field(status, "TabControl1"), TabControl).SelectedTab = CType(Field(status, "StatusPAGE"), TabPage)
+            Assert.Equal(2, CType(Field(status, "JobsLVW"), ListView).Items.Count)
+        End Using
+        Directory.SetCurrentDirectory(Path.GetTempPath())
+        Directory.Delete(tax, True)
+        Directory.Delete(folder, True)
+    End Sub
+
+    <Fact>
     Public Sub SignInKnowsTheAccountAndRefusesOthers()
         Services.Start()
             Dim known = New GWAuthorize.DorteMexAuthorizeServiceClient().GetGWAuthDataEncoded(12345, "", "XML")
