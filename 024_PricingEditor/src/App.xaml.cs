@@ -14,9 +14,10 @@ namespace PricingEditor {
 			string[] args = e.Args;
 			// PricingEditor.exe groups|history pricingFile: the group editor or the revision
 			// history of one XML pricing file. Both windows hide when closed, which ends the program.
-			if (args.Length == 2 && (args[0].Equals("groups", StringComparison.OrdinalIgnoreCase) || args[0].Equals("history", StringComparison.OrdinalIgnoreCase))) {
+			bool groups = args.Length == 2 && args[0].Equals("groups", StringComparison.OrdinalIgnoreCase);
+			if (groups || args.Length == 2 && args[0].Equals("history", StringComparison.OrdinalIgnoreCase)) {
 				var pricingData = new PricingData { filePath = args[1], data = BridaVia.TaxDev.Files.Pricing.PricingTools.loadPricing(args[1]) };
-				Window window = args[0].Equals("groups", StringComparison.OrdinalIgnoreCase) ? (Window)new Grouper(pricingData) : new PricingComparer(pricingData);
+				Window window = groups ? (Window)new Grouper(pricingData) : new PricingComparer(pricingData);
 				window.IsVisibleChanged += (sender, visible) => { if (!window.IsVisible) Shutdown(); };
 				window.Show();
 				return;

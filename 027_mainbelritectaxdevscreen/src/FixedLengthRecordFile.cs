@@ -170,10 +170,11 @@ namespace main.belritec.taxdev.screen
             FixedLengthRecord right2 = (FixedLengthRecord)(object)right;
 
             // The records match when their bytes, as FixedLengthRecordIO writes them, are equal.
+            FixedLengthRecordIO<T> writer = new FixedLengthRecordIO<T>();
             MemoryStream leftBytes = new MemoryStream();
             MemoryStream rightBytes = new MemoryStream();
-            new FixedLengthRecordIO<T>().Write(left, leftBytes);
-            new FixedLengthRecordIO<T>().Write(right, rightBytes);
+            writer.Write(left, leftBytes);
+            writer.Write(right, rightBytes);
 
             if (!leftBytes.ToArray().SequenceEqual(rightBytes.ToArray()))
             {

@@ -41,12 +41,17 @@ namespace main.belritec.prt.printfilecomparer
 			return sb.ToString();
 		}
 
+		//print files with an extension ending in 6 or higher are encrypted
+		private static bool IsEncrypted(string printFileLocation)
+		{
+			return Convert.ToInt32(printFileLocation.Substring(printFileLocation.Length - 1, 1)) >= 6;
+		}
+
 		public BelritecPrintFile(string printFileLocation, String taxYear)
 		{
 			byte[] fileByteArray;
 
-			//print files with an extension ending in 6 or higher are encrypted
-			if (Convert.ToInt32(printFileLocation.Substring(printFileLocation.Length - 1, 1)) >= 6)
+			if (IsEncrypted(printFileLocation))
 			{
 				// The library is set up and torn down around each decrypt, so every encrypted file
 				// pays that cost once per constructor call.
@@ -374,8 +379,7 @@ namespace main.belritec.prt.printfilecomparer
 			}
 			byte[] fileByteArray = ms.ToArray();
 
-			//print files with an extension ending in 6 or higher are encrypted
-			if (Convert.ToInt32(printFileLocation.Substring(printFileLocation.Length - 1, 1)) >= 6)
+			if (IsEncrypted(printFileLocation))
 			{
 				TwoFish.InitializeTwoFishLibrary();
 				fileByteArray = new TwoFish().EncryptBufferToBuffer(fileByteArray);
