@@ -273,9 +273,9 @@ namespace BackupRestore
 				if (RestoreSpecification.IncludeDDM != IncludeDDM.NO_DDM)
 				{
 					InvokeReportRestoreProgress("Restoring DDM.");
-					// The archives run in reverse, so the earliest source specification is
-					// extracted last and its client files win.
-					foreach (BackupSpecification spec in RestoreSpecification.SourceSpecifications.Where(spec => spec.IncludeDDM != IncludeDDM.NO_DDM).Reverse())
+					// The source specifications come oldest first, so the newest is extracted
+					// last and its client files win.
+					foreach (BackupSpecification spec in RestoreSpecification.SourceSpecifications.Where(spec => spec.IncludeDDM != IncludeDDM.NO_DDM))
 					{
 						SevenZipOperations.ExtractItems(true, false, spec.ZipFilePath, "Clients", CommonOperations.GetDDMArchivePath(), SevenZipOperations.OverwriteMode.OVERWRITE, true);
 					}
@@ -330,9 +330,9 @@ namespace BackupRestore
 							else
 								targetPath = Path.Combine(entry.RestoreToPath, entry.OriginalName);
 
-							// A folder may span several archives. They are applied in reverse so
-							// the first parent's contents overwrite the others.
-							foreach (BackupSpecification spec in entry.ParentSpecifications.AsEnumerable().Reverse())
+							// A folder may span several archives. Its parents come oldest first, so
+							// the newest parent's contents overwrite the others.
+							foreach (BackupSpecification spec in entry.ParentSpecifications)
 							{
 								SevenZipOperations.ExtractItems(true, false, spec.ZipFilePath, entry.NewName, Path.GetDirectoryName(targetPath), SevenZipOperations.OverwriteMode.OVERWRITE, true);
 
@@ -366,7 +366,7 @@ namespace BackupRestore
 						}
 						else
 						{
-							foreach (BackupSpecification spec in entry.ParentSpecifications.AsEnumerable().Reverse())
+							foreach (BackupSpecification spec in entry.ParentSpecifications)
 							{
 								SevenZipOperations.ExtractItems(true, false, spec.ZipFilePath, entry.OriginalName, entry.RestoreToPath ?? Path.GetDirectoryName(entry.Source), SevenZipOperations.OverwriteMode.OVERWRITE, true);
 							}

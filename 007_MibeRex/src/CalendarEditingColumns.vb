@@ -42,6 +42,8 @@ Public Class CalendarCell : Inherits DataGridViewTextBoxCell
     Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As System.Windows.Forms.DataGridViewCellStyle)
         ' Set the value of the editing control to the current cell value.
         MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+        ' Under Mono the base call makes its own text box the editor, and the editor learns its grid only afterwards: a picker goes back in, given its grid.
+        If TypeOf DataGridView.EditingControl IsNot CalendarEditingControl Then GetType(DataGridView).GetProperty("EditingControlInternal", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(DataGridView, New CalendarEditingControl With {.EditingControlDataGridView = DataGridView})
         Dim ctl As CalendarEditingControl = CType(DataGridView.EditingControl, CalendarEditingControl)
         ' Use the default row value when Value property is null.
         If (Me.Value Is Nothing) Then

@@ -412,6 +412,7 @@ Partial Public Class Form1
         End Select
 
         Calendar1.TimeUnitsOffset = x  '1-23-20
+        VScrollBar1.Value = -Calendar1.TimeUnitsOffset ' Setup may have changed the time scale, and the offset with it
     End Sub
 
 #If 1 Then  '1-4-18 version

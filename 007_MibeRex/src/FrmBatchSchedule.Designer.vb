@@ -61,7 +61,7 @@ Partial Class FrmBatchSchedule
         Next
         Me.chkfriday.Name = "chkfriday"
         Me.grpDaysAvail.Location = New System.Drawing.Point(12, 12)
-        Me.grpDaysAvail.Size = New System.Drawing.Size(150, 180)
+        Me.grpDaysAvail.Size = New System.Drawing.Size(205, 180)
         Me.grpDaysAvail.Text = "Days Available for Appointments"
         '
         'grpDayDates
@@ -74,7 +74,7 @@ Partial Class FrmBatchSchedule
         Me.rbtnKeepDates.Size = New System.Drawing.Size(300, 20)
         Me.rbtnKeepDates.Text = "Keep dates (1st, 2nd, etc of the month)"
         Me.grpDayDates.Controls.AddRange({Me.rbtnKeepDays, Me.rbtnKeepDates})
-        Me.grpDayDates.Location = New System.Drawing.Point(175, 12)
+        Me.grpDayDates.Location = New System.Drawing.Point(230, 12)
         Me.grpDayDates.Size = New System.Drawing.Size(330, 70)
         Me.grpDayDates.Text = "Appointment Date Criteria"
         '
@@ -88,23 +88,23 @@ Partial Class FrmBatchSchedule
         Me.rbtnRollPrev.Size = New System.Drawing.Size(300, 20)
         Me.rbtnRollPrev.Text = "Roll back to first previous available date"
         Me.grpRoll.Controls.AddRange({Me.rbtnRollForward, Me.rbtnRollPrev})
-        Me.grpRoll.Location = New System.Drawing.Point(175, 90)
+        Me.grpRoll.Location = New System.Drawing.Point(230, 90)
         Me.grpRoll.Size = New System.Drawing.Size(330, 70)
         Me.grpRoll.Text = "Appointments falling on non-workdays"
         '
         'dates
         '
         Me.Label1.Text = "Begin Date:"
-        Me.Label1.Location = New System.Drawing.Point(175, 172)
+        Me.Label1.Location = New System.Drawing.Point(230, 172)
         Me.Label1.Size = New System.Drawing.Size(75, 20)
         Me.BeginDateDTP.Format = System.Windows.Forms.DateTimePickerFormat.Short
-        Me.BeginDateDTP.Location = New System.Drawing.Point(250, 170)
+        Me.BeginDateDTP.Location = New System.Drawing.Point(305, 170)
         Me.BeginDateDTP.Size = New System.Drawing.Size(100, 20)
         Me.Label2.Text = "End Date:"
-        Me.Label2.Location = New System.Drawing.Point(360, 172)
+        Me.Label2.Location = New System.Drawing.Point(415, 172)
         Me.Label2.Size = New System.Drawing.Size(60, 20)
         Me.EndDateDTP.Format = System.Windows.Forms.DateTimePickerFormat.Short
-        Me.EndDateDTP.Location = New System.Drawing.Point(420, 170)
+        Me.EndDateDTP.Location = New System.Drawing.Point(475, 170)
         Me.EndDateDTP.Size = New System.Drawing.Size(100, 20)
         '
         'dgNotAvailableDates
@@ -122,23 +122,23 @@ Partial Class FrmBatchSchedule
         'path
         '
         Me.Label4.Text = "Last year's appointments folder:"
-        Me.Label4.Location = New System.Drawing.Point(205, 200)
+        Me.Label4.Location = New System.Drawing.Point(260, 200)
         Me.Label4.Size = New System.Drawing.Size(300, 18)
-        Me.PathTXT.Location = New System.Drawing.Point(205, 220)
+        Me.PathTXT.Location = New System.Drawing.Point(260, 220)
         Me.PathTXT.Size = New System.Drawing.Size(250, 20)
-        Me.BrowseBTN.Location = New System.Drawing.Point(460, 218)
+        Me.BrowseBTN.Location = New System.Drawing.Point(515, 218)
         Me.BrowseBTN.Size = New System.Drawing.Size(60, 24)
         Me.BrowseBTN.Text = "Browse"
-        Me.RunBTN.Location = New System.Drawing.Point(340, 310)
+        Me.RunBTN.Location = New System.Drawing.Point(395, 310)
         Me.RunBTN.Size = New System.Drawing.Size(85, 28)
         Me.RunBTN.Text = "Run Batch"
-        Me.CancelBTN.Location = New System.Drawing.Point(435, 310)
+        Me.CancelBTN.Location = New System.Drawing.Point(490, 310)
         Me.CancelBTN.Size = New System.Drawing.Size(85, 28)
         Me.CancelBTN.Text = "Cancel"
         '
         'FrmBatchSchedule
         '
-        Me.ClientSize = New System.Drawing.Size(535, 352)
+        Me.ClientSize = New System.Drawing.Size(590, 352)
         Me.Controls.AddRange({Me.grpDaysAvail, Me.grpDayDates, Me.grpRoll, Me.Label1, Me.BeginDateDTP, Me.Label2, Me.EndDateDTP,
                               Me.Label3, Me.dgNotAvailableDates, Me.Label4, Me.PathTXT, Me.BrowseBTN, Me.RunBTN, Me.CancelBTN})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog

@@ -972,8 +972,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
 
         If String.IsNullOrWhiteSpace(FileName) Then
             FileName = IO.Path.GetFileName(FullName)
-        End If
-        If FileName.Trim <> "" Then
+        ElseIf FileName.Trim <> "" Then
             BuildDirectory = BuildDirectory + "\" + FileName
         End If
 

@@ -700,6 +700,8 @@ Public Class DDMTree
             returnString = Split(folderPath, "\")(2)
         Else
             returnString = Split(folderPath, "\")(0)
+            ' Batch jobs' folders are Clients\<letter>\<client>\DorteMex: the client's is the third.
+            If returnString.Equals("Clients", StringComparison.OrdinalIgnoreCase) Then returnString = Split(folderPath, "\")(2)
         End If
         Return returnString
     End Function

@@ -315,7 +315,7 @@ Public Class FrmMain
             If Directory.Exists(dataPath) Then
                 For Each d As String In Directory.GetDirectories(dataPath, "*", SearchOption.AllDirectories)
                     ApplicationState.DirectorySearchList.Add(New DirectoryStructure With {.FullName = d, .FileName = Path.GetFileName(d), .DirName = Path.GetDirectoryName(d),
-                        .FileType = FileType.Dirtype, .FileExt = "", .ClientName = "", .ClientNameSearch = "", .BuildDirectory = d.Substring(dataPath.Length)})
+                        .FileType = FileType.Dirtype, .FileExt = "", .ClientName = "", .ClientNameSearch = "", .BuildDirectory = d.Substring(dataPath.Length).Replace("/", "\").TrimStart("\"c)})
                 Next
             End If
         End If

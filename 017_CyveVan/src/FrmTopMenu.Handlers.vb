@@ -185,7 +185,7 @@ Partial Public Class FrmTopMenu
     End Property
 
     ''' <summary>Signs the chosen PDF with the signature pad through the signing program; a signed PDF is noted in the history.</summary>
-    Private Sub TSB_Sign_Click(sender As Object, e As EventArgs) Handles TSB_Sign.Click
+    Private Async Sub TSB_Sign_Click(sender As Object, e As EventArgs) Handles TSB_Sign.Click
         If DdmListView1.SelectedItems.Count <> 1 OrElse Not DdmListView1.SelectedItems(0).SubItems(5).Text.ToUpper.EndsWith(".PDF") Then
             MsgBox("Please select one PDF document to sign.", MsgBoxStyle.Exclamation, "Sign")
             Exit Sub
@@ -195,7 +195,7 @@ Partial Public Class FrmTopMenu
         Try
             Dim unsigned As Byte() = File.ReadAllBytes(fileName)
             Using signer As Process = Process.Start(New ProcessStartInfo(SignProgram, "CyveVan """ & fileName & """") With {.UseShellExecute = False})
-                signer.WaitForExit()
+                Await Threading.Tasks.Task.Run(Sub() signer.WaitForExit())
             End Using
             ' The signing program saves the signed PDF over the chosen one: unchanged, nothing was signed.
             If Not File.ReadAllBytes(fileName).SequenceEqual(unsigned) Then AddDatInfo(fileName, 0, "Document Signed")

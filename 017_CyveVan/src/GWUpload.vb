@@ -87,7 +87,7 @@ Partial Public Class GWUpload
                 BKWorker.ReportProgress(CInt((i + 0.5) * 100 / _gwJobs.Count))
                 Dim rsp As DorteMex.submitJobRsp = client.submitJob(doc, documents, pref)
                 If rsp.errorCode = 308 Then 'Duplicate job
-                    If MsgBox("A job for " & job.clientName & " has already been submitted.  Are you sure you want to submit a new job?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "Already Submitted") = MsgBoxResult.No Then
+                    If Invoke(New Func(Of MsgBoxResult)(Function() MsgBox("A job for " & job.clientName & " has already been submitted.  Are you sure you want to submit a new job?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "Already Submitted"))) = MsgBoxResult.No Then
                         ' A job the user declines is skipped and not recorded.
                         Continue For
                     End If

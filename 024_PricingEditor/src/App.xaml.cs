@@ -1,5 +1,6 @@
 using System;
 using System.Windows;
+using BridaVia.TaxDev.Files.Pricing;
 
 namespace PricingEditor {
 	/// <summary>
@@ -13,12 +14,24 @@ namespace PricingEditor {
 			base.OnStartup(e);
 			string[] args = e.Args;
 			// PricingEditor.exe groups|history pricingFile: the group editor or the revision
-			// history of one XML pricing file. Both windows hide when closed, which ends the program.
+			// history of one XML pricing file. Both windows hide when closed, which saves the file,
+			// as the main windows do on closing, and ends the program.
 			bool groups = args.Length == 2 && args[0].Equals("groups", StringComparison.OrdinalIgnoreCase);
 			if (groups || args.Length == 2 && args[0].Equals("history", StringComparison.OrdinalIgnoreCase)) {
-				var pricingData = new PricingData { filePath = args[1], data = BridaVia.TaxDev.Files.Pricing.PricingTools.loadPricing(args[1]) };
+				PricingData pricingData;
+				try {
+					pricingData = new PricingData { filePath = args[1], data = PricingTools.loadPricing(args[1]) };
+				} catch (Exception ex) {
+					MessageBox.Show(ex.Message, "Pricing Editor");
+					Shutdown();
+					return;
+				}
 				Window window = groups ? (Window)new Grouper(pricingData) : new PricingComparer(pricingData);
-				window.IsVisibleChanged += (sender, visible) => { if (!window.IsVisible) Shutdown(); };
+				window.IsVisibleChanged += (sender, visible) => {
+					if (window.IsVisible) return;
+					PricingTools.savePricing(pricingData.filePath, pricingData.data);
+					Shutdown();
+				};
 				window.Show();
 				return;
 			}

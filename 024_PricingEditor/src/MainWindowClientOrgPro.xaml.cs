@@ -48,6 +48,16 @@ namespace PricingEditor
             DragDropHandler dragDropHandler = new DragDropHandler(recordGrid, this);
             dragDropHandler.itemsReordered += itemsReordered;
 
+            try
+            {
+                // As in the client window: a watcher failure is only reported.
+                PricingTools.newWatcher(pricingPath, fileChanged);
+            }
+            catch (Exception ex)
+            {
+                MessageBox.Show("File Watcher:" + ex.Message);
+            }
+
             Show();
 
             //if an argument was passed to highlight a form, scroll to and highlight it.
@@ -166,7 +176,8 @@ namespace PricingEditor
         /// </summary>
         public void fileChanged(Object source, FileSystemEventArgs e)
         {
-            if (e.FullPath.Equals(pricingData.filePath, StringComparison.CurrentCultureIgnoreCase))
+            // After a failed load pricingData is null until the next selection: nothing to reload.
+            if (e.FullPath.Equals(pricingData?.filePath, StringComparison.CurrentCultureIgnoreCase))
             {
                 //need to add sleep as it takes a few moments for the file to be ready for reading
                 Thread.Sleep(1000);

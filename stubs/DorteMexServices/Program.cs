@@ -193,7 +193,7 @@ namespace DorteMexServices
             x.Add(E("erroCode", 0), E("firmName", j.FirmName), E("id", j.Id), E("receivedTime", j.Submitted), E("status", j.Status),
                 E("submittedTime", j.Submitted), E("type", j.Type), E("user", j.User),
                 new XElement("tokenUsageData", E("status", j.Held ? "HELD" : "PAID"), E("tokensCost", j.TokensCost), E("tokensPaid", j.TokensPaid)),
-                new XElement("dollarUsageData", E("cost", j.DollarCost), E("costFinal", j.Status != "Submitted")));
+                new XElement("dollarUsageData", E("cost", j.DollarCost), E("costFinal", j.TokensCost == 0 && j.Status != "Submitted")));
             return x;
         }
 

@@ -67,7 +67,7 @@ function clientModel(c) {
     ExistingPortalName: c.ClientPortalName, ExistingLogin: c.UserName, BusinessEntity: c.BusinessEntity || '', LoginID: c.UserName, IsConnectUser: !!c.IsConnectUser };
 }
 function employeeModel(u) {
-  return { Name: u.First + ' ' + u.Last, AccessLevelID: u.AccessLevelValue === 1 || u.AccessLevelValue === 4 ? 'admin' : 'preparer', LoginID: u.LoginID, Email: u.Email, Activated: !!u.Activated,
+  return { Name: u.First + ' ' + u.Last, AccessLevelID: u.AccessLevelValue === 1 ? 'primary admin' : u.AccessLevelValue === 4 ? 'admin' : 'preparer', LoginID: u.LoginID, Email: u.Email, Activated: !!u.Activated,
     ID: u.ID, First: u.First, Last: u.Last, bShowAccess: true, bShowAccessEnabled: u.AccessLevelValue !== 1, AccessLevelValue: u.AccessLevelValue };
 }
 function folderEntries(prefix) {
@@ -223,7 +223,8 @@ const routes = {
         if (!m.LoginID || /[^A-Za-z0-9._@-]/.test(m.LoginID)) return status('InvalidCharacters');
         if (loginTaken(m.LoginID, null, u)) return status('UserNameAlreadyExists');
         if (db.users.some(x => x !== u && eq(x.Email, m.Email))) return status('EmailAddressInUse');
-        Object.assign(u, { LoginID: m.LoginID, Email: m.Email, First: m.First, Last: m.Last, AccessLevelValue: m.AccessLevelValue });
+        // The primary administrator's level can't be changed (030 disables its access box and posts no level).
+        Object.assign(u, { LoginID: m.LoginID, Email: m.Email, First: m.First, Last: m.Last, AccessLevelValue: u.AccessLevelValue === 1 ? 1 : m.AccessLevelValue });
         return status('UpdateSuccess');
       case 'deleteemployee':
         db.users = db.users.filter(x => x !== u);

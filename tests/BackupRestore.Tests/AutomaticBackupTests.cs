@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using Xunit;
 
 namespace BackupRestore.Tests
@@ -37,6 +38,27 @@ namespace BackupRestore.Tests
             log = AutomaticBackupLog.Deserialize();
             Assert.True(log.LastBackupCancelledDueToEmpty);
             Assert.Single(Directory.GetFiles(settings.AutomaticBackupFSLocation));
+        }
+
+        [Fact]
+        public void AutomaticFullBackup_SkipsAListedCustomFileThatIsGone()
+        {
+            File.Delete(AutomaticBackupLog.LogPath);
+            var settings = Enable(DateTime.Now);
+            string kept = Path.Combine(SampleInstall.TempFolder(), "kept.txt");
+            File.WriteAllText(kept, "kept");
+            settings.BackupCustomFiles.Add(new CustomBackupEntry { Source = kept });
+            settings.BackupCustomFiles.Add(new CustomBackupEntry { Source = Path.Combine(SampleInstall.TempFolder(), "gone.txt") });
+            BackupSettings.Serialize(settings);
+
+            bool done = Program.RunAutomaticBackup();
+            settings.BackupCustomFiles.Clear();
+            BackupSettings.Serialize(settings);
+            Assert.True(done);
+            var log = AutomaticBackupLog.Deserialize();
+            Assert.Null(log.Error);
+            var manifest = BackupSpecification.ExtractAndDeserialize(log.LastFullBackupPath);
+            Assert.Equal(new[] { kept }, manifest.BackupCustomFiles.Select(f => f.Source));
         }
 
         [Fact]

@@ -22,6 +22,7 @@ namespace BackupRestore.Tests
                 TotalReturnCount = backup.BackupReturns.Count,
                 TotalSetupFileCount = backup.BackupSetupFiles.Count,
                 TotalSystemFileCount = backup.BackupSystemFiles.Count,
+                BackupCustomFolders = backup.BackupCustomFolders,
                 SourceSpecifications = sources.ToList()
             };
         }
@@ -97,6 +98,45 @@ namespace BackupRestore.Tests
             Assert.Equal("third setup", File.ReadAllText(per));
             File.WriteAllText(BackupTests.ReturnFile, original);
             File.WriteAllText(per, originalPer);
+        }
+
+        [Fact]
+        public void DeltaChain_RestoresTheNewestDDMAndCustomFolderFiles()
+        {
+            string letter = Path.Combine(CommonOperations.GetDDMArchivePath(), "Clients", "Sample", "letter.txt");
+            string custom = Path.Combine(SampleInstall.TempFolder(), "Notes"), note = Path.Combine(custom, "note.txt");
+            string folder = SampleInstall.TempFolder(), originalLetter = File.ReadAllText(letter);
+            Directory.CreateDirectory(custom);
+            File.WriteAllText(letter, "first letter");
+            File.WriteAllText(note, "first note");
+            var full = BackupTests.ManualFullBackup(folder, includeDDM: true);
+            full.BackupCustomFolders.Add(new CustomBackupEntry { Source = custom });
+            BackupTests.Run(full);
+            var last = full;
+            foreach (string version in new[] { "second", "third" })
+            {
+                System.Threading.Thread.Sleep(1100);
+                File.WriteAllText(letter, version + " letter");
+                File.WriteAllText(note, version + " note");
+                var delta = new BackupSpecification { BackupDescription = "Automatic Backup", IsDeltaBackup = true, IncludeDDM = full.IncludeDDM, BackupFSDestination = folder, PreviousBackupFilePath = last.ZipFilePath };
+                delta.BackupCustomFolders.Add(new CustomBackupEntry { Source = custom });
+                BackupTests.Run(delta);
+                last = delta;
+            }
+            File.WriteAllText(letter, "changed after the backups");
+            File.WriteAllText(note, "changed after the backups");
+
+            var chosen = BackupSpecification.ExtractAndDeserialize(last.ZipFilePath);
+            chosen.ZipFilePath = last.ZipFilePath;
+            using (var window = new Form1())
+            {
+                var merge = typeof(Form1).GetMethod("BuildMergedRestoreSpecification", BindingFlags.NonPublic | BindingFlags.Instance);
+                var merged = (MergedSpecification)merge.Invoke(window, new object[] { chosen });
+                Restore(new MergedRestoreDriver(RestoreAll(merged, merged.SourceSpecifications.AsEnumerable().Reverse().ToArray())));
+            }
+            Assert.Equal("third letter", File.ReadAllText(letter));
+            Assert.Equal("third note", File.ReadAllText(note));
+            File.WriteAllText(letter, originalLetter);
         }
     }
 }

@@ -90,6 +90,22 @@ namespace BelritecPrintFileClass.Tests
 		}
 
 		[Test]
+		public void SaveKeepsTheHeaderBytesItDoesNotHold()
+		{
+			// Every byte value after the name, as a return's resident state, refunds and state
+			// entries have them (some under the place the organizer's e-mail is read from).
+			byte[] bytes = File.ReadAllBytes(SamplePath);
+			for (int i = 22; i < 1300; i++) bytes[i] = (byte)i;
+			string path = Path.Combine(_dir, "00ECB570.PI5"), copy = Path.Combine(_dir, "00ECB571.PI5");
+			File.WriteAllBytes(path, bytes);
+
+			new BelritecPrintFile(path, "2015").save(copy);
+
+			CollectionAssert.AreEqual(bytes.Take(1300), File.ReadAllBytes(copy).Take(1300));
+			Assert.AreEqual(31, new BelritecPrintFile(copy, "2015").Forms.Count);
+		}
+
+		[Test]
 		public void NegativeFieldLengthEndsTheFormAndLaterIdsReplaceEarlierOnes()
 		{
 			var writer = new PrintFileWriter();

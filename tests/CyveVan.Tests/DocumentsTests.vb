@@ -290,10 +290,23 @@ Public Class DocumentsTests
                                              End Sub)
         Dim signer = Path.Combine(main.taxDir, "sign.sh")
         Dim history = Path.Combine(folder, "8879.dat")
+        ' As in the program, the window's thread ends the click once the signing program has ended; the list is
+        ' then shown again.
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim signerEnded = Function() As Boolean
+                              Dim deadline = Date.Now.AddSeconds(30)
+                              Do While Listed("8879.pdf") Is Nothing AndAlso Date.Now < deadline
+                                  Application.DoEvents()
+                                  Threading.Thread.Sleep(20)
+                              Loop
+                              Return Listed("8879.pdf") IsNot Nothing
+                          End Function
         Try
             Click(Top, "TSB_Sign")
+            Top.DdmListView1.Items.Clear()
             user.Wait()
             Assert.True(opened)
+            Assert.True(signerEnded())
             Assert.False(File.Exists(history) AndAlso File.ReadAllText(history).Contains("""Document Signed"""))
             ' A signing program that saves the signed PDF over the chosen one.
             File.WriteAllText(signer, "#!/bin/sh" & vbLf & "echo '%signed' >> ""$2""" & vbLf)
@@ -301,6 +314,8 @@ Public Class DocumentsTests
             settings("SignProgram").Value = signer
             SelectDocuments("8879.pdf")
             Click(Top, "TSB_Sign")
+            Top.DdmListView1.Items.Clear()
+            Assert.True(signerEnded())
         Finally
             settings.Remove("SignProgram")
         End Try

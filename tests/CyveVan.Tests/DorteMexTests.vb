@@ -59,6 +59,18 @@ Public Class DorteMexTests
     End Sub
 
     <Fact>
+    Public Sub StatusScreenNamesABatchJobAfterItsClientsFolder()
+        Services.Start()
+        Dim main = LoadMain()
+        Upload("BLACK, ANN (2468)|Clients\B\BLACK, ANN (2468)\DorteMex|0|" & ZipIn(main, "Clients\B\BLACK, ANN (2468)\DorteMex") & "|1| ")
+        Using status As New DortemexStatus
+            ' The Status tab's list as the screen loads it from GW.CFG.
+            GetType(DortemexStatus).GetMethod("LoadListView", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(status, Nothing)
+            Assert.Equal("BLACK, ANN (2468)", CType(Field(status, "JobsLVW"), ListView).Items(0).SubItems(1).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StatusScreenListsEveryJobMarksFinishedOnesCompletedAndDownloadsAgainOnRequest()
         Services.Start()
         Dim main = LoadMain()

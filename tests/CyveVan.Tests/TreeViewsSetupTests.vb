@@ -81,6 +81,15 @@ Public Class TreeViewsSetupTests
         Next
     End Function
 
+    ''' <summary>Waits for the search list that a view's start reads in the background.</summary>
+    Private Shared Sub WaitForSearchList()
+        Dim deadline = Date.Now.AddSeconds(20)
+        Do While ApplicationState.FrmMain.BGWorkerGetDirs.IsBusy AndAlso Date.Now < deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+    End Sub
+
     Private Shared Function RootTexts(tree As TreeView) As String()
         Return tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).OrderBy(Function(t) t).ToArray()
     End Function
@@ -101,6 +110,7 @@ Public Class TreeViewsSetupTests
     Public Sub NewCabinetDrawerAndFolderAreMadeWhereChosen()
         Dim main = LoadMain()
         Click("ViewArchive")
+        WaitForSearchList()
         Dim tree = main.DdmTree1
         Assert.NotEqual(IntPtr.Zero, tree.Handle)
         Using New Answering("Estates", "Trusts", "Docs")
@@ -110,6 +120,8 @@ Public Class TreeViewsSetupTests
         End Using
         Assert.True(Directory.Exists(Path.Combine(main.extPath, "Estates", "Trusts", "Docs")))
         Assert.Equal("Estates\Trusts\Docs", tree.SelectedNode.FullPath)
+        ' The search lists each new folder once, as itself.
+        Assert.Equal({"Estates", "Estates\Trusts", "Estates\Trusts\Docs"}, ApplicationState.DirectorySearchList.Select(Function(d) d.BuildDirectory).Where(Function(b) b.StartsWith("Estates")).ToArray())
         ' A name already in the cabinet is refused and chosen instead.
         Dim answers As New Answering("CLIENTS")
         Using answers
@@ -117,6 +129,20 @@ Public Class TreeViewsSetupTests
         End Using
         Assert.Contains(answers.Shown, Function(s) s.Contains("already exists"))
         Assert.Equal("CLIENTS", tree.SelectedNode.FullPath)
+        Click("ViewWorkingCabinet")
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveSearchHitShowsItsFolderInTheTree()
+        Dim main = LoadMain()
+        Click("ViewArchive")
+        WaitForSearchList()
+        Dim search = ApplicationState.FrmSearchArchive
+        search.Search("brown")
+        Dim hits As TreeView = Field(search, "SearchTree1")
+        Assert.NotEqual(IntPtr.Zero, hits.Handle)
+        hits.SelectedNode = hits.Nodes.Cast(Of TreeNode).First(Function(n) n.Text.EndsWith("Brown, Alice"))
+        Assert.Equal("CLIENTS\B\Brown, Alice", main.DdmTree1.SelectedNode.FullPath)
         Click("ViewWorkingCabinet")
     End Sub
 

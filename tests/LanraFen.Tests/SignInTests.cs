@@ -42,6 +42,21 @@ namespace LanraFen.Tests
         }
 
         [Fact]
+        public void A_client_opened_before_sign_in_keeps_its_import_folder()
+        {
+            SignIn();
+            string name = NewClient();
+            Field<Button>(Pane, "btnLogin").PerformClick();
+            OpenClient(name);
+
+            // The sign-in opens the client again, without the host's folders.
+            Pane.oConnect.LoginPage.Login("preparer1", "Secret#1");
+
+            Assert.Equal(name, Pane.GetClientName());
+            Assert.Equal(ImportFolder, Pane.oConnect.DataImportPath);
+        }
+
+        [Fact]
         public void A_wrong_password_keeps_the_login_page_with_the_reason()
         {
             NewPane();

@@ -57,6 +57,26 @@ Partial Public Class SchedulerTests
     End Sub
 
     <Fact>
+    Public Sub AfterATimeScaleChangeTheScrollBarMovesOnFromTheHourShown()
+        Using s As New Scheduler()
+            Dim bar = s.Main.VScrollBar1
+            Dim scroll = Sub(value As Integer)
+                             bar.Value = value
+                             GetType(ScrollBar).GetMethod("OnScroll", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(bar, {New ScrollEventArgs(ScrollEventType.SmallIncrement, value)})
+                         End Sub
+            scroll(12 * 4) ' 12:00 PM, in quarter hours
+            Scheduler.Answering(Sub(f)
+                                    Dim st = TryCast(f, FrmSettings)
+                                    If st Is Nothing Then Exit Sub
+                                    st.IncrementsCMB.SelectedIndex = 2
+                                    st.OkBTN.PerformClick()
+                                End Sub, Sub() s.Main.SetupBTN.PerformClick())
+            scroll(bar.Value + bar.SmallChange) ' one click on the down arrow
+            Assert.Equal(-13, s.Main.Calendar1.TimeUnitsOffset) ' 1:00 PM, in hours
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SearchFindsByClientAndByDateAndOpensTheAppointment()
         Using s As New Scheduler()
             Dim opened As String = Nothing
@@ -129,6 +149,15 @@ Partial Public Class SchedulerTests
         End Using
     End Sub
 
+    ''' <summary>The batch dialog set to today's appointments, with every day of the week available.</summary>
+    Private Shared Sub TodayOnEveryWeekday(batch As FrmBatchSchedule)
+        batch.BeginDateDTP.Value = Date.Today
+        batch.EndDateDTP.Value = Date.Today.AddHours(23)
+        For Each c In {batch.chkSaturday, batch.chkSunday, batch.chkMonday, batch.chkTuesday, batch.chkWednesday, batch.chkThursday, batch.chkfriday}
+            c.Checked = True
+        Next
+    End Sub
+
     <Fact>
     Public Sub AdminBatchCopiesTheRangeToNextYearAndUndoRemovesIt()
         Environment.SetEnvironmentVariable("DOCUMENT_OPENER", "true")
@@ -138,11 +167,7 @@ Partial Public Class SchedulerTests
             Scheduler.Answering(Sub(f)
                                     Dim batch = TryCast(f, FrmBatchSchedule)
                                     If batch IsNot Nothing Then
-                                        batch.BeginDateDTP.Value = Date.Today
-                                        batch.EndDateDTP.Value = Date.Today.AddHours(23)
-                                        For Each c In {batch.chkSaturday, batch.chkSunday, batch.chkMonday, batch.chkTuesday, batch.chkWednesday, batch.chkThursday, batch.chkfriday}
-                                            c.Checked = True
-                                        Next
+                                        TodayOnEveryWeekday(batch)
                                         batch.RunBTN.PerformClick()
                                     ElseIf Not TypeOf f Is FrmProgress Then
                                         Scheduler.Click(f, "OK")
@@ -159,6 +184,37 @@ Partial Public Class SchedulerTests
             Scheduler.Answering(Sub(f) If Not (Scheduler.Descendants(f).OfType(Of Button).Any(Function(b) b.Text.Replace("&", "") = "Yes")) Then Scheduler.Click(f, "OK") Else Scheduler.Click(f, "Yes"),
                                 Sub() s.Main.UndoBatchGeneratedAppointmentsToolStripMenuItem.PerformClick())
             Assert.Empty(s.OnDisk.Where(Function(a) a.batch AndAlso Not a.deleted))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AClosedDateEnteredInTheGridIsSkippedByTheBatch()
+        Environment.SetEnvironmentVariable("DOCUMENT_OPENER", "true")
+        ' Next year's day on today's weekday, where the batch puts today's appointments.
+        Dim closed As Date = Enumerable.Range(-3, 7).Select(Function(i) Date.Today.AddYears(1).AddDays(i)).First(Function(d) d.DayOfWeek = Date.Today.DayOfWeek)
+        Dim entered As Exception = Nothing
+        Using s As New Scheduler("admin")
+            Scheduler.Answering(Sub(f)
+                                    Dim batch = TryCast(f, FrmBatchSchedule)
+                                    If batch IsNot Nothing Then
+                                        TodayOnEveryWeekday(batch)
+                                        Dim grid = batch.dgNotAvailableDates
+                                        grid.CurrentCell = grid.Rows(0).Cells(0)
+                                        Try
+                                            grid.BeginEdit(True)
+                                            CType(grid.EditingControl, DateTimePicker).Value = closed
+                                        Catch ex As Exception
+                                            entered = ex ' reported below, not left in an error box that holds the dialog open
+                                        End Try
+                                        batch.RunBTN.PerformClick()
+                                    ElseIf Not TypeOf f Is FrmProgress Then
+                                        Scheduler.Click(f, "OK")
+                                    End If
+                                End Sub, Sub() s.Main.GenerateBatchAppointmentsToolStripMenuItem.PerformClick())
+            Assert.Null(entered)
+            Dim made = s.OnDisk.Where(Function(a) a.batch).ToList
+            Assert.Equal(2, made.Count)
+            Assert.All(made, Sub(a) Assert.Equal(closed.AddDays(1), a.start.Date))
         End Using
     End Sub
 

@@ -1,4 +1,6 @@
+using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
 using BridaVia.TaxDev.Files.Pricing;
 using PricingEditor;
@@ -109,6 +111,41 @@ namespace PricingEditor.Tests
 
             Assert.Equal(new[] { "isChecked" }, changed);
             Assert.True(item.Equals("forms"));
+        }
+    }
+
+    /// <summary>The "groups" and "history" starts: the XML file loaded into PricingData, edited by the window, saved when it closes.</summary>
+    public class GroupsAndHistoryStartTests : IDisposable
+    {
+        readonly string dir = Path.Combine(Path.GetTempPath(), "pricing-start-" + Guid.NewGuid().ToString("N"));
+
+        public GroupsAndHistoryStartTests() { Directory.CreateDirectory(dir); }
+
+        public void Dispose() { Directory.Delete(dir, true); }
+
+        [Fact]
+        public void GroupEditsAreInTheFileSavedOnClose()
+        {
+            string file = Path.Combine(dir, "FED_PER.xml");
+            var start = new pricing();
+            start.form.Add(PricingTools.newPricingItem(1));
+            start.form[0].name = "1040";
+            start.form[0].uid = "u1040";
+            PricingTools.savePricing(file, start);
+
+            var pricingData = new PricingData { filePath = file, data = PricingTools.loadPricing(file) };
+            // Add Group, then a form dropped on it and edited in its grid, as the group editor does.
+            var group = new pricingGroup { title = "Mailing", columns = new List<pricingGroupColumnProperties>(), records = new List<pricingGroupRecord>() };
+            pricingData.data.groups.Add(group);
+            var record = new pricingGroupRecord { uid = "u1040", notes = "", order = 1 };
+            group.records.Add(record);
+            new GroupRecordViewModel(pricingData.data.form[0], record) { groupNotes = "sign first", description = "Individual return" };
+            PricingTools.savePricing(pricingData.filePath, pricingData.data);
+
+            var saved = PricingTools.loadPricing(file);
+            Assert.Equal("Mailing", saved.groups.Single().title);
+            Assert.Equal("sign first", saved.groups[0].records.Single().notes);
+            Assert.Equal("Individual return", saved.form.Single().description);
         }
     }
 }

@@ -106,8 +106,10 @@ namespace LanraFen
             {
                 ClientPortalName = clientportalname;
                 CurrentClientPortalName = ClientPortalName;
+                // Kept before the checks below: the sign-in opens this client again without its folders.
+                if (!string.IsNullOrEmpty(dataImportPath)) DataImportPath = dataImportPath;
                 // Both flags start false and are set only by ConnectCheckFirmAndLogin, so this
-                // method does nothing until that has run. A skipped call still returns true; false
+                // method does nothing more until that has run. A skipped call still returns true; false
                 // comes only from the catch.
                 if (bFirmHasSFPAccount == false) return true; // don't have one and no, fine, get out
                 if (bPortalLoginStatus == false) return true;   // we are not logged in, not going to the SFP server will not continue
@@ -118,7 +120,6 @@ namespace LanraFen
                 {
                     EROAccountNumber = eroaccountnumber;
                     EROPassWord = EROPW;
-                    DataImportPath = dataImportPath;
                 }
 
                 bIsWCand1040 = bsswcand1040;

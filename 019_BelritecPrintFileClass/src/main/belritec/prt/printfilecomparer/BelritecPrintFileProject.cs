@@ -19,6 +19,8 @@ namespace main.belritec.prt.printfilecomparer
 		// these are pulled from the header and saved here for later use
 		public String orgHeaderType { get; private set; }
 		public String orgHeaderEmail { get; private set; }
+		// The header as the constructor read it; save writes it back with the fields above over it.
+		private byte[] headerBytes;
 
 
 		public Dictionary<string, BelritecPrintFileForm> Forms { get; private set; }
@@ -76,6 +78,9 @@ namespace main.belritec.prt.printfilecomparer
 			using (BinaryReader binaryReader = new BinaryReader(new MemoryStream(fileByteArray)))
 			{
 				var ascii = new ASCIIEncoding();
+
+				headerBytes = Enumerable.Repeat((byte)' ', printFileHeaderSize).ToArray();
+				Array.Copy(fileByteArray, headerBytes, Math.Min(fileByteArray.Length, printFileHeaderSize));
 
 				NameOnReturn = ascii.GetString(binaryReader.ReadBytes(headerNameLength)).Trim();
 
@@ -332,11 +337,14 @@ namespace main.belritec.prt.printfilecomparer
 			var ms = new MemoryStream();
 			using (BinaryWriter binaryWriter = new BinaryWriter(ms, ascii))
 			{
-				// The header: the name, ten unused bytes, the type and the e-mail, padded to 1300 bytes.
-				byte[] header = Enumerable.Repeat((byte)' ', printFileHeaderSize).ToArray();
-				ascii.GetBytes((NameOnReturn ?? "").PadRight(headerNameLength).Substring(0, headerNameLength)).CopyTo(header, 0);
-				ascii.GetBytes((orgHeaderType ?? "").PadRight(headerTypeLength).Substring(0, headerTypeLength)).CopyTo(header, headerNameLength + 10);
-				ascii.GetBytes((orgHeaderEmail ?? "").PadRight(headerEmailLength).Substring(0, headerEmailLength)).CopyTo(header, headerNameLength + 10 + headerTypeLength);
+				// The header as read (the 1300 bytes other readers take resident state, refunds and
+				// state entries from), with the name, the type and the e-mail written over it where
+				// they no longer read back from it: a return's binary values under the e-mail's
+				// place don't survive the ASCII text.
+				byte[] header = (byte[])headerBytes.Clone();
+				WriteHeaderText(header, 0, headerNameLength, NameOnReturn);
+				WriteHeaderText(header, headerNameLength + 10, headerTypeLength, orgHeaderType);
+				WriteHeaderText(header, headerNameLength + 10 + headerTypeLength, headerEmailLength, orgHeaderEmail);
 				binaryWriter.Write(header);
 
 				foreach (BelritecPrintFileForm form in Forms.Values)
@@ -386,6 +394,13 @@ namespace main.belritec.prt.printfilecomparer
 				TwoFish.DestroyTwoFishLibrary();
 			}
 			File.WriteAllBytes(printFileLocation, fileByteArray);
+		}
+
+		private static void WriteHeaderText(byte[] header, int offset, int length, string text)
+		{
+			var ascii = new ASCIIEncoding();
+			if (ascii.GetString(header, offset, length).Trim() != (text ?? ""))
+				ascii.GetBytes((text ?? "").PadRight(length).Substring(0, length)).CopyTo(header, offset);
 		}
 	}
 
