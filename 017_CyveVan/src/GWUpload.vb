@@ -93,8 +93,7 @@ Partial Public Class GWUpload
                     End If
                     Dim dup As Integer = 0
                     ' Each retry appends a rising counter to the upper-cased id, " (1)" then "
-                    ' (2)", until the service stops answering 308; the suffixed id is the one
-                    ' recorded below.
+                    ' (2)", until the service stops answering 308.
                     Do Until Not rsp.errorCode = 308
                         dup = dup + 1
                         doc.clientId = job.encSSN.ToUpper + " (" + dup.ToString + ")"
@@ -111,7 +110,7 @@ Partial Public Class GWUpload
                     fsw.WriteLine(rsp.job.id.ToString & "><" & job.downloadFolder & "><Pending><" & Date.Now.ToString & "><Not Downloaded><" & doc.type & "><")
                     fsw.Close()
                     ReDim Preserve uploadedJobs(uploadedIndex)
-                    uploadedJobs(uploadedIndex) = doc.clientId
+                    uploadedJobs(uploadedIndex) = job.encSSN ' the id the callers know the job by, without a duplicate's suffix
                     uploadedIndex = uploadedIndex + 1
 
                 End If
