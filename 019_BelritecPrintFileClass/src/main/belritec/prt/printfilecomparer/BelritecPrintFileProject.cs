@@ -19,7 +19,7 @@ namespace main.belritec.prt.printfilecomparer
 		// these are pulled from the header and saved here for later use
 		public String orgHeaderType { get; private set; }
 		public String orgHeaderEmail { get; private set; }
-		// The header as the constructor read it; save writes it back with the fields above over it.
+		// The header as the constructor read it (holding the fields above); save writes it back.
 		private byte[] headerBytes;
 
 
@@ -337,15 +337,10 @@ namespace main.belritec.prt.printfilecomparer
 			var ms = new MemoryStream();
 			using (BinaryWriter binaryWriter = new BinaryWriter(ms, ascii))
 			{
-				// The header as read (the 1300 bytes other readers take resident state, refunds and
-				// state entries from), with the name, the type and the e-mail written over it where
-				// they no longer read back from it: a return's binary values under the e-mail's
-				// place don't survive the ASCII text.
-				byte[] header = (byte[])headerBytes.Clone();
-				WriteHeaderText(header, 0, headerNameLength, NameOnReturn);
-				WriteHeaderText(header, headerNameLength + 10, headerTypeLength, orgHeaderType);
-				WriteHeaderText(header, headerNameLength + 10 + headerTypeLength, headerEmailLength, orgHeaderEmail);
-				binaryWriter.Write(header);
+				// The header as read: the 1300 bytes other readers take resident state, refunds and
+				// state entries from. The name, the type and the e-mail are read from it and can't be
+				// changed, so it holds them as they are.
+				binaryWriter.Write(headerBytes);
 
 				foreach (BelritecPrintFileForm form in Forms.Values)
 				{
@@ -394,13 +389,6 @@ namespace main.belritec.prt.printfilecomparer
 				TwoFish.DestroyTwoFishLibrary();
 			}
 			File.WriteAllBytes(printFileLocation, fileByteArray);
-		}
-
-		private static void WriteHeaderText(byte[] header, int offset, int length, string text)
-		{
-			var ascii = new ASCIIEncoding();
-			if (ascii.GetString(header, offset, length).Trim() != (text ?? ""))
-				ascii.GetBytes((text ?? "").PadRight(length).Substring(0, length)).CopyTo(header, offset);
 		}
 	}
 
