@@ -138,6 +138,7 @@ Public Class DocumentsTests
         ' The portal pane as the main window makes it, signed in as the sample firm's preparer.
         Dim pane As New LanraFen.FrmLanraFen(url, main.Handle, New ApiServices.Models.LoggedInUserModel With {.AccountNumber = 12345}, ApplicationState.DDMFLDRS, main.dataPath, "wc", ApplicationState.TAXYEAR)
         ApplicationState.FrmLanraFen = pane
+        QuietPortal()
         Call New FrmSFPInterface().Host(pane)
         pane.oConnect.ConnectCheckFirmAndLogin(pane, "12345", Nothing)
         If Not pane.oConnect.bPortalLoginStatus Then

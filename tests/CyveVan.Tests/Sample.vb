@@ -38,6 +38,19 @@ Public Module Sample
         ApplicationState.DocumentStatus = Path.Combine(main.exeDir, "DOCSTAT.CFG")
         main.LoadTaxSetup(True)
         main.LoadPanels(ApplicationState.UserViewPrior, True)
+        QuietPortal()
         Return main
     End Function
+
+    ''' <summary>
+    ''' Turns off the notification poll of the portal pane shown. The poll runs every 8 s on a pool thread and
+    ''' works on the pane's windows, which under Mono races the tests' own window work (the tests pump window
+    ''' messages only now and then, the program's window thread always). The LanraFen tests cover the poll.
+    ''' </summary>
+    Public Sub QuietPortal()
+        Dim pane As LanraFen.FrmLanraFen = ApplicationState.FrmLanraFen
+        If pane Is Nothing Then Return
+        GetType(LanraFen.FrmLanraFen).GetField("IntervalTimer", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(pane, Threading.Timeout.Infinite)
+        pane.notificationTimer?.Change(Threading.Timeout.Infinite, Threading.Timeout.Infinite)
+    End Sub
 End Module

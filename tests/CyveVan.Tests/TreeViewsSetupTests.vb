@@ -27,6 +27,7 @@ Public Class TreeViewsSetupTests
 
     Private Shared Sub Click(name As String)
         DirectCast(Field(ApplicationState.FrmTopMenu, name), ToolStripItem).PerformClick()
+        QuietPortal()
     End Sub
 
     ''' <summary>
@@ -219,6 +220,7 @@ Public Class TreeViewsSetupTests
     Public Sub PortalPaneOpensOnItsLoginOrClientPageAndSettings()
         Dim main = LoadMain()
         main.IntializeSFPView()
+        QuietPortal()
         Dim pane = ApplicationState.FrmLanraFen
         Assert.NotNull(pane)
         Assert.True(pane.oConnect.bFirmHasSFPAccount)
@@ -238,6 +240,7 @@ Public Class TreeViewsSetupTests
     Public Sub RefreshSSOCredentialsTakesTheSessionAfreshOrShowsTheLoginPage()
         Dim main = LoadMain()
         main.IntializeSFPView()
+        QuietPortal()
         Dim pane = ApplicationState.FrmLanraFen
         If Not pane.oConnect.bPortalLoginStatus Then pane.oConnect.LoginPage.Login("preparer1", "Secret#1")
         ' Signed in again elsewhere: the refresh takes that session's token from the portal.
