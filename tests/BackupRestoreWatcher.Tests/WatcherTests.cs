@@ -104,7 +104,7 @@ namespace BackupRestore.Tests
 
             Assert.False(File.Exists(marker));
             // BackupRestore.exe FORCE_DATE_TIME REUPLOAD finds no automatic backup to send and logs it.
-            WaitFor(() => File.Exists(AutomaticBackupLog.LogPath) && AutomaticBackupLog.Deserialize().SFPError != null);
+            WaitFor(() => LogWritten() && AutomaticBackupLog.Deserialize().SFPError != null);
             Assert.Contains("not found", AutomaticBackupLog.Deserialize().SFPError);
             context.Shutdown();
         }
