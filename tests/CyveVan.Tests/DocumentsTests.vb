@@ -294,20 +294,12 @@ Public Class DocumentsTests
         ' As in the program, the window's thread ends the click once the signing program has ended; the list is
         ' then shown again.
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-        Dim signerEnded = Function() As Boolean
-                              Dim deadline = Date.Now.AddSeconds(30)
-                              Do While Listed("8879.pdf") Is Nothing AndAlso Date.Now < deadline
-                                  Application.DoEvents()
-                                  Threading.Thread.Sleep(20)
-                              Loop
-                              Return Listed("8879.pdf") IsNot Nothing
-                          End Function
         Try
             Click(Top, "TSB_Sign")
             Top.DdmListView1.Items.Clear()
             user.Wait()
             Assert.True(opened)
-            Assert.True(signerEnded())
+            WaitFor(Function() Listed("8879.pdf") IsNot Nothing)
             Assert.False(File.Exists(history) AndAlso File.ReadAllText(history).Contains("""Document Signed"""))
             ' A signing program that saves the signed PDF over the chosen one.
             File.WriteAllText(signer, "#!/bin/sh" & vbLf & "echo '%signed' >> ""$2""" & vbLf)
@@ -316,7 +308,7 @@ Public Class DocumentsTests
             SelectDocuments("8879.pdf")
             Click(Top, "TSB_Sign")
             Top.DdmListView1.Items.Clear()
-            Assert.True(signerEnded())
+            WaitFor(Function() Listed("8879.pdf") IsNot Nothing)
         Finally
             settings.Remove("SignProgram")
         End Try

@@ -84,11 +84,7 @@ Public Class TreeViewsSetupTests
 
     ''' <summary>Waits for the search list that a view's start reads in the background.</summary>
     Private Shared Sub WaitForSearchList()
-        Dim deadline = Date.Now.AddSeconds(20)
-        Do While ApplicationState.FrmMain.BGWorkerGetDirs.IsBusy AndAlso Date.Now < deadline
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
+        WaitFor(Function() Not ApplicationState.FrmMain.BGWorkerGetDirs.IsBusy)
     End Sub
 
     Private Shared Function RootTexts(tree As TreeView) As String()
