@@ -51,7 +51,8 @@ namespace BackupRestore
             commandPanel.Controls.Add(restoreButton);
             AcceptButton = restoreButton;
 
-            descriptionText.Text = specification.BackupDescription + " - " + specification.BackupDateTime;
+            // A delta chain's merged specification carries no date: none is shown.
+            descriptionText.Text = specification.BackupDescription + (specification.BackupDateTime == default(DateTime) ? "" : " - " + specification.BackupDateTime);
             includePanel.Controls.Add(descriptionText, 0, 4);
             // DDM can only come back from a backup that holds it.
             restoreDDMCheck.Enabled = restoreDDMCheck.Checked = specification.IncludeDDM != BackupSpecification.DDMIncludeMode.DontInclude;

@@ -105,7 +105,7 @@ Public Class FrmMain
         If setupFile = "" Then Throw New FileNotFoundException("The tax software has not been set up (no CF\Config file in " & taxDir & ").")
         ApplicationState.TAXYEAR = "20" & Path.GetExtension(setupFile).Substring(1)
         Dim record As String = File.ReadAllText(setupFile).PadRight(4412)
-        pdataPath = SetupPath(record.Substring(0, 256).Trim().TrimEnd("#"c))
+        pdataPath = SetupPath(record.Substring(0, 256).Trim().TrimEnd("#"c)).Replace("/", "\")
         WCDataPath = pdataPath
         acctNum = record.Substring(1226, 10).Trim()
         intOrExt = record.Substring(3846, 1) = "1"
@@ -124,7 +124,7 @@ Public Class FrmMain
     ''' <summary>The archive cabinet's folder: DMSSetup.INI's Data Path in the archive folder, else the archive folder.</summary>
     Public Sub GetArchiveDataPath()
         Dim configured As String = IniFile.Read(Path.Combine(extPath, "DMSSetup.INI"), "CyveVan", "Data Path", "")
-        pdataPath = If(configured = "", extPath, SetupPath(configured))
+        pdataPath = If(configured = "", extPath, SetupPath(configured)).Replace("/", "\")
         dataPath = pdataPath.TrimEnd("\"c, "/"c) & "\"
     End Sub
 

@@ -9,6 +9,8 @@ Public Class FrmSearchArchive
 
     Friend WithEvents SearchTXT As New TextBox With {.Dock = DockStyle.Top}
     Friend WithEvents SearchTree1 As New SearchTree With {.Dock = DockStyle.Fill, .Name = "SearchTree1"}
+    ' Set while the list is refilled: Mono selects other nodes as it clears them, and only the user's choice opens a hit.
+    Private refilling As Boolean
 
     Public Sub New()
         Text = "Search"
@@ -21,6 +23,7 @@ Public Class FrmSearchArchive
     ''' <summary>Lists the folders of the search list whose path holds text (ignoring case).</summary>
     Public Sub Search(text As String)
         ApplicationState.SearchString = text.ToLower()
+        refilling = True
         SearchTree1.BeginUpdate()
         SearchTree1.Nodes.Clear()
         If text.Trim() <> "" Then
@@ -31,7 +34,9 @@ Public Class FrmSearchArchive
                 End If
             Next
         End If
+        SearchTree1.SelectedNode = Nothing
         SearchTree1.EndUpdate()
+        refilling = False
     End Sub
 
     Private Sub SearchTXT_KeyDown(sender As Object, e As KeyEventArgs) Handles SearchTXT.KeyDown
@@ -39,7 +44,7 @@ Public Class FrmSearchArchive
     End Sub
 
     Private Sub SearchTree1_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles SearchTree1.AfterSelect
-        If e.Node Is Nothing Then Exit Sub
+        If e.Node Is Nothing OrElse refilling Then Exit Sub
         ApplicationState.FrmTreeView.DdmTree1.selectTreeNodeFromPath(e.Node.Name, True)
     End Sub
 End Class

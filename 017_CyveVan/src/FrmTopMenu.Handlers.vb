@@ -194,6 +194,7 @@ Partial Public Class FrmTopMenu
         If CheckPassword(fileName) > 0 Then Exit Sub
         Try
             Dim unsigned As Byte() = File.ReadAllBytes(fileName)
+            TSB_Sign.Enabled = False ' one signer at a time: the window stays usable while it runs
             Using signer As Process = Process.Start(New ProcessStartInfo(SignProgram, "CyveVan """ & fileName & """") With {.UseShellExecute = False})
                 Await Threading.Tasks.Task.Run(Sub() signer.WaitForExit())
             End Using
@@ -202,6 +203,8 @@ Partial Public Class FrmTopMenu
             RefreshListView()
         Catch ex As Exception
             MsgBox("Unable to start the signing program: " & ex.Message, MsgBoxStyle.Critical, "Sign")
+        Finally
+            TSB_Sign.Enabled = True
         End Try
     End Sub
 

@@ -106,6 +106,11 @@ namespace PricingEditor {
         #region OnClosing & Close
         protected override void OnClosing(System.ComponentModel.CancelEventArgs e) {
             base.OnClosing(e);
+            // A cell still being edited is committed, cell then row, before hiding saves the file.
+            foreach (GroupViewModel groupViewModel in this.groupList) {
+                groupViewModel.group.recordGrid.CommitEdit();
+                groupViewModel.group.recordGrid.CommitEdit();
+            }
             e.Cancel = true;
             this.Visibility = Visibility.Hidden;
         }

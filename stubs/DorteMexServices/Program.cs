@@ -6,7 +6,7 @@
 //  - PrimaryServices: keeps jobs per client with their states, takes submitted zips, counts
 //    tokens and the dollar balance, completes a job after --process-seconds and, when it is
 //    downloaded, returns a result zip built from the submitted documents (the PDFs, and for a
-//    Populate job a data file listing them). A second job for a client with an open job gets the
+//    Populate job a data file listing them and the Social Security Numbers in their text). A second job for a client with an open job gets the
 //    service's duplicate error (308).
 // Usage: mono DorteMexServices.exe [--port 8795] [--account 12345] [--password ""]
 //        [--tokens 20] [--balance 50] [--process-seconds 2]
@@ -209,10 +209,11 @@ namespace DorteMexServices
                 E("document", Convert.ToBase64String(ResultZip(job))), E("id", job.Id), E("tokensUsed", job.TokensPaid), E("dollarsSpent", job.DollarCost)) });
         }
 
-        /// <summary>The result: every PDF of the submitted zips, and for a Populate job a data file listing them.</summary>
+        /// <summary>The result: every PDF of the submitted zips, and for a Populate job a data file listing them and their SSNs.</summary>
         private static byte[] ResultZip(Job job)
         {
             var names = new List<string>();
+            var ssns = new List<string>(); // Social Security Numbers written in the documents' text
             using (var ms = new MemoryStream())
             {
                 using (var result = new ZipArchive(ms, ZipArchiveMode.Create, true))
@@ -223,13 +224,17 @@ namespace DorteMexServices
                             foreach (ZipArchiveEntry entry in submitted.Entries.Where(e => e.Name.EndsWith(".pdf", StringComparison.OrdinalIgnoreCase)))
                             {
                                 names.Add(entry.Name);
-                                using (Stream from = entry.Open(), to = result.CreateEntry(entry.Name).Open()) from.CopyTo(to);
+                                var pdf = new MemoryStream();
+                                using (Stream from = entry.Open()) from.CopyTo(pdf);
+                                ssns.AddRange(System.Text.RegularExpressions.Regex.Matches(Encoding.ASCII.GetString(pdf.ToArray()), @"\b\d{3}-\d{2}-\d{4}\b").Cast<System.Text.RegularExpressions.Match>().Select(m => m.Value));
+                                using (Stream to = result.CreateEntry(entry.Name).Open()) to.Write(pdf.ToArray(), 0, (int)pdf.Length);
                             }
                     }
                     if (job.Type.StartsWith("POPULATE"))
                     {
                         var data = new XElement("DorteMexData", new XAttribute("clientId", job.ClientId), new XAttribute("clientName", job.ClientName),
-                            names.Select(n => new XElement("Document", n)));
+                            names.Select(n => new XElement("Document", n)),
+                            ssns.Distinct().Select(n => new XElement("field", E("dataType", "Social Security Number"), E("data", n))));
                         using (var w = new StreamWriter(result.CreateEntry(job.ClientId + ".xml").Open())) w.Write(data.ToString());
                     }
                 }

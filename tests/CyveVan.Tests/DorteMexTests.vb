@@ -14,10 +14,10 @@ Public Class DorteMexTests
     End Function
 
     ''' <summary>A client's DorteMex folder under the data path holding the zip of one scanned PDF.</summary>
-    Private Shared Function ZipIn(main As FrmMain, relative As String) As String
+    Private Shared Function ZipIn(main As FrmMain, relative As String, Optional pdf As Byte() = Nothing) As String
         Dim folder = main.dataPath & relative
         Directory.CreateDirectory(folder)
-        File.WriteAllBytes(folder & "\W2.pdf", Scan.BlankPdf(1))
+        File.WriteAllBytes(folder & "\W2.pdf", If(pdf, Scan.BlankPdf(1)))
         Using zip As New ZipFile
             zip.AddFile(folder & "\W2.pdf", "")
             zip.Save(folder & "\gwtosend.zip")
@@ -76,7 +76,9 @@ Public Class DorteMexTests
         Dim main = LoadMain()
         Dim zip = ZipIn(main, "1\C996EDA3\documents\DorteMex")
         Upload("Jones, Mary (4321)|1\C996EDA3\documents\DorteMex|0|" & zip & "|1||C996EDA3")
-        Upload("Acme Corporation (3333)|3\01321A60\documents\DorteMex|0|" & ZipIn(main, "3\01321A60\documents\DorteMex") & "|1||01321A60")
+        ' A batch client's Populate job whose W-2 shows the client's SSN: its data file names it.
+        Dim w2 = Text.Encoding.ASCII.GetBytes("%PDF-1.4" & vbLf & "1 0 obj << /Length 43 >> stream" & vbLf & "BT /F1 12 Tf 72 720 Td (123-45-2468) Tj ET" & vbLf & "endstream endobj" & vbLf & "%%EOF")
+        Upload("GREEN, BOB (2468)|Clients\G\GREEN, BOB (2468)\DorteMex|2|" & ZipIn(main, "Clients\G\GREEN, BOB (2468)\DorteMex", w2) & "|1| ")
         Dim status As New DortemexStatus
         Try
             ' The screen's start signs in and checks the pending jobs (as Refresh does); every job is listed.
@@ -94,6 +96,12 @@ Public Class DorteMexTests
                 End Using
                 Assert.True(File.Exists(result))
             Next
+            ' Its download copies the data file for the tax program's import, named by the encrypted SSN.
+            Using download As New GWDownload({jobs.Items(1)}, "gwuser", "gwpass")
+                download.Show()
+                WaitFor(Function() CType(Field(download, "DownloadLBL"), Label).Text = "Download Complete")
+            End Using
+            Assert.True(File.Exists(Path.Combine(main.taxDir, "IMPORT", GWDownload.encryptSSN("123452468") & "-" & ApplicationState.TAXYEAR & ".xml")))
         Finally
             status.Dispose()
         End Try

@@ -140,6 +140,9 @@ Public Class TreeViewsSetupTests
         Assert.NotEqual(IntPtr.Zero, hits.Handle)
         hits.SelectedNode = hits.Nodes.Cast(Of TreeNode).First(Function(n) n.Text.EndsWith("Brown, Alice"))
         Assert.Equal("CLIENTS\B\Brown, Alice", main.DdmTree1.SelectedNode.FullPath)
+        ' Searching again refills the list and opens none of its folders.
+        search.Search("b")
+        Assert.Equal("CLIENTS\B\Brown, Alice", main.DdmTree1.SelectedNode.FullPath)
         Click("ViewWorkingCabinet")
     End Sub
 

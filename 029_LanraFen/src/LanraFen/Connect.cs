@@ -108,12 +108,6 @@ namespace LanraFen
                 CurrentClientPortalName = ClientPortalName;
                 // Kept before the checks below: the sign-in opens this client again without its folders.
                 if (!string.IsNullOrEmpty(dataImportPath)) DataImportPath = dataImportPath;
-                // Both flags start false and are set only by ConnectCheckFirmAndLogin, so this
-                // method does nothing more until that has run. A skipped call still returns true; false
-                // comes only from the catch.
-                if (bFirmHasSFPAccount == false) return true; // don't have one and no, fine, get out
-                if (bPortalLoginStatus == false) return true;   // we are not logged in, not going to the SFP server will not continue
-
                 AccountNumber = accountnumber;
                 // ERO credentials for the IRS pin authentication
                 if (DdmTreeSelectedClientFolder.Trim() != "" && DdmTreeSelectedClientFolderPath.Trim() != "")
@@ -136,6 +130,12 @@ namespace LanraFen
                 {
                     ApplicationState.DDMTreeSelectedPath = DdmTreeSelectedPath;
                 }
+
+                // Both flags start false and are set only by ConnectCheckFirmAndLogin, so this
+                // method does nothing more until that has run. A skipped call still returns true; false
+                // comes only from the catch.
+                if (bFirmHasSFPAccount == false) return true; // don't have one and no, fine, get out
+                if (bPortalLoginStatus == false) return true;   // we are not logged in, not going to the SFP server will not continue
 
                 MainForm = mainform;
                 ApplicationState.frmLanraFen = mainform;
