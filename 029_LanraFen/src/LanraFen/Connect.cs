@@ -106,7 +106,7 @@ namespace LanraFen
             {
                 ClientPortalName = clientportalname;
                 CurrentClientPortalName = ClientPortalName;
-                // Kept before the checks below: the sign-in opens this client again without its folders.
+                // Kept before the checks below: the sign-in opens this client again without its account, folders or credentials.
                 if (!string.IsNullOrEmpty(dataImportPath)) DataImportPath = dataImportPath;
                 AccountNumber = accountnumber;
                 // ERO credentials for the IRS pin authentication
