@@ -6,8 +6,8 @@
 //  - PrimaryServices: keeps jobs per client with their states, takes submitted zips, counts
 //    tokens and the dollar balance, completes a job after --process-seconds and, when it is
 //    downloaded, returns a result zip built from the submitted documents (the PDFs, and for a
-//    Populate job a data file listing them and the Social Security Numbers in their text). A second job for a client with an open job gets the
-//    service's duplicate error (308).
+//    Populate job a data file listing them and the Social Security Numbers in their text). A
+//    second job for a client with an open job gets the service's duplicate error (308).
 // Usage: mono DorteMexServices.exe [--port 8795] [--account 12345] [--password ""]
 //        [--tokens 20] [--balance 50] [--process-seconds 2]
 // The state lives in memory until the program stops.
@@ -226,8 +226,9 @@ namespace DorteMexServices
                                 names.Add(entry.Name);
                                 var pdf = new MemoryStream();
                                 using (Stream from = entry.Open()) from.CopyTo(pdf);
-                                ssns.AddRange(System.Text.RegularExpressions.Regex.Matches(Encoding.ASCII.GetString(pdf.ToArray()), @"\b\d{3}-\d{2}-\d{4}\b").Cast<System.Text.RegularExpressions.Match>().Select(m => m.Value));
-                                using (Stream to = result.CreateEntry(entry.Name).Open()) to.Write(pdf.ToArray(), 0, (int)pdf.Length);
+                                ssns.AddRange(System.Text.RegularExpressions.Regex.Matches(Encoding.ASCII.GetString(pdf.GetBuffer(), 0, (int)pdf.Length), @"\b\d{3}-\d{2}-\d{4}\b").Cast<System.Text.RegularExpressions.Match>().Select(m => m.Value));
+                                pdf.Position = 0;
+                                using (Stream to = result.CreateEntry(entry.Name).Open()) pdf.CopyTo(to);
                             }
                     }
                     if (job.Type.StartsWith("POPULATE"))

@@ -86,21 +86,21 @@ Public Class DorteMexTests
             WaitFor(Function() JobList(main).All(Function(j) j(2) = "Completed"))
             Dim jobs = CType(Field(status, "JobsLVW"), ListView)
             WaitFor(Function() jobs.Items.Count = 2 AndAlso jobs.Items.Cast(Of ListViewItem).All(Function(i) i.SubItems(2).Text = "Completed"))
+            Dim download = Sub(job As ListViewItem)
+                               Using window As New GWDownload({job}, "gwuser", "gwpass")
+                                   window.Show()
+                                   WaitFor(Function() CType(Field(window, "DownloadLBL"), Label).Text = "Download Complete")
+                               End Using
+                           End Sub
             ' Download, then download again after the results are gone.
             For Each attempt In {1, 2}
                 Dim result = main.dataPath & "1\C996EDA3\documents\DorteMex\W2.pdf"
                 File.Delete(result)
-                Using download As New GWDownload({jobs.Items(0)}, "gwuser", "gwpass")
-                    download.Show()
-                    WaitFor(Function() CType(Field(download, "DownloadLBL"), Label).Text = "Download Complete")
-                End Using
+                download(jobs.Items(0))
                 Assert.True(File.Exists(result))
             Next
             ' Its download copies the data file for the tax program's import, named by the encrypted SSN.
-            Using download As New GWDownload({jobs.Items(1)}, "gwuser", "gwpass")
-                download.Show()
-                WaitFor(Function() CType(Field(download, "DownloadLBL"), Label).Text = "Download Complete")
-            End Using
+            download(jobs.Items(1))
             Assert.True(File.Exists(Path.Combine(main.taxDir, "IMPORT", GWDownload.encryptSSN("123452468") & "-" & ApplicationState.TAXYEAR & ".xml")))
         Finally
             status.Dispose()

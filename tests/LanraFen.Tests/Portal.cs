@@ -93,11 +93,11 @@ namespace LanraFen.Tests
         /// <summary>The tax program's import folder the host passes.</summary>
         protected string ImportFolder => Directory.CreateDirectory(Path.Combine(Work, "IMPORT")).FullName;
 
-        /// <summary>Opens the client as the host's tree does on a click.</summary>
-        protected void OpenClient(string name)
+        /// <summary>Opens the client as the host's tree does on a click, with the ERO account and password Bill sends.</summary>
+        protected void OpenClient(string name, string eroAccount = "", string eroPassword = "")
         {
             string folder = Path.Combine(Work, name);
-            Pane.oConnect.ConnectSet(name, Pane, Account, name, folder, folder, false, "", "", "", ImportFolder);
+            Pane.oConnect.ConnectSet(name, Pane, Account, name, folder, folder, false, "", eroAccount, eroPassword, ImportFolder);
             Pump();
         }
 

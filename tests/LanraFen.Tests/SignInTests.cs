@@ -46,17 +46,15 @@ namespace LanraFen.Tests
         {
             SignIn();
             string name = NewClient();
-            string folder = System.IO.Path.Combine(Work, name);
             Field<Button>(Pane, "btnLogin").PerformClick();
-            // As the host's tree opens a client, with the ERO account and password Bill sends.
-            Pane.oConnect.ConnectSet(name, Pane, Account, name, folder, folder, false, "", "12345", "efile99", ImportFolder);
+            OpenClient(name, "12345", "efile99");
 
             // The sign-in opens the client again, without the host's folders.
             Pane.oConnect.LoginPage.Login("preparer1", "Secret#1");
 
             Assert.Equal(name, Pane.GetClientName());
             Assert.Equal(ImportFolder, Pane.oConnect.DataImportPath);
-            Assert.Equal(new[] { Account, "12345", "efile99", folder }, new[] { Pane.oConnect.AccountNumber, Pane.oConnect.EROAccountNumber, Pane.oConnect.EROPassWord, ApplicationState.DdmTreeSelectedClientFolderPath });
+            Assert.Equal(new[] { Account, "12345", "efile99", System.IO.Path.Combine(Work, name) }, new[] { Pane.oConnect.AccountNumber, Pane.oConnect.EROAccountNumber, Pane.oConnect.EROPassWord, ApplicationState.DdmTreeSelectedClientFolderPath });
         }
 
         [Fact]
