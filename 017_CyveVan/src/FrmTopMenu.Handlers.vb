@@ -31,10 +31,15 @@ Partial Public Class FrmTopMenu
         SetDocumentItems(hasNode)
     End Sub
 
+    Private documentItemsOn As Boolean ' what the selection last allowed the document items
+    Private signing As Boolean ' a signer runs: Sign stays off whatever is selected
+
     Private Sub SetDocumentItems(enabled As Boolean)
+        documentItemsOn = enabled
         For Each item As ToolStripItem In New ToolStripItem() {TSB_Backup, TSB_File, TSB_Copy, TSB_Cut, TSB_Paste, TSB_Import, TSB_Link_File, TSB_Scan, TSB_Email, TSB_Sign}
             item.Enabled = enabled
         Next
+        If signing Then TSB_Sign.Enabled = False
     End Sub
 
     Private Sub FrmTopMenu_Shown(sender As Object, e As EventArgs) Handles Me.Shown
@@ -194,7 +199,8 @@ Partial Public Class FrmTopMenu
         If CheckPassword(fileName) > 0 Then Exit Sub
         Try
             Dim unsigned As Byte() = File.ReadAllBytes(fileName)
-            TSB_Sign.Enabled = False ' one signer at a time: the window stays usable while it runs
+            signing = True ' one signer at a time: the window stays usable while it runs
+            TSB_Sign.Enabled = False
             Using signer As Process = Process.Start(New ProcessStartInfo(SignProgram, "CyveVan """ & fileName & """") With {.UseShellExecute = False})
                 Await Threading.Tasks.Task.Run(Sub() signer.WaitForExit())
             End Using
@@ -204,7 +210,8 @@ Partial Public Class FrmTopMenu
         Catch ex As Exception
             MsgBox("Unable to start the signing program: " & ex.Message, MsgBoxStyle.Critical, "Sign")
         Finally
-            TSB_Sign.Enabled = True
+            signing = False
+            TSB_Sign.Enabled = documentItemsOn
         End Try
     End Sub
 

@@ -17,9 +17,10 @@ Public Class DocumentsTests
         End Get
     End Property
 
-    ''' <summary>Selects a client of the tree and lists its documents folder; returns that folder.</summary>
+    ''' <summary>Selects a client of the tree, sets the toolbar and lists its documents folder as the tree's selection does; returns that folder.</summary>
     Private Function OpenFolder(clientStart As String) As String
         main.DdmTree1.SelectedNode = main.DdmTree1.Nodes.Cast(Of TreeNode).First(Function(n) n.Text.StartsWith(clientStart))
+        Top.SetToolStripLevel(main.DdmTree1.SelectedNode, True)
         Top.RefreshListView()
         Return main.DdmTree1.getPathFromNode(main.DdmTree1.SelectedNode)
     End Function
@@ -35,9 +36,9 @@ Public Class DocumentsTests
         Return Top.DdmListView1.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) Path.GetFileName(i.SubItems(5).Text) = name)
     End Function
 
-    ''' <summary>Clicks one of a pane's menu items, as the user does.</summary>
+    ''' <summary>Clicks one of a pane's menu items, as the user does: a disabled one does nothing (Mono's PerformClick clicks it anyway).</summary>
     Private Shared Sub Click(owner As Object, name As String)
-        Item(owner, name).PerformClick()
+        If Item(owner, name).Enabled Then Item(owner, name).PerformClick()
     End Sub
 
     Private Shared Function Item(owner As Object, name As String) As ToolStripItem
@@ -287,7 +288,6 @@ Public Class DocumentsTests
                                                      If opened Then Exit For
                                                      Threading.Thread.Sleep(500)
                                                  Next
-                                                 Process.Start("pkill", "-f ""WelraRio.exe CyveVan""").WaitForExit()
                                              End Sub)
         Dim signer = Path.Combine(main.taxDir, "sign.sh")
         Dim history = Path.Combine(folder, "8879.dat")
@@ -296,9 +296,21 @@ Public Class DocumentsTests
         Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Try
             Click(Top, "TSB_Sign")
-            Top.DdmListView1.Items.Clear()
-            user.Wait()
+            WaitFor(Function() user.IsCompleted)
             Assert.True(opened)
+            ' Meanwhile the user chooses another client, then this one and the PDF again: Sign stays off.
+            OpenFolder("Smith")
+            OpenFolder("Jones")
+            SelectDocuments("8879.pdf")
+            Assert.False(Item(Top, "TSB_Sign").Enabled)
+            Click(Top, "TSB_Sign")
+            Dim signers As String
+            Using count As Process = Process.Start(New ProcessStartInfo("pgrep", "-fc ""WelraRio.exe CyveVan""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                signers = count.StandardOutput.ReadToEnd().Trim()
+            End Using
+            Process.Start("pkill", "-f ""WelraRio.exe CyveVan""").WaitForExit()
+            Assert.Equal("1", signers)
+            Top.DdmListView1.Items.Clear()
             WaitFor(Function() Listed("8879.pdf") IsNot Nothing)
             Assert.False(File.Exists(history) AndAlso File.ReadAllText(history).Contains("""Document Signed"""))
             ' A signing program that saves the signed PDF over the chosen one.
