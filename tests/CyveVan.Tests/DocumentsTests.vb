@@ -38,7 +38,8 @@ Public Class DocumentsTests
 
     ''' <summary>Clicks one of a pane's menu items, as the user does: a disabled one does nothing (Mono's PerformClick clicks it anyway).</summary>
     Private Shared Sub Click(owner As Object, name As String)
-        If Item(owner, name).Enabled Then Item(owner, name).PerformClick()
+        Dim target = Item(owner, name)
+        If target.Enabled Then target.PerformClick()
     End Sub
 
     Private Shared Function Item(owner As Object, name As String) As ToolStripItem
