@@ -15,11 +15,11 @@ namespace ApiServices.Models
         public DateTime? UploadDate { get; set; } = null;
 
         /// <summary>
-        /// Assigning null throws NullReferenceException, because ToString is called on the value.
+        /// Assigning null stores null.
         /// </summary>
         public string Size {
             get => _size;
-            set => _size = value.ToString();
+            set => _size = value?.ToString();
         }
 
         public DateTime? DownloadDate { get; set; } = null;
