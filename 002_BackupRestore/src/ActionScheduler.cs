@@ -155,11 +155,13 @@ namespace BackupRestore
                 }
 
                 // The emptiness check is repeated under the lock after each action; once it
-                // reports empty the loop exits and the task completes, letting the next
+                // reports empty the runner is cleared and the loop exits, letting the next
                 // ScheduleAction start a new runner.
                 lock (QueueLock)
                 {
                     hasAction = ScheduledActions.Any();
+                    if (!hasAction)
+                        ActionRunner = null;
                 }
             }
         }
@@ -185,7 +187,7 @@ namespace BackupRestore
         /// </summary>
         public static void WaitForAll()
         {
-            while (HasScheduledActions) ; // spin
+            while (HasScheduledActions || ActionRunner?.IsCompleted == false) ; // spin
         }
 
     }
