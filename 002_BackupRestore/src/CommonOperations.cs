@@ -479,8 +479,7 @@ namespace BackupRestore
                 returnedFileInfo.Add(schedulerUpdateReport);
             }
 
-            // The loop below builds entries that are never added to the result, so unclaimed
-            // scheduler files are not returned.
+            // The loop below adds one entry for each scheduler file that no earlier group claimed.
             var otherSchedulerFiles = schedulerFiles
                                         .Select(f => Path.Combine(GetSchedulerDirectory(), f))
                                         .Except(returnedFileInfo.SelectMany(s => s.SourceFileNames).Select(f => Path.Combine(GetSchedulerDirectory(), f)));
@@ -489,6 +488,8 @@ namespace BackupRestore
                 var fileName = Path.GetFileName(f);
                 var currentSetupFile = new SystemFile() { Type = SystemFileType.SCHEDULER, Description = fileName };
                 currentSetupFile.SourceFileNames.Add(fileName);
+                currentSetupFile.LastModifiedDate = new FileInfo(f).LastWriteTime;
+                returnedFileInfo.Add(currentSetupFile);
             }
             return returnedFileInfo;
         }
@@ -847,7 +848,7 @@ namespace BackupRestore
                     var extra = r.Extra;
                     // The encrypted tin and the other read fields are computed but never used
                     // here.
-                    var encTin = EncryptSSN(r.IDNumber);
+                    var encTin = !String.IsNullOrEmpty(tin) && tin.All(c => c >= '0' && c <= '9') ? EncryptSSN(r.IDNumber) : null;
                     var tinLastFour = r.IDNumberLastFour;
                     switch (retType)
                     {
