@@ -142,9 +142,9 @@ namespace BackupRestore
                 // two bytes of every record are skipped.
                 for (int iOffSet = 0; iOffSet < btDescrLtr.Length; iOffSet += 64)
                 {
-                    // Throws if the file length is not a multiple of 64, because the final partial
-                    // record still asks for 62 bytes.
-                    string sFields = System.Text.Encoding.ASCII.GetString(btDescrLtr, iOffSet, 62).Trim();
+                    // If the file length is not a multiple of 64, the final partial record is read
+                    // only up to the end of the file.
+                    string sFields = System.Text.Encoding.ASCII.GetString(btDescrLtr, iOffSet, Math.Min(62, btDescrLtr.Length - iOffSet)).Trim();
                     // Records are numbered from 1 by position, so the record at offset 128 is
                     // record 3.
                     int iRecordNumber = (iOffSet / 64) + 1;
