@@ -157,24 +157,22 @@ namespace BackupRestore
         //return true if file can be written
         public static bool CanWriteFile(string filePath)
         {
-            // CreateAlways creates or truncates the file, so the probe destroys any existing
-            // contents at this path before the write test reports.
-            var hFile = CreateFile(filePath, FileAccess.GenericWrite, FileShare.None, IntPtr.Zero, FileMode.CreateAlways, FileAttributes.Normal, IntPtr.Zero);
-            // Success is judged by the last Win32 error rather than by the returned handle; this
-            // must be read immediately after CreateFile, before any other call can overwrite it.
+            // OpenAlways opens an existing file without truncating it, or creates it if missing.
+            var hFile = CreateFile(filePath, FileAccess.GenericWrite, FileShare.None, IntPtr.Zero, FileMode.OpenAlways, FileAttributes.Normal, IntPtr.Zero);
+            // Success is judged by the returned handle; the last Win32 error tells whether the file
+            // already existed and must be read immediately after CreateFile.
             int lastError = Marshal.GetLastWin32Error();
-            if (lastError != 0)
+            if (hFile == new IntPtr(-1))
             {  //error 32: sharing violation
                 // Closing runs even on failure, when the returned handle may be the invalid value,
                 // so both branches release whatever CreateFile returned.
                 CloseHandle(hFile);
-                // The probe always deletes the file afterwards, whether or not the open succeeded,
-                // so calling this on a path that held data leaves nothing behind.
-                DeleteFile(filePath);
+                // Nothing was created when the open failed, so nothing is deleted.
                 return false;
             }
             CloseHandle(hFile);
-            DeleteFile(filePath);
+            if (lastError != 183) // ERROR_ALREADY_EXISTS: keep a file that was already there
+                DeleteFile(filePath);
             return true;
         }
         //return true if file can be read

@@ -3,13 +3,15 @@
  * (<dllmap>). Paths may hold backslashes; they become slashes. The share mode is kept with
  * advisory locks: FILE_SHARE_NONE takes an exclusive lock, a read share a shared one, so a file
  * another caller holds fails with a sharing violation (errno EWOULDBLOCK). The last error is 0 on
- * success and errno on failure. */
+ * success (183, ERROR_ALREADY_EXISTS, when CREATE_ALWAYS or OPEN_ALWAYS found the file) and errno
+ * on failure. */
 #include <errno.h>
 #include <fcntl.h>
 #include <stdint.h>
 #include <stdlib.h>
 #include <string.h>
 #include <sys/file.h>
+#include <sys/stat.h>
 #include <unistd.h>
 
 #define GENERIC_READ 0x80000000u
@@ -41,6 +43,8 @@ intptr_t CreateFile(const char *name, uint32_t access, uint32_t share, void *sec
     default: break;
     }
     char *path = unix_path(name);
+    struct stat st;
+    int existed = (disposition == CREATE_ALWAYS || disposition == OPEN_ALWAYS) && stat(path, &st) == 0;
     int fd = open(path, flags, 0666);
     free(path);
     if (fd < 0)
@@ -51,7 +55,7 @@ intptr_t CreateFile(const char *name, uint32_t access, uint32_t share, void *sec
         errno = error;
         return -1;
     }
-    errno = 0;
+    errno = existed ? 183 : 0;
     return fd;
 }
 
