@@ -80,6 +80,12 @@ namespace BackupRestore
         /// <param name="item">Item to remove</param>
         public void RemoveItem(IconNavigatorItem item)
         {
+            int index = Items.IndexOf(item);
+            if (item == _SelectedItem)
+                SelectedIndex = -1;
+            else if (index >= 0 && index < _SelectedIndex)
+                _SelectedIndex--;
+
             item.NavigatorParent = null;
             Items.Remove(item);
             itemPanel.Controls.Remove(item);
@@ -120,9 +126,9 @@ namespace BackupRestore
                         {
                             // Setting IsSelected to true also calls back into SelectedItem through
                             // the item's parent, which runs that setter's loop as well.
-                            this.Items[i].IsSelected = true;
                             _SelectedIndex = i;
                             _SelectedItem = this.Items[i];
+                            this.Items[i].IsSelected = true;
                         }
                     }
                 }
@@ -155,9 +161,9 @@ namespace BackupRestore
                     {
                         if (this.Items[i] == value)
                         {
-                            this.Items[i].IsSelected = true;
                             _SelectedIndex = i;
                             _SelectedItem = value;
+                            this.Items[i].IsSelected = true;
                         }
                         else
                             this.Items[i].IsSelected = false;
