@@ -146,6 +146,8 @@ namespace BackupRestore
 			// "D24_DB_MANIFEST_1.zip" becomes "D24_DB_1.zip".
 			var zipName = Path.GetFileName(zipPath).Replace("_DB_MANIFEST", "_DB");
 			var detailName = detailFileNames.FirstOrDefault(x => Path.GetFileName(x.FolderS3Key) == zipName);
+			if (detailName == null)
+				return string.Empty;
 			string[] sizes = { "B", "KB", "MB", "GB" };
 
 			decimal len = detailName.size;
