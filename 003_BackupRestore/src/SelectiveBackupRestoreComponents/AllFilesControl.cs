@@ -689,10 +689,10 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
             {
                 var item = e.Item.Tag;
                 TreeNode treeViewItem = null;
-                // Only group nodes that are currently attached to SelectedView are searched, one
-                // level deep. If nothing is found, no node is removed and no Unchecked event is
-                // raised.
-                foreach (var node in this.SelectedView.Nodes.Cast<TreeNode>().SelectMany(n => n.Nodes.Cast<TreeNode>()))
+                // The three group nodes are searched one level deep, whether or not they are
+                // attached to SelectedView yet. If nothing is found, no node is removed and no
+                // Unchecked event is raised.
+                foreach (var node in new[] { this.ReturnsNode, this.SetupFilesNode, this.SystemFilesNode }.SelectMany(n => n.Nodes.Cast<TreeNode>()))
                 {
                     if (node.Tag == item)
                     {
