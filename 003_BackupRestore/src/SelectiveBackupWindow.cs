@@ -113,14 +113,11 @@ namespace BackupRestore
         }
 
         /// <summary>
-        /// "Backup Everything" checks every item on the pages; the tree is cleared first so each
-        /// item gets one node.
+        /// "Backup Everything" checks every item on the pages; items already checked keep their
+        /// one node.
         /// </summary>
         private void CheckEverything()
         {
-            ReturnsNode.Nodes.Clear();
-            SetupFilesNode.Nodes.Clear();
-            SystemFilesNode.Nodes.Clear();
             ReturnDisplay.CheckAllReturns();
             SetupFilesDisplay.CheckAllFiles();
             SystemFilesDisplay.CheckAllFiles();

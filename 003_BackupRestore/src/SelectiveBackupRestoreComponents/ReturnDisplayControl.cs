@@ -305,10 +305,14 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
             returnView.Enabled = false;
             returnView.ItemChecked -= returnView_ItemChecked;
 
+            List<BackupReturn> newlyChecked = new List<BackupReturn>();
             foreach (ListViewItem item in returnView.Items)
             {
+                if (item.Checked)
+                    continue;
                 item.Checked = true;
                 BackupReturn taxReturn = item.Tag as BackupReturn;
+                newlyChecked.Add(taxReturn);
                 TreeNode node = ReturnsNode.Nodes.Add(taxReturn.Id + " - " + taxReturn.EntityName);
                 node.Tag = taxReturn;
             }
@@ -318,7 +322,7 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
             returnView.Enabled = true;
             ReturnsNode.TreeView.Enabled = true;
 
-            TaxReturnsChecked?.Invoke(AllReturns);
+            TaxReturnsChecked?.Invoke(newlyChecked);
         }
 
         /// <summary>
