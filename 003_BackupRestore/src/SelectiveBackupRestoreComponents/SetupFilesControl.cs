@@ -228,8 +228,8 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
             // add into the view all filtered files
             foreach (SetupFile file in this.AvailableFiles)
             {
-                // The last-modified text is what SetupFileSorter parses when sorting by date. A
-                // format change must stay readable by DateTime.Parse in the current culture.
+                // SetupFileSorter orders the last-modified column by the file's own date, not by
+                // this text.
                 this.fileView.Items.Add(new ListViewItem(new string[] { file.Description, EnumToStringMapper.SetupFileTypeToTypeName[file.Type], file.LastModifiedDate.ToString("M/dd/yy h:mm tt") })
                 {
                     // the tag points to an instance of the setup file for this item
@@ -270,11 +270,14 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
                 this.fileView.Enabled = false;
                 this.fileView.ItemChecked -= this.fileView_ItemChecked;
                 // add a node and check in the view
+                List<SetupFile> checkedFiles = new List<SetupFile>();
                 foreach (ListViewItem item in this.fileView.Items)
                 {
                     item.Checked = true;
                     // add to the selected tree
                     SetupFile file = item.Tag as SetupFile;
+                    checkedFiles.Add(file);
+                    if (this.SetupFilesNode.Nodes.Cast<TreeNode>().Any(n => n.Tag == file)) { continue; }
                     TreeNode node = this.SetupFilesNode.Nodes.Add(file.Description);
                     node.Tag = file;
                 }
@@ -283,7 +286,7 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
                 this.fileView.ItemChecked += this.fileView_ItemChecked;
                 this.fileView.Enabled = true;
                 this.SetupFilesNode.TreeView.Enabled = true;
-                this.SetupFilesChecked?.Invoke(this.AllFiles);
+                this.SetupFilesChecked?.Invoke(checkedFiles);
             }
         }
 
@@ -836,7 +839,7 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
                 int returnVal;
                 ListViewItem ix = x as ListViewItem, iy = y as ListViewItem;
                 // if the last modified date change
-                if (this.SortColumn == 2) { returnVal = (int)(DateTime.Parse(ix.SubItems[2].Text) - DateTime.Parse(iy.SubItems[2].Text)).TotalSeconds; }
+                if (this.SortColumn == 2) { returnVal = ((SetupFile)ix.Tag).LastModifiedDate.CompareTo(((SetupFile)iy.Tag).LastModifiedDate); }
                 // just compare the strings
                 else { returnVal = this.StringCompare.Compare(ix.SubItems[this.SortColumn].Text, iy.SubItems[this.SortColumn].Text); }
                 // check for sort order
