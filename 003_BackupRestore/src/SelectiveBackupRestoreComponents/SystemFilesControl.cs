@@ -227,11 +227,15 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
 
 				//set checked to false because we are going to programmatically add them below
 				this.fileView.ItemChecked -= this.fileView_ItemChecked;
+				List<SystemFile> checkedFiles = new List<SystemFile>();
 				foreach (ListViewItem item in this.fileView.Items)
 				{
+					if (item.Checked) { continue; }
+
 					item.Checked = true;
 
 					SystemFile file = item.Tag as SystemFile;
+					checkedFiles.Add(file);
 
 					TreeNode fileNode = this.SystemFilesNode.Nodes.Add(file.Description);
 					fileNode.Tag = file;
@@ -242,7 +246,7 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
 				this.fileView.Enabled = true;
 				this.SystemFilesNode.TreeView.Enabled = true;
 
-				this.SystemFilesChecked?.Invoke(this.AllFiles);
+				this.SystemFilesChecked?.Invoke(checkedFiles);
 			}
 		}
 
