@@ -237,7 +237,7 @@ namespace CheckListEditor
                     {
                         count += r.Text.Length;
                         if (
-                            count - r.Text.Length < charToPage && count > charToPage
+                            count - r.Text.Length <= charToPage && count > charToPage
                             )
                         {
                             // The loop walks back to a space so words are not cut, and the space
@@ -249,7 +249,7 @@ namespace CheckListEditor
                             }
 
                             
-                            Run r1 = new Run(r.Text.Substring(breakPint + 1))
+                            Run r1 = new Run(r.Text.Substring(r.Text.Substring(breakPint, 1).Equals(" ") ? breakPint + 1 : breakPint))
                             {
                                 FontWeight = r.FontWeight,
                                 FontStyle = r.FontStyle,
@@ -373,19 +373,25 @@ namespace CheckListEditor
         {
             List<Run> runList = new List<Run>();
             // The pattern is greedy, so several tags on one line merge into a single match. The
-            // text between separate matches is also not kept.
+            // text between separate matches is kept as plain runs.
             Regex regex = new Regex("<[bi]>.*</[bi]>");
             var matchResult = regex.Matches(text == null ? "" : text);
             if (matchResult.Count > 0)
             {
                 runList.Add(new Run(text.Substring(0, matchResult[0].Index)));
+                int prevEnd = matchResult[0].Index;
                 foreach (Match match in matchResult)
                 {
+                    if (match.Index > prevEnd)
+                    {
+                        runList.Add(new Run(text.Substring(prevEnd, match.Index - prevEnd)));
+                    }
                     // This strips the three-character open tag and the four-character close tag.
                     runList.Add(new Run(match.Value.Substring(3, match.Length - 7))
                     {
                         FontWeight = match.Value.Substring(1, 1).ToLower().Equals("b") ? FontWeights.Bold : FontWeights.Regular,
                     });
+                    prevEnd = match.Index + match.Length;
                 }
                 runList.Add(new Run(text.Substring(matchResult[matchResult.Count - 1].Index + matchResult[matchResult.Count - 1].Length)));
 
