@@ -43,9 +43,9 @@ namespace main.belritec.taxdev.screen{
             private set;
         }
         public FixedLengthRecordFile(string fileName, string data){
-            // The string is turned into bytes as ASCII, so any character above 127 becomes the
-            // single byte '?', giving one byte per character.
-            Recs = LoadRecords(BelritecEncoder.GetBytes(data), fileName);
+            // The string is turned into bytes as ISO-8859-1, so each character from 0 to 255
+            // keeps its value, giving one byte per character.
+            Recs = LoadRecords(Encoding.GetEncoding("iso-8859-1").GetBytes(data), fileName);
             FileName = fileName;
             ComparisonFailures = new List<string>();
         }
