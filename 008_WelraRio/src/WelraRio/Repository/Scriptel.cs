@@ -65,6 +65,7 @@ namespace WelraRio.Repository {
                 SigString = Convert.ToBase64String(arr);
             }
 
+            Imagecoords = string.Empty;
             foreach (List<Coordinate> stroke in scriptelSig.GetStrokes()) {
                 foreach (Coordinate c in stroke) {
                     // Each coordinate adds its four fields joined with no separator.
@@ -239,7 +240,9 @@ namespace WelraRio.Repository {
             scriptelSig.AddPoint(c);
             // Redraws the whole preview from all points on every coordinate, at the picture box's
             // current size.
-            PicBox.Image = scriptelSig.RenderSignature(PicBox.Width, PicBox.Height, Color.Black, Color.White, 1);
+            Image img = scriptelSig.RenderSignature(PicBox.Width, PicBox.Height, Color.Black, Color.White, 1);
+            if (PicBox.InvokeRequired) PicBox.BeginInvoke((Action)(() => PicBox.Image = img));
+            else PicBox.Image = img;
         }
 
         public void ReceiveButtonEvent(ButtonEvent c) {
@@ -250,7 +253,7 @@ namespace WelraRio.Repository {
         }
 
         public void ReceiveDeviceAttachedNotification(string path, Device device) {
-            if (DeviceManager.GetAttachedDevices().Count > 0) device = DeviceManager.GetAttachedDevices().FirstOrDefault();
+            if (DeviceManager.GetAttachedDevices().Count > 0) this.device = DeviceManager.GetAttachedDevices().FirstOrDefault();
         }
 
         public void ReceiveDeviceDetachedNotification(string path, Device device) {
