@@ -34,21 +34,24 @@ namespace WelraRio.Repository {
                 cts.CancelAfter(TimeSpan.FromSeconds(2));
 
                 try {
-                    Task task = Task.Run(() => {
-                        Spn.SetTabletComTest(0);
-                        Spn.SetTabletState(0);
-                        Spn.SetTabletComPort(Settings.Default.ComPort);
-                        Spn.SetTabletComTest(1);
-                        Spn.SetTabletState(1);
-                        _tabletConnected = Spn.GetTabletState() == 1;
+                    SigPlusNET spn = Spn;
+                    Task<bool> task = Task.Run(() => {
+                        spn.SetTabletComTest(0);
+                        spn.SetTabletState(0);
+                        spn.SetTabletComPort(Settings.Default.ComPort);
+                        spn.SetTabletComTest(1);
+                        spn.SetTabletState(1);
+                        bool connected = spn.GetTabletState() == 1;
                         // The probe turns the tablet and COM test off again once it has read the
                         // state.
-                        Spn.SetTabletState(0);
-                        Spn.SetTabletComTest(0);
+                        spn.SetTabletState(0);
+                        spn.SetTabletComTest(0);
+                        return connected;
                     }, token);
                     // Wait throws once the token cancels after 2 s. Spn is then replaced, so later
                     // calls use a new instance, and _tabletConnected keeps its earlier value.
                     task.Wait(token);
+                    _tabletConnected = task.Result;
                 }
                 catch (Exception) {
                     cts.Cancel();
