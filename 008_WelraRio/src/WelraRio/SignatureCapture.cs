@@ -75,6 +75,7 @@ namespace WelraRio
             p.Location = new System.Drawing.Point(12, 12);
             p.Name = "SigPlusNet1";
             p.Size = new System.Drawing.Size(394, 172);
+            p.PenUp -= TopazButton;
             p.PenUp += TopazButton;
             Controls.Add(p);
         }
@@ -222,15 +223,16 @@ namespace WelraRio
         {
             if (sender is Repository.Scriptel && cmdApplySig.InvokeRequired)
             {
-                cmdApplySig.PerformClick();
+                cmdApplySig.BeginInvoke(new Action(cmdApplySig.PerformClick));
             }
         }
 
         private void ScriptelNextButton(object sender, EventArgs e)
         {
-            if (sender is Repository.Scriptel && cmdNext.InvokeRequired)
+            if (sender is Repository.Scriptel)
             {
-                cmdNext.PerformClick();
+                if (cmdNext.InvokeRequired) cmdNext.BeginInvoke(new Action(cmdNext.PerformClick));
+                else cmdNext.PerformClick();
             }
         }
 
