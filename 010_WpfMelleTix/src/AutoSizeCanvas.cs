@@ -14,10 +14,10 @@ namespace Wpf.MelleTix
         {
             base.MeasureOverride(constraint);
             // DefaultIfEmpty keeps Max from throwing on no children; an unset Canvas.Left is NaN,
-            // which then makes the whole result NaN.
-            double width = InternalChildren.OfType<UIElement>().DefaultIfEmpty(new UIElement()).Max(i => i.DesiredSize.Width + (double)i.GetValue(Canvas.LeftProperty));
-            double height = InternalChildren.OfType<UIElement>().DefaultIfEmpty(new UIElement()).Max(i => i.DesiredSize.Height + (double)i.GetValue(Canvas.TopProperty));
-            // A NaN width or height from unset coordinates is reported as zero instead.
+            // which is taken as zero, where Canvas draws such a child.
+            double width = InternalChildren.OfType<UIElement>().DefaultIfEmpty(new UIElement()).Max(i => i.DesiredSize.Width + (double.IsNaN((double)i.GetValue(Canvas.LeftProperty)) ? 0 : (double)i.GetValue(Canvas.LeftProperty)));
+            double height = InternalChildren.OfType<UIElement>().DefaultIfEmpty(new UIElement()).Max(i => i.DesiredSize.Height + (double.IsNaN((double)i.GetValue(Canvas.TopProperty)) ? 0 : (double)i.GetValue(Canvas.TopProperty)));
+            // A NaN width or height is reported as zero instead.
             width = double.IsNaN(width) ? 0 : width;
             height = double.IsNaN(height) ? 0 : height;
             return new Size(width, height);
