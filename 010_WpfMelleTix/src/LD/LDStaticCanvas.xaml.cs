@@ -89,7 +89,7 @@ namespace Wpf.MelleTix.LD
         }
         /// <summary>
         /// Clears before drawing so a new list replaces the old elements instead of stacking on
-        /// them; a null list would throw in DrawLDElements.
+        /// them; a null list leaves the canvas cleared.
         /// </summary>
         private static void IsLDContentPropertyChanged(DependencyObject d, DependencyPropertyChangedEventArgs e)
         {
@@ -97,7 +97,7 @@ namespace Wpf.MelleTix.LD
             if (obj != null)
             {
                 obj.ldslate.Children.Clear();
-                obj.DrawLDElements(obj.ldslate.Children, obj.LDContent);
+                if (obj.LDContent != null) obj.DrawLDElements(obj.ldslate.Children, obj.LDContent);
             }
         }
 
@@ -107,7 +107,7 @@ namespace Wpf.MelleTix.LD
             if (obj != null)
             {
                 obj.ldduplexslate.Children.Clear();
-                obj.DrawLDElements(obj.ldduplexslate.Children, obj.LDDuplexContent);
+                if (obj.LDDuplexContent != null) obj.DrawLDElements(obj.ldduplexslate.Children, obj.LDDuplexContent);
             }
         }
 
