@@ -365,6 +365,7 @@ namespace GuestExchange
 
         private void btnDeleteOutgoingExchange_Click(object sender, EventArgs e)
         {
+            if (dgvOutgoingSummary.CurrentCell == null) return;
             var pos = dgvOutgoingSummary.CurrentCell.RowIndex;
             // Index 1 is RecipientName and index 8 is ID.
             var CC = dgvOutgoingSummary.Rows[pos].Cells[1].Value.ToString();
@@ -387,6 +388,7 @@ namespace GuestExchange
 
         private void btnEditExpiration_Click(object sender, EventArgs e)
         {
+            if (dgvOutgoingSummary.CurrentCell == null) return;
             var pos = dgvOutgoingSummary.CurrentCell.RowIndex;
 
             // Index 3 is ExpirationDate. The cell text is parsed back with the current culture.
@@ -416,6 +418,7 @@ namespace GuestExchange
 
         private void btnResendNotification_Click(object sender, EventArgs e)
         {
+            if (dgvOutgoingSummary.CurrentCell == null) return;
             var pos = dgvOutgoingSummary.CurrentCell.RowIndex;
 
             var EXd = dgvOutgoingSummary.Rows[pos].Cells[3].Value.ToString();
