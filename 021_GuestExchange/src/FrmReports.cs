@@ -88,7 +88,7 @@ namespace GuestExchange
             dictClientTransType.Add("File Rename", "File Rename");
             dictClientTransType.Add("Folder Delete", "Folder Delete");
             // The "" key yields Action LIKE '%%', which matches every non-null action. The " " key
-            // for "Select" yields LIKE '% %', which matches only actions containing a space. The
+            // for "Select" is trimmed before filtering, so it also matches every non-null action. The
             // keys must stay distinct, since Dictionary.Add throws on a duplicate.
             dictClientTransType.Add("", "All");
 
@@ -157,7 +157,7 @@ namespace GuestExchange
             string searchValue = textBox1.Text.Trim(); 
             // The cast holds because cbAction is bound to a BindingSource over a Dictionary, whose
             // items are KeyValuePair<string, string>.
-            string searchAction = ((KeyValuePair<string, string>)cbAction.SelectedItem).Key;
+            string searchAction = ((KeyValuePair<string, string>)cbAction.SelectedItem).Key.Trim();
             string searchAction1 = string.Format("Action LIKE '%{0}%' ", searchAction);
             // Empty search text gives LIKE '%%' in each clause, so only the action filter narrows
             // rows. The column names here must exist in dtReportList, or setting RowFilter throws.
@@ -177,6 +177,9 @@ namespace GuestExchange
                 return;
 
             string view = ((KeyValuePair<string, string>)cbDefaultClientView.SelectedItem).Key;
+            bIsLoading = true;
+            cbAction.DataSource = new BindingSource(view.ToLower() == "client" ? dictClientTransType : dictEmployeeTransType, null);
+            bIsLoading = false;
             LoadData(view);
 
         }
