@@ -360,11 +360,17 @@ namespace GuestExchange
 
                 foreach (DataRow row in table.Rows)
                 {
+                    if (row.IsNull(columnname))
+                        continue;
                     try
                     {
                         row["temporary"] = Convert.ChangeType(row[columnname], newtype);
                     }
-                    catch { }
+                    catch
+                    {
+                        table.Columns.Remove(newcolumn);
+                        return false;
+                    }
                 }
 
                 newcolumn.SetOrdinal(column.Ordinal);
@@ -534,9 +540,9 @@ namespace GuestExchange
             while (System.IO.File.Exists(fileName))
             {
                 if (i == 0)
-                    fileName = fileName.Replace(extension, "(" + ++i + ")" + extension);
+                    fileName = fileName.Substring(0, fileName.Length - extension.Length) + "(" + ++i + ")" + extension;
                 else
-                    fileName = fileName.Replace("(" + (i) + ")" + extension, "(" + ++i + ")" + extension);
+                    fileName = fileName.Substring(0, fileName.Length - ("(" + (i) + ")" + extension).Length) + "(" + ++i + ")" + extension;
             }
             return fileName;
         }
