@@ -154,7 +154,7 @@ namespace ObroLin
                             fileTransferUtility.Upload(TransferRequest);
                         }
 
-                        var progressData = GridDataList.FirstOrDefault(name => name.S3Key.Contains(S3Key));
+                        var progressData = GridDataList.FirstOrDefault(name => name.S3Key == S3Key);
                         if (progressData != null)
                         {
                             // An upload counts as successful only when the last progress event's
@@ -193,7 +193,7 @@ namespace ObroLin
             }
             catch (Exception ex)
             {
-                GridProgressData progressData = GridDataList.FirstOrDefault(name => name.S3Key.Contains(S3Key));
+                GridProgressData progressData = GridDataList.FirstOrDefault(name => name.S3Key == S3Key);
                 if (progressData != null)
                 {
                     progressData.Result = TransmissionResultState.ERRORED;
@@ -290,7 +290,7 @@ namespace ObroLin
 
         private void UploadProgress(object sender, UploadProgressArgs e)
         {
-            GridProgressData FindRow = GridDataList.FirstOrDefault(name => name.FilePath.Contains(e.FilePath));
+            GridProgressData FindRow = GridDataList.FirstOrDefault(name => name.FilePath == e.FilePath);
             if (FindRow != null)
             {
                 // The first event for a file records its total size; later events only update the
@@ -310,7 +310,7 @@ namespace ObroLin
 
         private void DownloadProgress(object sender, WriteObjectProgressArgs e)
         {
-            GridProgressData FindRow = GridDataList.FirstOrDefault(name => name.S3Key.Contains(e.Key));
+            GridProgressData FindRow = GridDataList.FirstOrDefault(name => name.S3Key == e.Key);
             if (FindRow != null) dataGridView1.SafeInvoke(d => d.Rows[GridDataList.IndexOf(FindRow)].Cells[1].Value = e.PercentDone);
         }
 
