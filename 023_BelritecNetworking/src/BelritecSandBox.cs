@@ -105,9 +105,9 @@ namespace Belritec.Networking
             if (string.IsNullOrEmpty(currentMap))
             {
                 currentMap = MapFolder($@"{UNCPath}\{productName}");
-                // The cached drive keeps its letter form without a trailing backslash, while
-                // drives found at start-up end in one, so values can differ in form.
-                ProductDrive[productName] = currentMap;
+                // The cached drive gets a trailing backslash, the same form as drives found at
+                // start-up.
+                ProductDrive[productName] = (!string.IsNullOrEmpty(currentMap) && !currentMap.EndsWith(@"\")) ? currentMap + @"\" : currentMap;
             }
             return currentMap;
         }
@@ -167,9 +167,9 @@ namespace Belritec.Networking
             foreach (ManagementObject disk in searcher.Get())
             {
                 string providerName = Convert.ToString(disk["ProviderName"]);
-                // This uses a substring match, so a product whose name begins another product's
-                // name can match the wrong drive; the first disk found wins.
-                if (providerName.Contains($@"{UNCPath}\{productName}"))
+                // The provider path must end with the product folder, so a product whose name
+                // begins another product's name does not match; the first disk found wins.
+                if (providerName.EndsWith($@"{UNCPath}\{productName}", StringComparison.Ordinal))
                 {
                     mappedDrive = Convert.ToString(disk["Name"]);
                     break;
