@@ -127,8 +127,8 @@ namespace PricingEditor {
             } catch { }
 
             //after all that is done, let's attempt to do basic selection
-            if (recNum > 0 && recNum <= forms.Count) {
-                recordGrid.SelectedItem = forms[recNum - 1];
+            if (recNum > 0 && recNum <= allForms.Count) {
+                recordGrid.SelectedItem = allForms[recNum - 1];
                 if (recordGrid.SelectedItem != null) {
                     recordGrid.ScrollIntoView(recordGrid.SelectedItem);
                     recordGrid.Focus();
@@ -442,9 +442,9 @@ namespace PricingEditor {
                     }
 
                     // value names a copy-count property that holds a string. Only forms whose
-                    // count parses above zero are shown. A value that does not parse throws out of
-                    // this handler.
-                    allForms.Where(price => int.Parse((string)price.GetType().GetProperty(copy).GetValue(price, null)) > 0)
+                    // count parses above zero are shown. A value that does not parse is treated
+                    // as zero.
+                    allForms.Where(price => int.TryParse((string)price.GetType().GetProperty(copy).GetValue(price, null), out int count) && count > 0)
                         .OrderBy(price => price.GetType().GetProperty(selectedItem.value2).GetValue(price, null))
                         .ToList().ForEach(x => forms.Add(x));
                 }
@@ -482,7 +482,7 @@ namespace PricingEditor {
                     // checks rows 4, 0, 1, 2. With a single row the loop does not run, and the
                     // search reports not found.
                     for (int i = recordGrid.SelectedIndex + 1; i % recordGrid.Items.Count != recordGrid.SelectedIndex; i++) {
-                        RecordViewModelClient item = forms[i % forms.Count];
+                        RecordViewModelClient item = (RecordViewModelClient)recordGrid.Items[i % recordGrid.Items.Count];
                         //onyl update on a null safe to reduce issues
                         if (item.name != null && n.IsMatch(item.name) ||
                                 item.description != null && n.IsMatch(item.description) ||
