@@ -159,13 +159,13 @@ namespace PricingEditor {
         }
 
         /// <summary>
-        /// Revisions are cached in the temp folder under the file name plus the revision, for
-        /// example prices.xml at revision 1234 becomes prices.xml.1234. An existing cached file is
-        /// reused without fetching again. The path is returned even when nothing was fetched, so
-        /// callers check File.Exists.
+        /// Revisions are cached in the temp folder under the file name, a hash of its folder and
+        /// the revision, for example prices.xml at revision 1234 becomes prices.xml.[hash].1234.
+        /// An existing cached file is reused without fetching again. The path is returned even
+        /// when nothing was fetched, so callers check File.Exists.
         /// </summary>
         public string getFileFromRevision(long revision) {
-            string tempFile = Path.GetTempPath() + new FileInfo(pricingData.filePath).Name + "." + revision;
+            string tempFile = Path.GetTempPath() + new FileInfo(pricingData.filePath).Name + "." + new FileInfo(pricingData.filePath).DirectoryName.ToLowerInvariant().GetHashCode().ToString("X") + "." + revision;
             if (!File.Exists(tempFile)) {
                 bool deleteTemp = true;
                 using (SvnClient client = new SvnClient()) {
