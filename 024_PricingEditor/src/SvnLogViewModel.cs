@@ -36,7 +36,7 @@ namespace PricingEditor {
 		public string logMessage {
 			get {
 				// Surrounding whitespace and line breaks are dropped for display.
-				return log.LogMessage.Trim();
+				return (log.LogMessage ?? string.Empty).Trim();
 			}
 		}
 		
