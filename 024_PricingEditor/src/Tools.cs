@@ -137,7 +137,7 @@ namespace PricingEditor {
 				bool found = false;
 				// The index wraps modulo the item count. The loop ends once it comes back to the
 				// selected row.
-				for (int i = recordGrid.SelectedIndex + 1; i % recordGrid.Items.Count != recordGrid.SelectedIndex; i++) {
+				for (int i = recordGrid.SelectedIndex + 1; recordGrid.Items.Count > 0 && i % recordGrid.Items.Count != recordGrid.SelectedIndex; i++) {
 					object row = recordGrid.Items[i % recordGrid.Items.Count];
 					foreach (string field in fields) {
 						string value;
@@ -175,6 +175,7 @@ namespace PricingEditor {
 				for (int i = recordGrid.SelectedIndex - 1; i != recordGrid.SelectedIndex; i--) {
 					// Wraps below zero to the last row before indexing.
 					if (i < 0) i = recordGrid.Items.Count - 1;
+					if (i == recordGrid.SelectedIndex) break;
 					object row = recordGrid.Items[i];
 					foreach (string field in fields) {
 						string value;
