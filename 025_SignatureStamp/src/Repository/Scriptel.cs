@@ -86,6 +86,8 @@ namespace SignatureStamp.Repository
 
 
 
+            Imagecoords = string.Empty;
+
             foreach (var stroke in scriptelSig.GetStrokes())
                 foreach (var point in stroke)
                 {
@@ -303,6 +305,12 @@ namespace SignatureStamp.Repository
 
         public void ReceiveCoordinateEvent(Coordinate c)
         {
+            if (PicBox.InvokeRequired)
+            {
+                PicBox.BeginInvoke(new Action(() => ReceiveCoordinateEvent(c)));
+                return;
+            }
+
             scriptelSig.AddPoint(c);
             // Re-renders the full signature on every point.
             PicBox.Image = scriptelSig.RenderSignature(PicBox.Width, PicBox.Height, Color.Black, Color.White, 2);
