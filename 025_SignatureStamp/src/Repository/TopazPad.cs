@@ -47,29 +47,33 @@ namespace SignatureStamp.Repository
                 try
                 {
                     //the premise behind this is that the sigpad when disconnected takes time so it waits for the task to cancel if timed out
+                    var pad = Spn;
                     var connectionTask = Task.Run(() =>
                     {
                         // The port is changed only while COM test and tablet state are 0. Both are
                         // reset afterwards, so the probe leaves the pad closed for
                         // InitializeTablet.
-                        Spn.SetTabletComTest(0);
-                        Spn.SetTabletState(0);
-                        Spn.SetTabletComPort(Settings.Default.ComPort);
-                        Spn.SetTabletComTest(1);
-                        Spn.SetTabletState(1);
+                        pad.SetTabletComTest(0);
+                        pad.SetTabletState(0);
+                        pad.SetTabletComPort(Settings.Default.ComPort);
+                        pad.SetTabletComTest(1);
+                        pad.SetTabletState(1);
 
 
-                        _tabletConnected = Spn.GetTabletState() == 1; //will return 1 if connected         
-                        Spn.SetTabletState(0);
-                        Spn.SetTabletComTest(0);
+                        var connected = pad.GetTabletState() == 1; //will return 1 if connected
+                        pad.SetTabletState(0);
+                        pad.SetTabletComTest(0);
+                        return connected;
                     }, token);
 
                     connectionTask.Wait(token);
+                    _tabletConnected = connectionTask.Result;
                 }
                 catch (Exception)
                 {
                     consourceent.Cancel();
                     consourceent.Dispose();
+                    _tabletConnected = false;
                     // Fresh instance, so later calls do not share the one the abandoned task may
                     // still hold. The token only stops a task that has not started yet.
                     Spn = new SigPlusNET();
