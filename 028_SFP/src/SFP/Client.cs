@@ -294,9 +294,12 @@ namespace SFP
 						}
 						else
 						{
-							System.IO.FileStream stream = System.IO.File.OpenRead(file.filePath);
-							Byte[] bytes = new Byte[stream.Length];
-							stream.Read(bytes, 0, (int)stream.Length);
+							Byte[] bytes;
+							using (System.IO.FileStream stream = System.IO.File.OpenRead(file.filePath))
+							{
+								bytes = new Byte[stream.Length];
+								stream.Read(bytes, 0, (int)stream.Length);
+							}
 							string fileName = Utility.FileName(file.filePath, "\\");
 
 							string firmPath = "Users\\Clients\\" + pClient.portalName + CurrentPortalData.Instance.FromPreparerFolder;
