@@ -66,7 +66,7 @@ namespace SFP
                 switch (status)
                 {
                     case ApiOperations.ClientEditStatus.Success:
-                        clientCreated = true;
+                        clientUpdated = true;
                         Utility.CallGetPortalClients();
                         break;
                     case ApiOperations.ClientEditStatus.ExceptionThrown:
