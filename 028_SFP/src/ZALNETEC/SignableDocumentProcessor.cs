@@ -100,7 +100,7 @@ namespace SFP
                 throw new NoSignaturesException();
             }
 
-            SignableFormMetadata.Serialize(InputPdfPath.Replace(".pdf", ".meta.xml"), sfMetadata);
+            SignableFormMetadata.Serialize(Path.ChangeExtension(InputPdfPath, ".meta.xml"), sfMetadata);
         }
 
         public class NoSignaturesException : System.Exception
