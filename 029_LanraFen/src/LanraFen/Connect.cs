@@ -713,7 +713,7 @@ namespace LanraFen
 
         /// <summary>
         /// The result is upper-cased. It keeps everything up to the key plus three characters: a
-        /// two-character folder suffix and the backslash. With the key at index 12, the first 20
+        /// two-character folder suffix and the backslash. With the key at index 12, the first 23
         /// characters are returned.
         /// </summary>
         public string CurrentAppPath()
@@ -724,7 +724,7 @@ namespace LanraFen
                 var searchKey = "BELRITEC";
 
                 if (currentPath.Contains(searchKey))
-                    return currentPath.Substring(0, currentPath.IndexOf(searchKey) + 8); //add 8 for the length of the versioned folder name and the backslash
+                    return currentPath.Substring(0, currentPath.IndexOf(searchKey) + 11); //add 11 for the length of the versioned folder name and the backslash
                 else
                 {
                     return "c:\\BELRITEC17\\";
