@@ -375,7 +375,8 @@ namespace LanraFen
                 // NumberStyles.Currency accepts a currency symbol and group separators. Both a
                 // typed "12.5" and "$12.50" written by the Activated handler parse. Only a nonzero
                 // amount gets past this check.
-                if (double.Parse(textBoxAmount.Text, NumberStyles.Currency) == 0.00)
+                double dAmount;
+                if (!double.TryParse(textBoxAmount.Text, NumberStyles.Currency, CultureInfo.CurrentCulture, out dAmount) || dAmount == 0.00)
                 {
                     MessageBox.Show("Amount is required to submit Payment request.", "Send Payment", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                     return;
