@@ -94,7 +94,10 @@ namespace LanraFen
 
             // The bindings write checkbox changes into connectfeature, so this posts whatever the
             // user left ticked.
-            ConnectFeature response = ApiOperations.PostConnectFeatures(connectfeature, vUserFirmId);
+            if (connectfeature != null)
+            {
+                ConnectFeature response = ApiOperations.PostConnectFeatures(connectfeature, vUserFirmId);
+            }
 
             if (DockPanel == null) Close();
         }
