@@ -529,11 +529,11 @@ namespace LanraFen
         /// <summary>
         /// An existing panel is shown again as it is, without resetting the dock panel or toggling
         /// the buttons. A new one is built only when the field is null, which is why ConnectSet
-        /// clears it after a successful lookup.
+        /// clears it after a successful lookup, or when a dock panel reset has disposed it.
         /// </summary>
         public void ShowSFPClientNotFound()
         {
-            if (SFPClientNotFound == null)
+            if (SFPClientNotFound == null || SFPClientNotFound.IsDisposed)
             {
                 SFPClientNotFound = new SFPClientNotFound();
                 MainForm.TurnOffLoginPanel(true);

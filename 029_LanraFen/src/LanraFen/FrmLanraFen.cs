@@ -460,6 +460,7 @@ namespace LanraFen
 		{
 			Size floatSize = new Size(900, 750);
 			this.SuspendLayout();
+			WeifenLuo.WinFormsUI.Docking.StudioDockPanel oldDockPanel = DockPanel1;
 			DockPanel1 = new WeifenLuo.WinFormsUI.Docking.StudioDockPanel();
 			DockPanel1.Parent = this;
 			DockPanel1.Dock = System.Windows.Forms.DockStyle.Fill;
@@ -472,6 +473,10 @@ namespace LanraFen
 			DockPanel1.ShowDocumentIcon = true;
 			this.ResumeLayout();
 			ApplicationState.DockPanel1 = DockPanel1;
+			if (oldDockPanel != null)
+			{
+				oldDockPanel.Dispose();
+			}
 		}
 		public void ResetDockPanel(bool bAll)
 		{
@@ -1401,10 +1406,13 @@ namespace LanraFen
 						btnGridClear.Enabled = false;
 						((CheckBox)dataGridView1.Controls.Find("checkboxHeader", true)[0]).Enabled = false;
 					}
-					ApplicationState.frmFiles.ShowTabIcon = false;
-					ApplicationState.frmMessenger.ShowTabIcon = false;
-					ApplicationState.frmConnect.ShowTabIcon = false;
-					ApplicationState.frmSignatures.ShowTabIcon = false;
+					Invoke((MethodInvoker)delegate
+					{
+						ApplicationState.frmFiles.ShowTabIcon = false;
+						ApplicationState.frmMessenger.ShowTabIcon = false;
+						ApplicationState.frmConnect.ShowTabIcon = false;
+						ApplicationState.frmSignatures.ShowTabIcon = false;
+					});
 				}
             }
 			catch (Exception exc)
@@ -1479,8 +1487,8 @@ namespace LanraFen
 				{
 					return;
 				}
-				bIAmDeletingNotification = true;
 				if (e.RowIndex == dataGridView1.NewRowIndex || e.RowIndex < 0) return;
+				bIAmDeletingNotification = true;
                 if (e.ColumnIndex == dataGridView1.Columns["dataGridViewDeleteButton"].Index)
                 {
 					Int32 NotificationLoginID = oApiGlobals.LoggedInUserFirmID;
@@ -1509,7 +1517,7 @@ namespace LanraFen
 					{
 						TurnOnNotification(false);
 					}
-					string UserID = dataGridView1.Rows[e.RowIndex].Cells[0].Value.ToString();
+					string UserID = dataGridView1.Rows[e.RowIndex].Cells[dataGridView1.Columns["UserID"].Index].Value.ToString();
                     if (UserID.Trim() != "")
                     {
 						ApplicationState.frmLanraFen.SendMessageToDDM(5013, UserID);
