@@ -348,7 +348,7 @@ namespace LanraFen
                         oCheckList.inputs.Remove(oCheckListItemOthersHdr);
                     }
                 }
-                return oCheckListOut;
+                return oCheckList;
             }
             catch (Exception ex)
             {
@@ -410,7 +410,7 @@ namespace LanraFen
                             }
                             else
                             {
-                                if (Convert.ToDateTime(demoTextItem.tpdob).Year > 1900)
+                                if (dtOutTest.Year > 1900)
                                 {
                                     oDemographics.TaxPayer.DateOfBirth = Convert.ToDateTime(demoTextItem.tpdob);
                                 }
@@ -438,7 +438,7 @@ namespace LanraFen
                             }
                             else
                             {
-                                if (Convert.ToDateTime(demoTextItem.spdob).Year > 1900)
+                                if (dtOutTest.Year > 1900)
                                 {
                                     oDemographics.Spouse.DateOfBirth = Convert.ToDateTime(demoTextItem.spdob);
                                 }
@@ -472,7 +472,7 @@ namespace LanraFen
                         }
                         else
                         {
-                            if (Convert.ToDateTime(demoTextItem.depdob).Year > 1900)
+                            if (dtOutTest.Year > 1900)
                             {
                                 oDependant.DateOfBirth = Convert.ToDateTime(demoTextItem.depdob);
                             }
@@ -540,7 +540,7 @@ namespace LanraFen
                 {
                     foreach (var priorYearItem in priorYearFileTextList)
                     {
-                        if (oCheckList.inputs.FindIndex(item => item.DisplayName.Contains(priorYearItem.W2EmployerName)) >= -1 && priorYearItem.W2EmployerName != "")
+                        if (oCheckList.inputs.FindIndex(item => item.DisplayName.Contains(priorYearItem.W2EmployerName)) == -1 && priorYearItem.W2EmployerName != "")
                         {
                             oCheckListItem = new CheckListItem();
                             oCheckListItem.DisplayName = "W2 - " + priorYearItem.W2EmployerName;
@@ -839,7 +839,7 @@ namespace LanraFen
                             oCheckList.inputs.Add(oCheckListItem);
                             dCount++;
                         }
-                        if (oCheckList.inputs.FindIndex(item => item.DisplayName.Contains("99G (1099-G Unemployment) - Payer name: " + priorYearItem.Form1099GPayerName)) == -1 && priorYearItem.Form1099GPayerName != "")
+                        if (oCheckList.inputs.FindIndex(item => item.DisplayName.Contains("99G (1099-G Unemployment) - " + priorYearItem.Form1099GPayerName)) == -1 && priorYearItem.Form1099GPayerName != "")
                         {
                             oCheckListItem = new CheckListItem();
                             oCheckListItem.DisplayName = "99G (1099-G Unemployment) - "+priorYearItem.Form1099GPayerName;
@@ -1161,7 +1161,7 @@ namespace LanraFen
                 {
                     foreach (var priorYearItem in priorYearFileTextList)
                     {
-                        if (oCheckList.inputs.FindIndex(item => item.DisplayName.Contains("Form 1098 - Lender Name: " + priorYearItem.Form1098LenderName)) == -1 && priorYearItem.Form1098LenderName != "")
+                        if (oCheckList.inputs.FindIndex(item => item.DisplayName.Contains("Form 1098 - Mortgage Interest " + priorYearItem.Form1098LenderName)) == -1 && priorYearItem.Form1098LenderName != "")
                         {
                             oCheckListItem = new CheckListItem();
                             oCheckListItem.DisplayName = "Form 1098 - Mortgage Interest "+priorYearItem.Form1098LenderName;
