@@ -16,6 +16,8 @@ namespace LanraFen
         public static string DownloadFileS3(List<DownLoadModel> FileListSend, S3Utilities s3 = null, bool bShowFile = false)
         {
             var result = "";
+            if (s3 == null)
+                s3 = new S3Utilities();
             List<GridProgressData> FilesForPB = new List<GridProgressData>();
             int IDRow = 0;
             foreach (var item in FileListSend)
