@@ -57,11 +57,10 @@ namespace LanraFen
         private void btnOk_Click(System.Object sender, System.EventArgs e)
         {
             ApiOperations.SetBaseApiCall(frmLanraFen.Handle, BaseApiUrl, frmLanraFen.oConnect.AccountNumber, frmLanraFen.oApiGlobals.oUserToken.UserName, frmLanraFen.oConnect.loggedInPreparer);
-            string portalName = frmLanraFen.oConnect.ClientPortalName;
+            string portalName = ClientPortalName;
             // Trimmed; an empty message is allowed. The designer caps input at 1000 characters.
             string message = txtMessage.Text.Trim();
-            // The email goes to the connection's current portal name, while the reconnect below
-            // uses this form's folder.
+            // The email goes to this form's folder, the same one the reconnect below uses.
             string result = ApiOperations.SendNewFilesEmail(portalName, message);
             this.Close();
             frmLanraFen.oConnect.MainForm.SetClientName("");
