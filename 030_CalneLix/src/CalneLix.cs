@@ -587,6 +587,7 @@ namespace CalneLix
                 }
             }
             CloseAllForms();
+            ObroLin.DLLTalk.RaiseEvent -= this.DLLTalkAlert;
             // CloseAllForms left the flag set; it is cleared once closing is done.
             bIamClosing = false;
         }
