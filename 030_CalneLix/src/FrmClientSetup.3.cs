@@ -222,13 +222,17 @@ namespace CalneLix
                             ObroLin.DLLTalk.Trigger("calnelix", "editclient", clientPortalName1);
                             break;
                         case ApiServices.ApiOperations.ClientEditStatus.NoInternetError:
-                            break;
+                            MessageBox.Show("Unable to save client changes. Please check your internet connection and try again.",
+                                "Client Edit", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            return;
                         case ApiServices.ApiOperations.ClientEditStatus.ClientAlreadyExistsError:
                         case ApiServices.ApiOperations.ClientEditStatus.EditClientPortalError:
                             showAPIMessage(editClientModelPostStatus);
                             break;
                         case ApiServices.ApiOperations.ClientEditStatus.MiscError:
-                            break;
+                            MessageBox.Show("An error occurred while saving client changes.",
+                                "Client Edit", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            return;
                         default:
                             break;
                     }
