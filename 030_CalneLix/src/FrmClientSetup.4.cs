@@ -14,6 +14,8 @@ namespace CalneLix
     public partial class FrmClientSetup : DockContent
     {
         #region ControlEvents
+        private bool bClientApiSucceeded;
+
         private void ApplyFilter()
         {
             // sSearch is not used below; the filter reads textBox1 again and passes it through
@@ -195,6 +197,7 @@ namespace CalneLix
         private void CallWebAPIForClientSetup(string Action)
         {
 
+            bClientApiSucceeded = false;
             int iRow = dgvClientList.CurrentCell.RowIndex;
             string sName = dgvClientList.Rows[iRow].Cells[0].Value.ToString();
 
@@ -261,6 +264,7 @@ namespace CalneLix
             switch (status)
             {
                 case ApiServices.ApiOperations.ClientEditStatus.Success:
+                    bClientApiSucceeded = true;
                     // The "edit" action succeeds without a notification.
                     switch (Action)
                     {
@@ -349,7 +353,10 @@ namespace CalneLix
                 // The name was read before LoadData refreshed the grid, so the trigger still gets
                 // the deleted client even though the current row may now differ.
                 string sDelete = sClientName;
-                ObroLin.DLLTalk.Trigger("calnelix", "deleteclient", sDelete);
+                if (bClientApiSucceeded)
+                {
+                    ObroLin.DLLTalk.Trigger("calnelix", "deleteclient", sDelete);
+                }
             }
         }
 
