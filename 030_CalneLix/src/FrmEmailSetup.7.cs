@@ -282,7 +282,7 @@ namespace CalneLix
             if (rdoCustomFromEmail.Checked)
             {
                 txtCustomSentFrom.Enabled = true;
-                if (!String.IsNullOrWhiteSpace(txtCustomSentFrom.Text))
+                if (!String.IsNullOrWhiteSpace(txtCustomSentFrom.Text) && Utility.IsValidEmail(txtCustomSentFrom.Text))
                 {
                     SaveSettings();
                 }
