@@ -119,7 +119,7 @@ namespace CalneLix
             // same call is repeated before every ApiOperations request in this form.
             ApiOperations.SetBaseApiCall(frmLanraFen.Handle, frmLanraFen.BaseApiUrl, frmLanraFen.oConnect.AccountNumber, frmLanraFen.oApiGlobals.oUserToken.UserName, frmLanraFen.oConnect.loggedInPreparer);
 
-            List<EmployeeListSetup> clientList = ApiOperations.GetEmployeeListSetup(DomainName, "");
+            List<EmployeeListSetup> clientList = ApiOperations.GetEmployeeListSetup(DomainName, "") ?? new List<EmployeeListSetup>();
 
             // adjust options if current users access is preparer. We display only logged in user
             if (oCalneLix.sAccessLevel == "preparer")
@@ -659,7 +659,7 @@ namespace CalneLix
             lblEmployeeEditNew.Text = "Create Employee";
 
             // create new employee 
-            int currentRow = this.dgvEmployeeList.CurrentCell.RowIndex;
+            int currentRow = this.dgvEmployeeList.CurrentCell != null ? this.dgvEmployeeList.CurrentCell.RowIndex : -1;
             string EmployeeIDNumber = "";
             // An empty ID makes LoadEmployeeData start a new blank model instead of fetching one.
             LoadEmployeeData(EmployeeIDNumber);
