@@ -338,7 +338,7 @@ namespace CalneLix
                     EpayScreenModel.FirmId = iFirmID;
                     EpayScreenModel.DatePaid = null;
                     EpayScreenModel.DateSent = DateTime.Now;
-                    EpayScreenModel.AmountValue = 322.45m;
+                    EpayScreenModel.AmountValue = Convert.ToDecimal(dgvEpayHistory.Rows[rowIndex].Cells[(int)ReportColumns.AmountValue].Value);
                     EpayScreenModel.UserID = Convert.ToInt32(userID);
                     EpayScreenModel.Names = CompanyName;
                     EpayScreenModel.Memo = sMemo;
