@@ -313,7 +313,7 @@ namespace CalneLix
                     if (!File.Exists(DDMLocationFile))
                     {
                         //DDM doesn't exist so make one
-                        using (var fs = new FileStream(DDMFLDRS, FileMode.OpenOrCreate))
+                        using (var fs = new FileStream(DDMLocationFile, FileMode.OpenOrCreate))
                         {
                             using (var sw = new StreamWriter(fs))
                             {
