@@ -54,8 +54,8 @@ namespace SignableFormsCommon.Models
         public static SignableFormMetadata Deserialize(byte[] xmlBytes)
         {
             SignableFormMetadata ret = null;
-            // The bytes are decoded as ASCII before parsing.
-            using (StringReader input = new StringReader(Encoding.ASCII.GetString(xmlBytes)))
+            // The bytes are decoded as UTF-8 before parsing, honouring any byte-order mark.
+            using (TextReader input = new StreamReader(new MemoryStream(xmlBytes), Encoding.UTF8, true))
             {
                 var serializer = new XmlSerializer(typeof (SignableFormMetadata));
                 using (var reader = new XmlTextReader(input))
