@@ -40,5 +40,13 @@ namespace SignableFormsCommon.Models
             // Two entities whose SSN and DOB are both null count as equal.
             return (SSN == otherEntity.SSN) && (DOB == otherEntity.DOB);
         }
+
+        public override int GetHashCode()
+        {
+            unchecked
+            {
+                return ((SSN == null ? 0 : SSN.GetHashCode()) * 397) ^ DOB.GetHashCode();
+            }
+        }
     }
 }
