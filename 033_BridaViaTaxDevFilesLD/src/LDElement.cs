@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 
 namespace BridaVia.TaxDev.Files.LD
 {
@@ -158,16 +159,16 @@ namespace BridaVia.TaxDev.Files.LD
                 throw LDException.InvalidLineFormat.Invoke("position element", ldSubElements[1], line);
             }
             double row = 0;
-            // TryParse uses the current culture, so in a culture with a decimal comma these
-            // dot-formatted values fail or parse wrongly.
-            if (!Double.TryParse(positionParts[0], out row))
+            // TryParse uses the invariant culture, so these dot-formatted values parse the same
+            // on every machine.
+            if (!Double.TryParse(positionParts[0], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out row))
             {
                 throw LDException.InvalidLineValue.Invoke("row", positionParts[0], line);
             }
             this.Row = row;
 
             double column;
-            if (!Double.TryParse(positionParts[1], out column))
+            if (!Double.TryParse(positionParts[1], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out column))
             {
                 throw LDException.InvalidLineValue.Invoke("column", positionParts[1], line);
             }
@@ -196,7 +197,7 @@ namespace BridaVia.TaxDev.Files.LD
         {
             // Writes row and column with two integer digits and three decimals, matching the
             // three-decimal rounding in the X and Y setters.
-            return String.Format("{0:00.000}R{1:00.000}C", Row, Column);
+            return String.Format(CultureInfo.InvariantCulture, "{0:00.000}R{1:00.000}C", Row, Column);
         }
 
         /// <summary>
