@@ -261,12 +261,14 @@ namespace BridaVia.TaxDev.Files.LD
             // Draw to graphics and write to bitmap
             try
             {
-                Bitmap imageTemplate = new Bitmap(width, height);
+                using (Bitmap imageTemplate = new Bitmap(width, height))
                 using (Graphics g = Graphics.FromImage(imageTemplate))
                 {
-                    SolidBrush whiteBrush = new SolidBrush(Color.Empty);
-                    whiteBrush.Color = Color.White;
-                    g.FillRectangle(whiteBrush, 0, 0, width, height);
+                    using (SolidBrush whiteBrush = new SolidBrush(Color.Empty))
+                    {
+                        whiteBrush.Color = Color.White;
+                        g.FillRectangle(whiteBrush, 0, 0, width, height);
+                    }
 
                     // Instead of changing the graphics object im passing, i just
                     // wrap everything to temporarily modify it for a good final image..
@@ -324,6 +326,7 @@ namespace BridaVia.TaxDev.Files.LD
 
             // Restore graphic state
             g.Restore(state);
+            blackBrush.Dispose();
 
             // This list is separate from ldExceptions, and ConvertToBitmap does not use it.
             return exceptions;
