@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Globalization;
 
 namespace BridaVia.TaxDev.Files.LD
 {
@@ -139,7 +140,7 @@ namespace BridaVia.TaxDev.Files.LD
                 throw LDException.InvalidLineValue.Invoke("thickness", thicknessString, line);
             }
 
-            if (!Double.TryParse(LDSubElements[3], out length) || length < 0)
+            if (!Double.TryParse(LDSubElements[3], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out length) || length < 0)
             {
                 throw LDException.InvalidLineValue.Invoke("length", LDSubElements[3], line);
             }
@@ -181,7 +182,7 @@ namespace BridaVia.TaxDev.Files.LD
         public override string GetFourthElement()
         {
             // Rounded to one decimal: 2.0 is written as "2" and 12.34 as "12.3".
-            return String.Format("{0:##0.#}", Math.Round(length, 1));
+            return String.Format(CultureInfo.InvariantCulture, "{0:##0.#}", Math.Round(length, 1));
         }
         #endregion
     }
