@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics.CodeAnalysis;
 using System.Drawing;
+using System.Globalization;
 
 namespace BridaVia.TaxDev.Files.LD
 {
@@ -99,12 +100,12 @@ namespace BridaVia.TaxDev.Files.LD
                 throw LDException.InvalidLineFormat.Invoke("dimensions", this.LDSubElements[3], line);
             }
 
-            if (!Single.TryParse(dimensionStrings[0], out this.height))
+            if (!Single.TryParse(dimensionStrings[0], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out this.height))
             {
                 throw LDException.InvalidLineValue.Invoke("height", dimensionStrings[0], line);
             }
 
-            if (!Single.TryParse(dimensionStrings[1], out this.width))
+            if (!Single.TryParse(dimensionStrings[1], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out this.width))
             {
                 throw LDException.InvalidLineValue.Invoke("width", dimensionStrings[1], line);
             }
@@ -128,7 +129,7 @@ namespace BridaVia.TaxDev.Files.LD
             double height =  Math.Round(this.height, 1);
 
             // Height 2.5 and width 10 are written as "02.5H10W".
-            return String.Format("{0:00.#}H{1:00.#}W", height, width);
+            return String.Format(CultureInfo.InvariantCulture, "{0:00.#}H{1:00.#}W", height, width);
         }
         #endregion
     }
