@@ -378,9 +378,9 @@ namespace BridaVia.TaxDev.Files.LD
         {
             if (size > 0)
             {
-                // Measurement uses Arial, and bold only for font B, while Render uses Courier New
-                // for F, so measured and drawn widths can differ.
-                Font littleFont = new Font("Arial", size, font == "B" ? FontStyle.Bold : FontStyle.Regular, GraphicsUnit.Pixel);
+                // Measurement uses Courier New for F, as Render does, and Arial otherwise; bold
+                // applies only for font B.
+                Font littleFont = new Font(font == "F" ? "Courier New" : "Arial", size, font == "B" ? FontStyle.Bold : FontStyle.Regular, GraphicsUnit.Pixel);
                 return System.Windows.Forms.TextRenderer.MeasureText(text, littleFont).Width;
             }
             return 0;
