@@ -135,7 +135,7 @@ namespace BridaVia.TaxDev.Files.Print
 
             // The 65-byte tail holds loose XML fragments, which are wrapped in one root element so
             // they load as a single document.
-            var xml = ascii.GetString(br.ReadBytes(65)).Trim();
+            var xml = ascii.GetString(br.ReadBytes(65)).Replace('\0', ' ').Trim();
             var xDoc = new XmlDocument();
             // With no resolver, the fragment cannot pull in external entities or DTDs.
             xDoc.XmlResolver = null;
