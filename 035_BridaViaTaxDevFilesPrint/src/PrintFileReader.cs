@@ -147,7 +147,7 @@ namespace BridaVia.TaxDev.Files.Print
                         var name = ascii.GetString(br.ReadBytesEx(nameLength, ref bytesRead)).Trim();
                         if (config.IsIgnoredForm(name))
                         {
-                            if (formLength > 0)
+                            if (formLength - 1 > formOffset)
                             {
                                 // An ignored form is skipped by jumping the stream and the counter
                                 // together to its end offset minus one, so they stay in step.
