@@ -297,7 +297,7 @@ namespace BridaVia.TaxDev.Files.Print
         /// Constant value used in the Header.RefundMethod that specifies that the client wants to be direct deposit his 
         /// refund and has applied his advanced refund.
         /// </summary>
-        public const int RmAdvanceWithRtDd = 38;
+        public const int RmAdvanceWithRtDd = 67;
 
         /// <summary>
         /// Constant value used in the Header.RefundMethod that specifies that the client wants to receive his refund on 
