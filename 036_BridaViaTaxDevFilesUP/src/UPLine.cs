@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 
 namespace BridaVia.TaxDev.Files.UP {
     /// <summary>
@@ -118,7 +119,7 @@ namespace BridaVia.TaxDev.Files.UP {
             this.DataLength = iResult;
 
             //Row
-            if (!Double.TryParse(parts[2], out var dResult)) {
+            if (!Double.TryParse(parts[2], NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.InvariantCulture, out var dResult)) {
                 //error condition
                 throw UPException.InvalidLineValue(
                     "row",
@@ -228,7 +229,7 @@ namespace BridaVia.TaxDev.Files.UP {
             // as "003.3"; a column of 4.6 becomes "05", so row and column may not survive a round
             // trip.
             return
-                $"{this.DataStart,3:D3}, {this.DataLength,3:D3}, {this.Row,5:000.0}, {this.Column,2:00}, " +
+                FormattableString.Invariant($"{this.DataStart,3:D3}, {this.DataLength,3:D3}, {this.Row,5:000.0}, {this.Column,2:00}, ") +
                 $"{this.DataFormat}, {this.FontSize}, {this.Length}, {this.Index,3:D3}, {this.ScreenGuid}, " +
                 $"{this.EfId}, {this.TabOrder}, {this.Guid}, {this.IsReadOnly}, {this.IsCheckBox}";
         }
