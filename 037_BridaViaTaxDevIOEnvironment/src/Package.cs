@@ -148,7 +148,7 @@ namespace BridaVia.TaxDev.IO.Environment
         /// <summary>
         /// The input length picks which name to compare, after upper-casing. Longer than 4 compares
         /// against LongName, e.g. "ESTATE" gives Estate. Exactly 4 and ending in B compares against
-        /// SourceName ("PERB"). Lengths 2 to 4 compare against ShortName ("PER"). A single
+        /// SourceName ("PERB"). Lengths 2 to 4 compare against ShortName ("PER") or LongName ("GIFT"). A single
         /// character compares against CharacterName ("I"). An empty string matches None, whose
         /// CharacterName is empty.
         /// </summary>
@@ -178,7 +178,7 @@ namespace BridaVia.TaxDev.IO.Environment
             {
                 foreach (var item in Map)
                 {
-                    if (item.Value.ShortName.Equals(passedIn)) return item.Key;
+                    if (item.Value.ShortName.Equals(passedIn) || item.Value.LongName.ToUpper().Equals(passedIn)) return item.Key;
                 }
                 return BelritecPackage.None;
             }
