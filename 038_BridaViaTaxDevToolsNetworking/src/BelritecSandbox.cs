@@ -124,9 +124,8 @@ namespace BridaVia.TaxDev.Tools.Networking {
 
             if (string.IsNullOrEmpty(mappedDrive)) {
                 mappedDrive = MapFolder(string.Format("{0}\\{1}", UncPath, productName));
-                // Stored as "X:" without a backslash, while FindAndSetAllMappedDrives stores
-                // "X:\".
-                productDrive[productName] = mappedDrive;
+                // Stored as "X:\", the same form FindAndSetAllMappedDrives stores.
+                productDrive[productName] = mappedDrive + "\\";
             }
 
             return mappedDrive;
@@ -160,8 +159,8 @@ namespace BridaVia.TaxDev.Tools.Networking {
             ManagementObjectSearcher searcher = new ManagementObjectSearcher(new SelectQuery("Win32_LogicalDisk"));
 
             foreach (ManagementObject share in searcher.Get()) {
-                // Substring match, so product "Tax" also matches a mapping of "Tax2".
-                if (Convert.ToString(share["ProviderName"]).Contains(string.Format("{0}\\{1}", UncPath, productName))) {
+                // Whole-path match, so product "Tax" does not match a mapping of "Tax2".
+                if (Convert.ToString(share["ProviderName"]) == string.Format("{0}\\{1}", UncPath, productName)) {
                     mappedDrive = Convert.ToString(share["Name"]);
                     break;
                 }
