@@ -182,8 +182,8 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
 
 			foreach (SystemFile file in this.AvailableFiles)
 			{
-				// The sorter parses this date text back, so the format must stay parseable by
-				// DateTime.Parse.
+				// SystemFileSorter orders the last-modified column by the file's own date, not by
+				// this text.
 				this.fileView.Items.Add(new ListViewItem(new string[] { file.Description, EnumToStringMapper.SystemFileTypeToTypeName[file.Type], file.LastModifiedDate.ToString("M/dd/yy h:mm tt") })
 				{
 					Tag = file
@@ -733,18 +733,15 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
 				ListViewItem first = x as ListViewItem;
 				ListViewItem second = y as ListViewItem;
 
-				// Columns 0 and 1 compare as case-insensitive text; column 2 compares as parsed
-				// dates.
+				// Columns 0 and 1 compare as case-insensitive text; column 2 compares the files'
+				// own dates.
 				if (this.SortColumn != 2)
 				{
 					result = this.StringCompare.Compare(first.SubItems[this.SortColumn].Text, second.SubItems[this.SortColumn].Text);
 				}
 				else
 				{
-					// The difference is taken in whole seconds, so only its sign matters. For
-					// example, rows 90 minutes apart give 5400. The text has minute precision, so
-					// rows within the same minute compare equal.
-					result = (int)(DateTime.Parse(first.SubItems[2].Text) - DateTime.Parse(second.SubItems[2].Text)).TotalSeconds;
+					result = ((SystemFile)first.Tag).LastModifiedDate.CompareTo(((SystemFile)second.Tag).LastModifiedDate);
 				}
 
 				if (this.SortOrder == SortOrder.Ascending) { return result; }
