@@ -146,13 +146,11 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
                     result = StringCompare.Compare((x as ListViewItem).SubItems[SortColumn].Text, (y as ListViewItem).SubItems[SortColumn].Text);
                 else
                 {
-                    // Dates are compared by parsing the displayed text back, so the display format
-                    // and the current culture's parsing must agree. The result is the difference
-                    // in whole seconds: two items two minutes apart give 120 or -120. If either
+                    // Dates are compared by the items' own dates, not the displayed text. If either
                     // side is blank, the columns fall back to a text compare, which puts blank
                     // dates before dated ones in ascending order.
                     if (!String.IsNullOrWhiteSpace(xItem.SubItems[2].Text) && !String.IsNullOrWhiteSpace(yItem.SubItems[2].Text))
-                        result = (int)(DateTime.Parse(xItem.SubItems[2].Text) - DateTime.Parse(yItem.SubItems[2].Text)).TotalSeconds;
+                        result = ((ModifiedDateObject)xItem.Tag).LastModifiedDate.CompareTo(((ModifiedDateObject)yItem.Tag).LastModifiedDate);
                     else
                         result = StringCompare.Compare(xItem.SubItems[2].Text, yItem.SubItems[2].Text);
                 }
