@@ -616,7 +616,7 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
 
         /// <summary>
         /// This compares list items by the current column. The ID column compares as numbers, the
-        /// date column as parsed dates, and the other columns as case-insensitive text.
+        /// date column by the returns' own dates, and the other columns as case-insensitive text.
         /// </summary>
         private class ReturnSorter : IComparer
         {
@@ -651,9 +651,8 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
                 }
                 else if (!string.IsNullOrWhiteSpace(first.SubItems[3].Text) && !string.IsNullOrWhiteSpace(second.SubItems[3].Text))
                 {
-                    // The dates are parsed back from the displayed text, so they are accurate to
-                    // the minute. 9:00 AM against 9:05 AM gives -300.
-                    result = (int)(DateTime.Parse(first.SubItems[3].Text) - DateTime.Parse(second.SubItems[3].Text)).TotalSeconds;
+                    // The returns' own dates are compared, not the displayed text.
+                    result = ((ModifiedDateObject)first.Tag).LastModifiedDate.CompareTo(((ModifiedDateObject)second.Tag).LastModifiedDate);
                 }
                 else
                 {
