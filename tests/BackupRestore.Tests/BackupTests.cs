@@ -63,6 +63,26 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void SelectiveBackup_TakesSchedulerFilesOfNoGroup()
+        {
+            string page = SampleInstall.Root + "/SCHEDULE/jane.html";
+            File.WriteAllText(page, "<p>week</p>");
+            try
+            {
+                // As "Backup Everything" of the selective window takes the listed system files.
+                var files = CommonOperations.GetSchedulerFiles();
+                Assert.Single(files, f => f.SourceFileNames.Contains("appts.sch"));
+                var spec = new BackupSpecification { BackupDescription = "Selective Backup", BackupFSDestination = SampleInstall.TempFolder(), BackupSystemFiles = files };
+                Run(spec);
+                Assert.True(File.Exists(Path.Combine(Extract(spec.ZipFilePath, @"SCHEDULE\*"), "SCHEDULE", "jane.html")));
+            }
+            finally
+            {
+                File.Delete(page);
+            }
+        }
+
+        [Fact]
         public void CanceledBackup_LeavesNoArchive()
         {
             var spec = ManualFullBackup(SampleInstall.TempFolder());
