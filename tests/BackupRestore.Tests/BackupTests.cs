@@ -138,6 +138,15 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void WriteTest_KeepsAFileThatIsThere()
+        {
+            string file = Path.Combine(SampleInstall.TempFolder(), "D19_DB_kept.7z");
+            File.WriteAllText(file, "kept");
+            Assert.True(Win32FileOperations.CanWriteFile(file));
+            Assert.Equal("kept", File.ReadAllText(file));
+        }
+
+        [Fact]
         public void IncludeDDM_BacksUpArchiveCabinet_AndIsRefusedWhenItsPathIsMissing()
         {
             Assert.True(Directory.Exists(CommonOperations.GetDDMArchivePath()));
