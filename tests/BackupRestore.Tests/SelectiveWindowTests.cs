@@ -179,6 +179,24 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void BackupEverything_KeepsOneNodeForAReturnCheckedBefore()
+        {
+            var spec = new BackupSpecification { BackupFSDestination = SampleInstall.TempFolder() };
+            var settings = BackupSettings.Deserialize();
+            settings.BackupCustomFiles.Clear();
+            settings.BackupCustomFolders.Clear();
+            using (var window = OpenBackupWindow(spec, settings))
+            {
+                Field<RadioButton>(window, "customRadio").Checked = true;
+                ShowPage(window, 1);
+                Find<ListView>(Field<Control>(window, "ReturnDisplay"), "returnView").Items[0].Checked = true;
+                Field<RadioButton>(window, "everythingRadio").Checked = true;
+                Click(window, "backupButton", "Backup Finished", "Backup Failed!");
+                Assert.Equal(2, Field<TreeNode>(window, "ReturnsNode").Nodes.Count);
+            }
+        }
+
+        [Fact]
         public void SelectiveBackup_WithNothingPicked_WritesNoBackup()
         {
             var spec = new BackupSpecification { BackupFSDestination = SampleInstall.TempFolder() };
