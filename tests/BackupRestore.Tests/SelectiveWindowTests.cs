@@ -197,6 +197,21 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void AllFilesPage_AnItemUncheckedAtOnceIsNotSelected()
+        {
+            using (var window = OpenBackupWindow(new BackupSpecification { BackupFSDestination = SampleInstall.TempFolder() }, BackupSettings.Deserialize()))
+            {
+                Field<RadioButton>(window, "customRadio").Checked = true;
+                var allView = Find<ListView>(Field<Control>(window, "AllFilesDisplay"), "fileView");
+                WaitFor(() => allView.Items.Cast<ListViewItem>().Any(i => i.Tag is SetupFile));
+                var item = allView.Items.Cast<ListViewItem>().First(i => i.Tag is SetupFile);
+                item.Checked = true;
+                item.Checked = false;
+                Assert.Empty(Field<TreeNode>(window, "SetupFilesNode").Nodes);
+            }
+        }
+
+        [Fact]
         public void SelectiveBackup_WithNothingPicked_WritesNoBackup()
         {
             var spec = new BackupSpecification { BackupFSDestination = SampleInstall.TempFolder() };
