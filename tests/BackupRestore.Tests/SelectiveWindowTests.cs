@@ -212,6 +212,33 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void SetupFilesPage_SortsByDateUnderADayFirstCulture()
+        {
+            string firm = SampleInstall.Root + "/CF/TAXFIRM";
+            DateTime saved = File.GetLastWriteTime(firm);
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            File.SetLastWriteTime(firm, new DateTime(2019, 3, 15, 9, 0, 0));
+            try
+            {
+                using (var window = OpenBackupWindow(new BackupSpecification { BackupFSDestination = SampleInstall.TempFolder() }, BackupSettings.Deserialize()))
+                {
+                    ShowPage(window, 2);
+                    var setupView = Find<ListView>(Field<Control>(window, "SetupFilesDisplay"), "fileView");
+                    System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("en-GB");
+                    typeof(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(setupView, new object[] { new ColumnClickEventArgs(2) });
+                    var dates = setupView.Items.Cast<ListViewItem>().Select(i => ((SetupFile)i.Tag).LastModifiedDate).ToList();
+                    Assert.Equal(dates.OrderBy(d => d), dates);
+                    Assert.Contains(new DateTime(2019, 3, 15, 9, 0, 0), dates);
+                }
+            }
+            finally
+            {
+                System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+                File.SetLastWriteTime(firm, saved);
+            }
+        }
+
+        [Fact]
         public void SelectiveBackup_WithNothingPicked_WritesNoBackup()
         {
             var spec = new BackupSpecification { BackupFSDestination = SampleInstall.TempFolder() };
