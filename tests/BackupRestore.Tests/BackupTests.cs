@@ -147,6 +147,32 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void LetterDescriptions_AreReadUpToAShortLastRecord()
+        {
+            string descriptions = SampleInstall.Root + "/CF/DESCR.LTR";
+            File.WriteAllText(descriptions, "Engagement letter".PadRight(62) + "\r\nReminder");
+            // The list is read once per domain, so a fresh one reads this file.
+            var domain = AppDomain.CreateDomain("letters", null, new AppDomainSetup { ApplicationBase = Path.GetDirectoryName(typeof(BackupTests).Assembly.Location) });
+            try
+            {
+                domain.SetData("folder", CommonProperties.InitialWorkingDirectory);
+                domain.DoCallBack(ReadLetterDescriptions);
+                Assert.Equal(new[] { "Engagement letter", "Reminder" }, (string[])domain.GetData("descriptions"));
+            }
+            finally
+            {
+                AppDomain.Unload(domain);
+                File.Delete(descriptions);
+            }
+        }
+
+        private static void ReadLetterDescriptions()
+        {
+            CommonProperties.InitialWorkingDirectory = (string)AppDomain.CurrentDomain.GetData("folder");
+            AppDomain.CurrentDomain.SetData("descriptions", LetterInfo.LetterFilesAndDescriptions.Select(l => l.Description).ToArray());
+        }
+
+        [Fact]
         public void IncludeDDM_BacksUpArchiveCabinet_AndIsRefusedWhenItsPathIsMissing()
         {
             Assert.True(Directory.Exists(CommonOperations.GetDDMArchivePath()));
