@@ -114,6 +114,18 @@ namespace ObroLin.Tests
             Assert.All(grid, g => Assert.Equal(TransmissionResultState.SUCCESSFUL, g.Result));
         }
 
+        [Fact]
+        public void Progress_window_keeps_apart_a_file_whose_key_is_part_of_an_earlier_one()
+        {
+            var paths = new[] { MakeFile("return.pdf.old", 2000), MakeFile("return.pdf", 3000) };
+            var grid = paths.Select(p => new GridProgressData
+            {
+                FilePath = p, FileName = Path.GetFileName(p), S3Key = Prefix + Path.GetFileName(p), SizeInBytes = new FileInfo(p).Length
+            }).ToList();
+            OnWindowThread(() => S3.UploadFilePB(grid));
+            Assert.All(grid, g => Assert.Equal(TransmissionResultState.SUCCESSFUL, g.Result));
+        }
+
         /// <summary>
         /// Runs a window the way the programs do: on the one STA thread that owns every window
         /// (Mono's WinForms serves a single UI thread), where the window's workers report back
