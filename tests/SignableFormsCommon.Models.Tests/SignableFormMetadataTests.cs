@@ -41,6 +41,24 @@ namespace SignableFormsCommon.Models.Tests
         }
 
         [Fact]
+        public void FileWrittenBySerializeReadsBackWithItsAccentedText()
+        {
+            var data = new SignableFormMetadata { Name = "Zo\u00eb 8879.pdf", Comment = "Se\u00f1or M\u00fcller" };
+            var path = Path.GetTempFileName();
+            try
+            {
+                SignableFormMetadata.Serialize(path, data);
+                var back = SignableFormMetadata.Deserialize(File.ReadAllBytes(path));
+                Assert.Equal(data.Name, back.Name);
+                Assert.Equal(data.Comment, back.Comment);
+            }
+            finally
+            {
+                File.Delete(path);
+            }
+        }
+
+        [Fact]
         public void MinimalXmlGivesEmptyListsAndBadXmlThrows()
         {
             var bare = SignableFormMetadata.Deserialize(Encoding.ASCII.GetBytes("<SignableFormMetadata Name=\"a\" />"));
