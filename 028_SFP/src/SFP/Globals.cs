@@ -267,7 +267,7 @@ namespace SFP
                         if (ec == ExitCode.Success)
                         {
                             // Add metadata xml file to upload list
-                            var metadataXmlFile = this.fileUploadList.First().files.First().filePath.Replace(".pdf", ".meta.xml");
+                            var metadataXmlFile = Path.ChangeExtension(this.fileUploadList.First().files.First().filePath, ".meta.xml");
                             // Inserting at index 0 makes the metadata file the first entry, ahead
                             // of the PDF, in the client's files list.
                             this.fileUploadList
