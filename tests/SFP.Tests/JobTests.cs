@@ -119,24 +119,10 @@ namespace SFP.Tests
         [Fact]
         public void SignableDocumentIsUploadedWithItsSignatureFieldsUntilTheTokensRunOut()
         {
-            int port;
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            port = ((IPEndPoint)listener.LocalEndpoint).Port;
-            listener.Stop();
-            string stubs = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(JobTests).Assembly.Location), "../../../../../stubs/SfpPortal"));
-            string seed = Path.Combine(install.Data, "seed.json");
-            File.WriteAllText(seed, File.ReadAllText(Path.Combine(stubs, "seed.json"))
-                .Replace("\"Signforms\": false", "\"Signforms\": true").Replace("\"ESignTokens\": 0", "\"ESignTokens\": 1"));
-            var start = new ProcessStartInfo("node", "\"" + Path.Combine(stubs, "server.js") + "\"") { UseShellExecute = false, RedirectStandardOutput = true };
-            start.EnvironmentVariables["SFP_API_PORT"] = port.ToString();
-            start.EnvironmentVariables["SFP_API_SEED"] = seed;
-            using (Process api = Process.Start(start))
+            using (Process api = StartSignFormsPortal("seed.json", out string url))
             {
                 try
                 {
-                    api.StandardOutput.ReadLine();
-                    string url = "http://127.0.0.1:" + port + "/api/";
                     Install.SignIn("SIGNPREP", url);
                     string ssn = Install.EncryptSSN(555665555);
                     string portal = "Signer, Eve (5555)";
@@ -167,8 +153,55 @@ namespace SFP.Tests
             }
         }
 
+        /// <summary>A PDF named with an upper-case extension gets its metadata file beside it, not written over it.</summary>
+        [Fact]
+        public void SignableDocumentWithAnUpperCaseExtensionIsUploadedWithItsMetadata()
+        {
+            using (Process api = StartSignFormsPortal("seed-upper.json", out string url))
+            {
+                try
+                {
+                    Install.SignIn("SIGNPREP", url);
+                    string ssn = Install.EncryptSSN(555665555);
+                    ApiOperations.CreateSFPClientPortalName(new CreateClientPortalModel(0, "Signer, Eve (5555)", "Eve", "Signer", "5555", "eve@client.example", "", ssn, -1, true));
+                    string folder = ClientFolder("Signer, Eve (5555)") + "AFF/SignableDocuments/";
+                    string name = Install.Unique("Form");
+
+                    Assert.Equal(0, install.Run(NoDialogs, url, SignableUpload(name, ssn, ".PDF")));
+
+                    Assert.Contains(ApiOperations.GetFolderList(folder), f => f.Name == name + ".PDF");
+                    Assert.NotEmpty(S3().GetS3KeyList("firms" + folder + name + ".meta.xml"));
+                    Assert.StartsWith("%PDF", File.ReadAllText(Path.Combine(install.Data, name + ".PDF")));
+                }
+                finally
+                {
+                    api.Kill();
+                }
+            }
+        }
+
+        /// <summary>A portal stand-in of its own whose firm has Sign Forms switched on and one eSign token bought.</summary>
+        private Process StartSignFormsPortal(string seedName, out string url)
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            string stubs = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(JobTests).Assembly.Location), "../../../../../stubs/SfpPortal"));
+            string seed = Path.Combine(install.Data, seedName);
+            File.WriteAllText(seed, File.ReadAllText(Path.Combine(stubs, "seed.json"))
+                .Replace("\"Signforms\": false", "\"Signforms\": true").Replace("\"ESignTokens\": 0", "\"ESignTokens\": 1"));
+            var start = new ProcessStartInfo("node", "\"" + Path.Combine(stubs, "server.js") + "\"") { UseShellExecute = false, RedirectStandardOutput = true };
+            start.EnvironmentVariables["SFP_API_PORT"] = port.ToString();
+            start.EnvironmentVariables["SFP_API_SEED"] = seed;
+            Process api = Process.Start(start);
+            api.StandardOutput.ReadLine();
+            url = "http://127.0.0.1:" + port + "/api/";
+            return api;
+        }
+
         /// <summary>A one-page PDF with one signature field, its metadata XML and the upload XML naming both.</summary>
-        private string[] SignableUpload(string name, string encryptedSSN)
+        private string[] SignableUpload(string name, string encryptedSSN, string extension = ".pdf")
         {
             string[] objects =
             {
@@ -189,7 +222,7 @@ namespace SFP.Tests
             foreach (int offset in offsets)
                 pdf.Append(offset.ToString("0000000000")).Append(" 00000 n \n");
             pdf.Append("trailer\n<< /Size 5 /Root 1 0 R >>\nstartxref\n").Append(xref).Append("\n%%EOF\n");
-            string pdfPath = install.WriteFile(name + ".pdf", Encoding.ASCII.GetBytes(pdf.ToString()));
+            string pdfPath = install.WriteFile(name + extension, Encoding.ASCII.GetBytes(pdf.ToString()));
 
             string metadata = install.WriteXml(name + ".xml", "<SignableFormMetadata Name=\"" + name + "\"><PageCount>0</PageCount><SigningEntities><SigningEntity>" +
                 "<FirstName>Eve</FirstName><LastName>Signer</LastName><Address>1 Main St</Address><City>Town</City><State>NY</State><Zip>10001</Zip>" +
