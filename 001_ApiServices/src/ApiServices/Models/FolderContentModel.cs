@@ -12,12 +12,11 @@ namespace ApiServices.Models
         public DateTime? UploadDate { get; set; } = null;
 
         /// <summary>
-        /// The setter stores value.ToString(), so a null assignment throws NullReferenceException
-        /// instead of clearing the size.
+        /// Assigning null stores null.
         /// </summary>
         public string Size {
             get => _size;
-            set => _size = value.ToString();
+            set => _size = value?.ToString();
         }
 
         public DateTime? DownloadDate { get; set; } = null;
