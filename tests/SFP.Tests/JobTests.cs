@@ -92,6 +92,26 @@ namespace SFP.Tests
         }
 
         [Fact]
+        public void ClientCreateBatchUpdatesAFoundClientWithoutReportingItCreated()
+        {
+            string last = Install.Unique("Cu");
+            string ssn = Install.EncryptSSN(Install.NewSSN());
+            Install.SignIn("CCPREP");
+            ApiOperations.CreateSFPClientPortalName(new CreateClientPortalModel(0, last + ", Fay (5151)", "Fay", last, "5151", "fay@client.example", "", "", -1, false));
+            string xml = install.WriteXml(last + ".xml", "<ClientCreate><Clients>" +
+                $"<Client first=\"Fay\" last=\"{last}\" email=\"fay@client.example\" last4=\"5151\" encryptSSN=\"{ssn}\" />" +
+                "</Clients></ClientCreate>");
+            var dialogs = new Dictionary<string, string[]>
+            {
+                ["SecureFilePro Login"] = new[] { "type --delay 30 preparer1", "key Tab", "type --delay 30 Secret#1", "key Return" }
+            };
+
+            Assert.Equal(0, install.Run(dialogs, null, "2", Install.Passphrase, "x", xml));
+
+            Assert.DoesNotContain(last, File.ReadAllText(Path.Combine(install.Reports, "ClientCreateRPT.htm")));
+        }
+
+        [Fact]
         public void ExitCodesOfTheErrorPaths()
         {
             var errorDialog = new Dictionary<string, string[]> { ["SecureFilePro Error"] = Install.Enter };
