@@ -63,13 +63,14 @@ namespace BridaVia.TaxDev.Tools.Networking.Tests
             string drive = sandbox24.MapProduct("FED");
             mapped.Add(drive);
             Assert.Matches("^[A-Z]:$", drive);
-            Assert.Equal(drive, sandbox24.MapProduct("FED"));
+            // Once mapped, the product is cached as a drive root.
+            Assert.Equal(drive + "\\", sandbox24.MapProduct("FED"));
             string other = sandbox24.MapProduct("AL");
             mapped.Add(other);
             Assert.NotEqual(drive, other);
 
             Assert.Equal(drive + "\\", sandbox24.GetMappedDrive("FED"));
-            Assert.Equal("FED", sandbox24.GetMappedProduct(drive));
+            Assert.Equal("FED", sandbox24.GetMappedProduct(drive + "\\"));
 
             // A new sandbox finds the mappings that already exist.
             var reopened = new BelritecSandbox("2024");
@@ -79,6 +80,14 @@ namespace BridaVia.TaxDev.Tools.Networking.Tests
             sandbox24.RemovedMappedDrive(drive + "\\");
             Assert.Equal("", sandbox24.GetMappedDrive("FED"));
             Assert.Equal("", new BelritecSandbox("24").GetMappedProduct(drive + "\\"));
+        }
+
+        [Fact]
+        public void AProductIsNotFoundThroughTheMappingOfALongerName()
+        {
+            var sandbox24 = new BelritecSandbox("24");
+            mapped.Add(sandbox24.MapProduct("Custom1"));
+            Assert.Equal("", sandbox24.GetMappedDrive("Custom"));
         }
 
         [Fact]
