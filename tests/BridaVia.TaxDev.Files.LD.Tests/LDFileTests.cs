@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Globalization;
 using System.IO;
 using System.Linq;
 using BridaVia.TaxDev.Files.LD;
@@ -51,6 +52,23 @@ namespace BridaVia.TaxDev.Files.LD.Tests
             var copy = Path.Combine(dir, "copy.ld");
             Assert.Empty(ld.Write(copy));
             Assert.Equal(Elements, File.ReadAllLines(copy));
+        }
+
+        [Fact]
+        public void DecimalPointsSurviveARoundTripUnderADecimalCommaCulture()
+        {
+            var lines = new[] { "L|03.500R05.250C|03H|20.5", "S|05.000R05.000C|XXX|02.5H10W" };
+            var culture = CultureInfo.CurrentCulture;
+            CultureInfo.CurrentCulture = new CultureInfo("de-DE");
+            try
+            {
+                var ld = new LDFile();
+                Assert.Empty(ld.Read(WriteInput("page.ld", lines)));
+                var copy = Path.Combine(dir, "copy.ld");
+                Assert.Empty(ld.Write(copy));
+                Assert.Equal(lines, File.ReadAllLines(copy));
+            }
+            finally { CultureInfo.CurrentCulture = culture; }
         }
 
         [Fact]
