@@ -173,6 +173,16 @@ namespace BridaVia.TaxDev.Files.Print.Tests
         }
 
         [Fact]
+        public void AnOrganizerHeaderWhoseTailEndsInZeroBytesIsRead()
+        {
+            var h = new byte[PrintFileUtils.HeaderLength];
+            Encoding.ASCII.GetBytes("BOB CLIENT".PadRight(32) + "orc<email>bob@example.com</email>").CopyTo(h, 0);
+            var org = PrintFileReader.Read(Write("0000000A.OI5", PrintFileBytes(h, Forms[0])));
+            Assert.Empty(org.Exceptions);
+            Assert.Equal("bob@example.com", ((HeaderOrgPro)org.Header).Email);
+        }
+
+        [Fact]
         public void BadNamesAndFilesComeBackInExceptions()
         {
             Assert.Contains("Invalid file name format",
