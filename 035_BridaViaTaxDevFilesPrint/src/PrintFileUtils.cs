@@ -303,7 +303,7 @@ namespace BridaVia.TaxDev.Files.Print
         /// Constant value used in the Header.RefundMethod that specifies that the client wants to receive his refund on 
         /// a card and has applied his advanced refund.
         /// </summary>
-        public const int RmAdvanceWithRtCard = 67;
+        public const int RmAdvanceWithRtCard = 131;
 
         /// <summary>
         /// Constant value used in the Header.RefundMethod that specifies that the client is to have his refund direct debited, 
