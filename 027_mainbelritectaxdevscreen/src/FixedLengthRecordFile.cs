@@ -72,9 +72,9 @@ namespace main.belritec.taxdev.screen
         /// <param name="data">The records.</param>
         public FixedLengthRecordFile(string fileName, string data)
         {
-            // The string is encoded as ASCII, one byte per character, so its length must be a
-            // whole number of records.
-            this.Recs = LoadRecords(BelritecEncoder.GetBytes(data), fileName);
+            // The string is encoded as ISO-8859-1, so each character from 0 to 255 keeps its
+            // value as one byte, and its length must be a whole number of records.
+            this.Recs = LoadRecords(Encoding.GetEncoding("iso-8859-1").GetBytes(data), fileName);
             this.FileName = fileName;
             this.ComparisonFailures = new List<string>();
         }
