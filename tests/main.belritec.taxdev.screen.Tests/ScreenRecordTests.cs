@@ -86,6 +86,14 @@ namespace main.belritec.taxdev.screen.Tests
         }
 
         [Fact]
+        public void RecordsGivenAsAStringKeepBytesAbove127()
+        {
+            // A label header whose left position is -1 (bytes FF FF).
+            var file = new FixedLengthRecordFile<LabelHeader>("s", "T\0\u00FF\u00FF" + new string('\0', 12));
+            Assert.Equal(-1, file.Recs.Single().NLEFT);
+        }
+
+        [Fact]
         public void AFileThatIsNotAWholeNumberOfRecordsIsRejected()
         {
             string file = Write("bad.scr", new byte[16384 + 1]);
