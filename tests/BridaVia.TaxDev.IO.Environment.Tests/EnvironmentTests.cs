@@ -29,6 +29,13 @@ namespace BridaVia.TaxDev.IO.Environment.Tests
         }
 
         [Fact]
+        public void EveryLongNameConvertsBackToItsPackage()
+        {
+            foreach (var package in BelritecPackage.All.ToList())
+                Assert.Equal(package, package.ToLongName().ToBelritecPackage());
+        }
+
+        [Fact]
         public void ProductNamesAndNumbersConvert()
         {
             Assert.Equal(BelritecProduct.MI, "mi".ToBelritecProduct());
