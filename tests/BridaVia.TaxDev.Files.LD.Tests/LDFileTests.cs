@@ -114,6 +114,14 @@ namespace BridaVia.TaxDev.Files.LD.Tests
         }
 
         [Fact]
+        public void FixedFontTextIsMeasuredInTheFixedFace()
+        {
+            // Font F is drawn in a fixed-width face, so narrow and wide letters measure the same.
+            Assert.Equal(new LDText("T|02.000R05.000C|10F|WWWW").GetPixelLength(),
+                new LDText("T|02.000R05.000C|10F|iiii").GetPixelLength());
+        }
+
+        [Fact]
         public void GlyphIdsMapOntoTheShippedBitmaps()
         {
             // 064 is drawn with glyph 42; an id without a bitmap gives none.
