@@ -150,7 +150,7 @@ namespace main.belritec.prt.printfilecomparer
 									// A skipped form's body is not read; the stream jumps to
 									// nextLocation - 1, the same point the field loop stops at for
 									// a kept form.
-									if (nextLocation > 0)
+									if (nextLocation - 1 >= currentLocation)
 									{
 										currentLocation = nextLocation - 1;
 										binaryReader.BaseStream.Seek(currentLocation, SeekOrigin.Begin);
@@ -532,7 +532,7 @@ namespace main.belritec.prt.printfilecomparer
 							case "ENGAGE":
 							case "":
 								{
-									if (nextLocation > 0)
+									if (nextLocation - 1 >= currentLocation)
 									{
 										currentLocation = nextLocation - 1;
 										binaryReader.BaseStream.Seek(currentLocation, SeekOrigin.Begin);
