@@ -31,6 +31,21 @@ namespace LanraFen.Tests
         }
 
         [Fact]
+        public void Cancel_on_create_portal_returns_to_the_not_found_panel_and_old_panels_go()
+        {
+            SignIn();
+            string folder = Path.Combine(Work, "Local folder");
+            Directory.CreateDirectory(folder);
+            Pane.oConnect.ConnectSet("Local folder", Pane, Account, "Local folder", folder, folder);
+
+            Tab<SFPClientNotFound>().Controls.Find("buttonCreate", true).OfType<Button>().Single().PerformClick();
+            Tab<SFPCreateClient>().Controls.Find("buttonCancel", true).OfType<Button>().Single().PerformClick();
+
+            Assert.False(Tab<SFPClientNotFound>().IsDisposed);
+            Assert.Single(Pane.Controls.OfType<WeifenLuo.WinFormsUI.Docking.DockPanel>());
+        }
+
+        [Fact]
         public void Edit_client_saves_the_portal_record()
         {
             SignIn();
