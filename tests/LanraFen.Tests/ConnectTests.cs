@@ -14,9 +14,9 @@ namespace LanraFen.Tests
         private const string Ssn = "123450987";
 
         /// <summary>The tax program's demographics export (report 5) of a 1040 for Ssn.</summary>
-        private void WriteTaxReturn(string returnType = "1040")
+        private void WriteTaxReturn(string returnType = "1040", string spouseBirthDate = "")
         {
-            string[] fields = { Ssn, "Tess", "Tester", "5551234567", "tess@test.example", "01/15/1980", "", "", "", "", "", "", "1 Main St", "Springfield", "IL", "62701",
+            string[] fields = { Ssn, "Tess", "Tester", "5551234567", "tess@test.example", "01/15/1980", "", "", "", "", "", spouseBirthDate, "1 Main St", "Springfield", "IL", "62701",
                 "", "", "", "", "", "", "", "Sangamon", returnType, "" };
             string folder = Directory.CreateDirectory(Path.Combine(Work, "TaxData", "24")).FullName;
             File.WriteAllLines(Path.Combine(folder, Ssn + ".5"), new[] { "Demographics", "report", "header", string.Join("\t", fields) });
@@ -48,6 +48,20 @@ namespace LanraFen.Tests
             Assert.Equal("Tess", sent.TaxPayer.FirstName);
             Assert.Equal("Springfield", sent.City);
             Assert.Equal(1, ApiOperations.GetAmount(SelectedUser.ToString()).FromTS);
+        }
+
+        [Fact]
+        public void Upload_profile_sends_the_address_when_a_birth_date_does_not_parse()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            WriteTaxReturn(spouseBirthDate: "00/00/0000");
+            AnswerSsn();
+            Dialogs.On("Confirm Taxpayer", f => Modals.Press(f, "Yes"));
+
+            Connect().Controls.Find("UploadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.Equal("Springfield", ApiOperations.GetDemographics(SelectedUser.ToString()).City);
         }
 
         [Fact]
@@ -98,6 +112,20 @@ namespace LanraFen.Tests
 
             Assert.Equal(new[] { "e-Pay Account" }, Dialogs.Captions);
             Assert.Equal(0m, ApiOperations.GetAmount(SelectedUser.ToString()).AmountDue);
+        }
+
+        [Fact]
+        public void Bill_with_only_a_decimal_point_asks_for_an_amount()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            FrmConnect connect = Connect();
+            connect.Controls.Find("textBoxAmount", true).Single().Text = ".";
+
+            connect.Controls.Find("ChargeBTN", true).OfType<Button>().Single().PerformClick();
+            Pump();
+
+            Assert.Equal(new[] { "Send Payment" }, Dialogs.Captions);
         }
     }
 }
