@@ -489,6 +489,8 @@ namespace GuestExchange
         public static string DownloadFileS3(List<DownLoadModel> FileListSend, ObroLin.S3Utilities s3 = null, bool bShowFile = false)
         {
             string s_bucket = "";
+            if (s3 == null)
+                s3 = new ObroLin.S3Utilities();
             List<ObroLin.GridProgressData> FilesToDownload = new List<ObroLin.GridProgressData>();
 
             int index=0;
