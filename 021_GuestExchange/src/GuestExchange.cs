@@ -402,6 +402,7 @@ namespace GuestExchange
         private void GuestExchange_FormClosing(object sender, FormClosingEventArgs e)
         {
             CloseAllForms();
+            DLLTalk.RaiseEvent -= DLLTalkAlert;
             // The flag only needs to cover the CloseAllForms pass.
             bIamClosing = false;
         }
