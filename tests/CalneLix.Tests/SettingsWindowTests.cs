@@ -325,6 +325,18 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void New_client_folder_writes_the_default_folder_list_into_the_data_path()
+        {
+            // Not the "wc" DDM: the folder list is the data path's own DDMFLDRS.CFG, made when missing.
+            string data = Path.Combine(Path.GetTempPath(), Host.Unique("calnelix-data-"));
+            Directory.CreateDirectory(Path.Combine(data, "Clients"));
+            Directory.CreateDirectory(Path.Combine(data, "wc"));
+            Utility.AddClient("Doe, Jane (1234)", "D", data, Path.Combine(data, "wc", "DDMFLDRS.CFG"), "ar", "2024");
+            Assert.True(File.Exists(Path.Combine(data, "DDMFLDRS.CFG")));
+            Assert.True(Directory.Exists(Path.Combine(data, "Clients", "D", "Doe, Jane (1234)")));
+        }
+
+        [Fact]
         public void Clients_tab_sends_the_reset_password_and_organizer_emails()
         {
             var host = Host.SignIn();
