@@ -202,6 +202,21 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Billing_tab_cancels_a_bill_at_its_own_amount()
+        {
+            var host = Host.SignIn();
+            var bill = ApiOperations.PostEpayHistory(new EpayScreenModel { FirmId = 1, UserID = new Random().Next(100000, 999999), Names = "Cancel Test", AmountValue = 48.75m, DateSent = DateTime.Now, EPayStatusValue = 1 });
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEpayHistory>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvEpayHistory");
+                grid.CurrentCell = grid.Rows.Cast<DataGridViewRow>().First(r => r.Cells.Cast<DataGridViewCell>().Any(c => Convert.ToString(c.Value) == bill.ID.ToString())).Cells[0];
+                Host.Call(tab, "buttonCancelBill_Click", tab, EventArgs.Empty);
+            }
+            Assert.Equal(48.75m, ApiOperations.GetEpayHistoryList(new EpayGetModel { action = "firmusers" }).Single(b => b.ID == bill.ID).AmountValue);
+        }
+
+        [Fact]
         public void Reports_tab_lists_the_client_actions()
         {
             var host = Host.SignIn();
