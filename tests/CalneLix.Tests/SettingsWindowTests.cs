@@ -311,6 +311,36 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Clients_tab_keeps_an_edit_the_portal_did_not_take()
+        {
+            var host = Host.SignIn();
+            string last = Host.Unique("Keep");
+            string portal = last + ", Kay (5555)";
+            ApiOperations.CreateSFPClientPortalName(new ApiServices.Models.CreateClientPortalModel(1, portal, "Kay", last, "5555", "", last + "Kay", "", -1, true));
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvClientList");
+                grid.CurrentCell = grid.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == portal).Cells[0];
+                Host.Call(tab, "btnEditCLient_Click", tab, EventArgs.Empty);
+                Host.Field<TextBox>(tab, "EmailTXT").Text = "kay@example.org";
+
+                // The portal cannot be reached: the user is told, and the edit stays open to save again.
+                host.BaseApiUrl = "http://127.0.0.1:1/api/";
+                bool told = false;
+                try
+                {
+                    using (SfpTests.PaneSession.Answer("Client Edit", f => { told = true; SfpTests.PaneSession.Press(f, "OK"); }))
+                        Host.Call(tab, "btnOk_Click_1", tab, EventArgs.Empty);
+                }
+                finally { host.BaseApiUrl = SfpTests.PaneSession.Url; }
+                Assert.True(told);
+                Host.Call(tab, "btnOk_Click_1", tab, EventArgs.Empty);
+                Assert.Equal("kay@example.org", ApiOperations.GetClient(portal).Email);
+            }
+        }
+
+        [Fact]
         public void Clients_tab_creates_a_client_with_its_local_folder()
         {
             var host = Host.SignIn();
