@@ -420,5 +420,18 @@ namespace CalneLix.Tests
                 Assert.False(stored());
             }
         }
+
+        [Fact]
+        public void Employees_tab_opens_a_new_employee_with_no_row_selected()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEmployeeSetup>(window);
+                Host.Field<DataGridView>(tab, "dgvEmployeeList").CurrentCell = null;
+                Host.Call(tab, "btnAddNewEmployee_Click", tab, EventArgs.Empty);
+                Assert.Equal("Create Employee", Host.Field<Label>(tab, "lblEmployeeEditNew").Text);
+            }
+        }
     }
 }
