@@ -125,6 +125,24 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Email_tab_does_not_save_an_invalid_custom_sender()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEmailSetup>(window);
+                var sender = Host.Field<TextBox>(tab, "txtCustomSentFrom");
+                Host.Field<RadioButton>(tab, "rdoUseDefaultEmail").Checked = true;
+                sender.Text = "office@demofirm.example";
+                Host.Field<RadioButton>(tab, "rdoCustomFromEmail").Checked = true;
+                sender.Text = "office at demofirm";
+                Host.Call(tab, "txtCustomSentFrom_Leave", sender, EventArgs.Empty);
+                Assert.Equal("office@demofirm.example", ApiOperations.GetAccountEmailNotificationSettings("demofirm", "").CustomFromEmail);
+                Host.Field<RadioButton>(tab, "rdoUseDefaultEmail").Checked = true;
+            }
+        }
+
+        [Fact]
         public void Email_tab_edits_saves_and_previews_a_template()
         {
             var host = Host.SignIn();
