@@ -38,6 +38,16 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Closed_window_stops_listening_to_the_other_modules()
+        {
+            var host = Host.SignIn();
+            var window = Host.Open(host);
+            window.Close();
+            var talk = (Delegate)typeof(ObroLin.DLLTalk).GetField("RaiseEvent", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static).GetValue(null);
+            Assert.DoesNotContain(talk?.GetInvocationList() ?? new Delegate[0], d => d.Target == window);
+        }
+
+        [Fact]
         public void Account_tab_saves_a_setting_on_change()
         {
             var host = Host.SignIn();
