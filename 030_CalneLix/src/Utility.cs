@@ -488,6 +488,8 @@ namespace CalneLix
 
                 foreach (DataRow row in table.Rows)
                 {
+                    if (row.IsNull(columnname))
+                        continue;
                     try
                     {
                         // For each row convert the original contents and put it into the temporary column
@@ -495,7 +497,9 @@ namespace CalneLix
                     }
                     catch
                     {
-                        // If the converted fails, just leave it empty
+                        // If the conversion fails, the table is left as it was
+                        table.Columns.Remove(newcolumn);
+                        return false;
                     }
 
                 }
