@@ -388,7 +388,6 @@ namespace GuestExchange
         /// <param name="oIncomingFile"></param>
         private void CallWebAPIForExchange(MVCWEBAPI.Models.IncomingFile oIncomingFile)
         {
-            int r = dgvIncomingSummary.CurrentCell.RowIndex;           
             string domainName = frmLanraFen.oApiGlobals.LoggedInUserDomainName;
             ApiServices.ApiOperations.SetBaseApiCall(frmLanraFen.Handle, frmLanraFen.BaseApiUrl, frmLanraFen.oConnect.AccountNumber, frmLanraFen.oApiGlobals.oUserToken.UserName, frmLanraFen.oConnect.loggedInPreparer);
 
