@@ -49,13 +49,14 @@ namespace WelraRio.Repository {
                         return connected;
                     }, token);
                     // Wait throws once the token cancels after 2 s. Spn is then replaced, so later
-                    // calls use a new instance, and _tabletConnected keeps its earlier value.
+                    // calls use a new instance, and the pad counts as not connected.
                     task.Wait(token);
                     _tabletConnected = task.Result;
                 }
                 catch (Exception) {
                     cts.Cancel();
                     cts.Dispose();
+                    _tabletConnected = false;
                     Spn = new SigPlusNET();
                 }
 
