@@ -215,7 +215,7 @@ namespace WelraRio
         {
             if (sender is Repository.Scriptel && cmdClear.InvokeRequired)
             {
-                cmdClear.PerformClick();
+                cmdClear.BeginInvoke(new Action(cmdClear.PerformClick));
             }
         }
 
