@@ -147,6 +147,28 @@ namespace WelraRio.Tests
     }
 
     [Fact]
+    public void PadButtonActsOnceAfterTheSetupIsReopened()
+    {
+      PadStandIn.Attached = "TopazCOM3";
+      var capture = new SignatureCapture();
+      using (var modals = new Modals(capture).On("Setup Options", f =>
+      {
+        ((SetupOptions)f).LCDCHK.Checked = true;
+        Modals.Click(f, "cmdOK");
+      }))
+      {
+        capture.Show();
+        Modals.PumpUntil(() => Modals.Find<Topaz.SigPlusNET>(capture, "SigPlusNet1") != null);
+        ((ToolStripMenuItem)capture.MainMenuStrip.Items[0]).DropDownItems[0].PerformClick();
+        // The pad's Save button (LCD x 200-240, y 2-22), pressed with nothing signed.
+        var pad = Modals.Find<Topaz.SigPlusNET>(capture, "SigPlusNet1");
+        pad.StandInStroke(new Point(pad.Width * 220 / 240, pad.Height * 12 / 64));
+        Assert.Equal(new[] { "Setup Options", "No Signature" }, modals.Captions);
+        Modals.Click(capture, "cmdClose");
+      }
+    }
+
+    [Fact]
     public void NoPadShowsNoDeviceThenTheSetup()
     {
       PadStandIn.Attached = "";
