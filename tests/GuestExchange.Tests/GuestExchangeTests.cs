@@ -141,6 +141,20 @@ namespace GuestExchange.Tests
             }
         }
 
+        [Fact]
+        public void Outgoing_exchange_buttons_do_nothing_when_the_filter_hides_every_exchange()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmOutgoing>(window);
+                Host.Field<TextBox>(tab, "textBox1").Text = Host.Unique("no such recipient ");
+                Assert.Null(Host.Field<DataGridView>(tab, "dgvOutgoingSummary").CurrentCell);
+                foreach (string handler in new[] { "btnDeleteOutgoingExchange_Click", "btnEditExpiration_Click", "btnResendNotification_Click" })
+                    Host.Call(tab, handler, tab, EventArgs.Empty);
+            }
+        }
+
         /// <summary>
         /// A portal stand-in of the test's own (the seeded exchanges are shared with other tests), signed in
         /// as the pane would be; stopped when disposed.
