@@ -259,6 +259,22 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Reports_tab_searches_the_employee_actions()
+        {
+            var host = Host.SignIn();
+            Assert.Equal("Settings saved", ApiOperations.PostFirm(ApiOperations.GetFirm("demofirm")));
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<GuestExchange.FrmReports>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvReportList");
+                Host.Field<ComboBox>(tab, "cbDefaultClientView").SelectedIndex = 1;
+                Assert.Contains(Host.Field<ComboBox>(tab, "cbAction").Items.Cast<KeyValuePair<string, string>>(), a => a.Value == "Edit Employee");
+                Host.Field<TextBox>(tab, "textBox1").Text = Convert.ToString(grid.Rows[0].Cells[0].Value);
+                Assert.Contains(grid.Rows.Cast<DataGridViewRow>(), r => !r.IsNewRow && Convert.ToString(r.Cells[1].Value) == "Settings");
+            }
+        }
+
+        [Fact]
         public void Grid_export_writes_a_workbook()
         {
             var grid = new DataGridView { AllowUserToAddRows = false };
