@@ -55,10 +55,6 @@ namespace LanraFen
                 {
                     byte[] bytes = s3.GetObjectS3(key);
                     if (bytes.Length == 0) continue;
-                    // SignableFormMetadata.Serialize (as the upload program writes these files) starts
-                    // them with a UTF-8 byte-order mark.
-                    if (bytes.Length >= 3 && bytes[0] == 0xEF && bytes[1] == 0xBB && bytes[2] == 0xBF)
-                        bytes = bytes.Skip(3).ToArray();
                     forms.Add(new SignableFormMetaAPI { signableFormMetadata = SignableFormMetadata.Deserialize(bytes), uploadDate = "" });
                 }
             }
