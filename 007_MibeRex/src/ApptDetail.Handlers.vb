@@ -120,6 +120,7 @@ Partial Public Class ApptDetail
             Else
                 If Not String.IsNullOrEmpty(calendarItem.preparer) Then preparers.Add(calendarItem.preparer)
                 If PrepsLB.SelectedItems.Count > 1 Then Return True
+                If PrepsLB.SelectedItems.Count = 1 AndAlso (preparers.Count = 0 OrElse PrepsLB.SelectedItems(0).ToString.ToLower <> preparers(0).Trim.ToLower) Then Return True
             End If
 
             ' These write back into the Tag item. Phones are trimmed because UnFormatPhone pads to
@@ -213,11 +214,10 @@ Partial Public Class ApptDetail
     Private Sub TBFindClient_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TBFindClient.Click
         Dim Form As New FrmClientList(mainWindow.Handle)
         Form.ShowDialog()
-        ' This is assigned before the check, so closing the list without choosing a client empties
-        ' the ID field.
-        IDTXT.Text = Form.SelectedSSN
+        ' The ID is taken only when a client was chosen, so closing the list keeps the typed ID.
 
         If Not String.IsNullOrEmpty(Form.SelectedSSN) Then
+            IDTXT.Text = Form.SelectedSSN
             EmailTXT.Text = Form.selectedEmail
             EmailTXT.Text = EmailTXT.Text.Trim 'remove any spaces
 
@@ -233,7 +233,7 @@ Partial Public Class ApptDetail
                         FirstNameTXT.Text = FirstNameTXT.Text.Trim
                         LastNameTXT.Text = Form.SelectedName.Substring(0, iCommaLoc)
                         LastNameTXT.Text = LastNameTXT.Text.Trim
-                        If FirstNameTXT.Text.Contains("&") Then FirstNameTXT.Text = FirstNameTXT.Text.Substring(0, FirstNameTXT.Text.IndexOf("&") - 1)
+                        If FirstNameTXT.Text.Contains("&") Then FirstNameTXT.Text = FirstNameTXT.Text.Substring(0, FirstNameTXT.Text.IndexOf("&")).Trim
                     End If
                 Else
                     ' Any other return type puts the whole name into the company field.
