@@ -24,9 +24,10 @@ Public Class EmailControl
 
         BodyTXT.Rtf = body
         Dim sTmp As String
-        sTmp = ApplicationState.Form1.settings.EmailSubject
-        ' A blank or whitespace-only subject setting falls back to the default text.
-        If sTmp.Trim = "" Then
+        sTmp = ""
+        If Not IsNothing(ApplicationState.Form1.settings) Then sTmp = ApplicationState.Form1.settings.EmailSubject
+        ' A missing, blank or whitespace-only subject setting falls back to the default text.
+        If IsNothing(sTmp) OrElse sTmp.Trim = "" Then
             SubjectTXT.Text = "Appointment notification from your preparer"
         Else
             SubjectTXT.Text = sTmp
@@ -34,7 +35,7 @@ Public Class EmailControl
 
         ' With this setting on, the message goes out from the constructor before the form is ever
         ' shown.
-        If ApplicationState.Form1.settings.SendEmailShowNoScreen Then 'We don't want to display our email screen and just send the email.
+        If Not IsNothing(ApplicationState.Form1.settings) AndAlso ApplicationState.Form1.settings.SendEmailShowNoScreen Then 'We don't want to display our email screen and just send the email.
             SendEmail(toEmail)
         End If
     End Sub
@@ -59,6 +60,7 @@ Public Class EmailControl
 
         If ToEmail.Trim = "" Then
             MsgBox("Please enter a valid email address.", MsgBoxStyle.Information, "MibeRex")
+            SendBTN.Enabled = True
             Return
         End If
         Try
