@@ -1,14 +1,16 @@
 Public Class EmailSetup
 
     ''' <summary>
-    ''' The port box must hold a whole number; other text makes Convert.ToInt32 throw here and the
+    ''' The port box must hold a whole number; with other text nothing is saved and the
     ''' dialog stays open.
     ''' </summary>
     Private Sub SaveBTN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveBTN.Click
+        Dim port As Integer
+        If Not Integer.TryParse(PortTXT.Text, port) Then Return
         ' Saving always switches mail sending to SMTP, whatever the setting was before.
         My.Settings.emailusesmtp = True
         My.Settings.emailserver = ServerTXT.Text
-        My.Settings.emailport = Convert.ToInt32(PortTXT.Text)
+        My.Settings.emailport = port
         My.Settings.emailusername = UsernameTXT.Text
         My.Settings.emailpassword = PasswordTXT.Text
         My.Settings.emailfromName = FromNameTXT.Text
