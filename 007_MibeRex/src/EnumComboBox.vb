@@ -49,15 +49,14 @@ Public Class EnumComboBox
 
 
         Dim j As Integer = 1
-        ' The nth name is selected as value n, so this matches only when values run 1, 2, 3 in
-        ' value order, e.g. "B" in A=1, B=2 sets 2. An unknown name leaves the selection as it
-        ' was.
+        ' The matching name is selected by its own enum value, e.g. "B" in A=0, B=5 sets 5.
+        ' An unknown name leaves the selection as it was.
         Dim sEnumName As String
         For Each sEnumName In System.Enum.GetNames(myEnum)
 
 
             If sEnumName = sSelected Then
-                myComboBox.SelectedValue = j
+                myComboBox.SelectedValue = CInt(System.Enum.Parse(myEnum, sEnumName))
                 Exit For
             End If
 
