@@ -211,7 +211,7 @@ Module findNext
                                     ' minute duration, a 10:00–10:15 slot becomes 10:00–11:00.
                                     preparerTimeAvailable(x).Endtime = wEndDate
                                     theAppts.Add(preparerTimeAvailable(x))
-                                    If preparerTimeAvailable(x + 2).Occupied Then
+                                    If x + 2 <= preparerTimeAvailable.Count - 1 AndAlso preparerTimeAvailable(x + 2).Occupied Then
                                         preparerTimeAvailable(x + 1).Occupied = True
                                     End If
                                     ' Jumps over the slots the appointment just claimed, so
@@ -278,7 +278,7 @@ Module findNext
     ''' </summary>
     Private Function checkDurationSpan(iIndex As Integer, iCheckAhead As Integer, ByRef sEndDate As Date, ByRef TimeSlots As List(Of PreparerTimeSlots)) As Boolean
         Dim t As Boolean = True
-        If iIndex + iCheckAhead > TimeSlots.Count - 1 Then
+        If iIndex + iCheckAhead > TimeSlots.Count Then
             Return False
         Else
             ' Uses the day of the appointment's first slot, so an appointment cannot run past
@@ -336,7 +336,7 @@ Module findNext
             For Each item In prepDaysAvailableSpecial
                 Dim strIntime As String = item.InTime
                 Dim strOutTime As String = item.OutTime
-                If iDay = item.Day Then
+                If iDay = item.Day AndAlso CDate(item.DetailDate).Date = sStartTimeIn.Date Then
                     If CDate(sSelectStartTime) < CDate(strIntime) Then Continue For
                     If CDate(sSelectEndTime) > CDate(strOutTime) Then Continue For
                     If (CDate(sSelectStartTime) > CDate(strIntime) And CDate(sSelectEndTime) <= CDate(strOutTime)) Or _
@@ -423,7 +423,7 @@ Module findNext
         ' Drops the time of day so only the calendar date is matched against DetailDate. The
         ' parameter is ByVal, so the caller's value is unchanged.
         Dim sdt As Date = Date.Parse(sItemStartDate)
-        sItemStartDate = sdt.ToString(sFormatOut)
+        sItemStartDate = sdt.Date
         Dim sDBRegDate As Date
         For Each item In prepSchedAvailable
             sDBRegDate = item.DetailDate
