@@ -75,7 +75,7 @@ Partial Public Class Form1
         ' Moves back to the first day of the week, then spans seven days. For example, with Sunday
         ' (0) first, a Wednesday (3) moves back 3 days to Sunday, and the end is the following
         ' Saturday.
-        MonthView1.SelectionStart = MonthView1.LastViewDate.AddDays(MonthView1.FirstDayOfWeek - MonthView1.LastViewDate.DayOfWeek())
+        MonthView1.SelectionStart = MonthView1.LastViewDate.AddDays(-((MonthView1.LastViewDate.DayOfWeek() - MonthView1.FirstDayOfWeek + 7) Mod 7))
         MonthView1.SelectionEnd = MonthView1.SelectionStart.AddDays(6)
         lockOtherDTP = False
         MonthView1.ResumeLayout()
@@ -191,6 +191,7 @@ Partial Public Class Form1
         If String.IsNullOrEmpty(e.Item.preparer) Then
             Dim newApptDetail = New ApptDetail(e.Item.Date, Me.Handle)
             newApptDetail.ShowDialog()
+            newApptDetail.Dispose()
 
             ' The calendar never adds the item itself; the dialog does the creating. stopDetail
             ' stops the double click that follows from opening a second dialog.
@@ -198,6 +199,7 @@ Partial Public Class Form1
         Else
             Dim newApptDetail = New ApptDetail(e.Item, Me.Handle, 1)
             newApptDetail.ShowDialog()
+            newApptDetail.Dispose()
 
             e.Cancel = True
 
@@ -474,9 +476,11 @@ Partial Public Class Form1
             If e.Item.Text <> "" And e.Item.Text <> "0 : " Then
                 Dim apptDetail = New ApptDetail(e.Item, Me.Handle)
                 apptDetail.ShowDialog()
+                apptDetail.Dispose()
             Else
                 Dim apptDetail = New ApptDetail(e.Item.Date, Me.Handle)
                 apptDetail.ShowDialog()
+                apptDetail.Dispose()
             End If
         End If
         ActivateTimerUpdates(True)
@@ -569,7 +573,6 @@ Partial Public Class Form1
         ' No external sync runs when the file is missing or ExportCal is 0.
         If Not My.Computer.FileSystem.FileExists(ItemsFile.FullName) Or settings.ExportCal = 0 Then Exit Sub
         timer.Stop()
-        timer.Close()
         CheckExtCalendarUpdates(items)
         ActivateTimerUpdates(True)
         PlaceItems()
