@@ -130,8 +130,7 @@ Partial Public Class Form1
     Private Sub ReadSettings()
 #If 1 Then
         ' A fresh object is built on every call, so values from an earlier read are dropped. A
-        ' readable file with zero records keeps this fresh object and never calls
-        ' SetDefaultSettings.
+        ' readable file with zero records falls back to SetDefaultSettings.
         settings = New SchedulerSettings()    '1-29-20
 #End If
         Dim SettingsFileName As String = schedDir & loggedUser & ".set"
@@ -151,6 +150,8 @@ Partial Public Class Form1
                         If ConfirmClr.R = 255 And ConfirmClr.B = 255 And ConfirmClr.G = 255 Then
                             settings.ConfirmedApptColor = System.Windows.Forms.Calendar.CalendarColorTable.FromHex("#64c878").ToArgb.ToString()
                         End If
+                    Else
+                        SetDefaultSettings()
                     End If
                 Else
                     'there is a file but the records is not valid so we will replace with the default
@@ -282,9 +283,9 @@ Partial Public Class Form1
 #End If
 
     Private Sub Calendar1_Scroll(sender As Object, e As MouseEventArgs) Handles Calendar1.MouseWheel
-        ' Only updates the scrollbar when strictly inside its bounds, since setting Value outside
+        ' Only updates the scrollbar when within its bounds, since setting Value outside
         ' Minimum..Maximum throws ArgumentOutOfRangeException.
-        If -Calendar1.TimeUnitsOffset > VScrollBar1.Minimum And -Calendar1.TimeUnitsOffset < VScrollBar1.Maximum Then
+        If -Calendar1.TimeUnitsOffset >= VScrollBar1.Minimum And -Calendar1.TimeUnitsOffset <= VScrollBar1.Maximum Then
             VScrollBar1.Value = -Calendar1.TimeUnitsOffset
         End If
     End Sub
