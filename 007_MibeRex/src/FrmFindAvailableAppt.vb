@@ -224,10 +224,10 @@ Public Class FrmFindAvailableAppt
         setTimeSlots()
         SortlvwQuickView(0)
         bOnLoad = True
-        ' A value of -1 from IndexOf, when no entry equals the lower-cased name, clears every
-        ' selection made above. This runs after the first search, so that search used the earlier
+        ' The entry matching the name, ignoring case, is selected; when none matches, the
+        ' selections made above stay. This runs after the first search, so that search used the earlier
         ' selections.
-        PrepsLB.SelectedIndex = PrepsLB.Items.IndexOf(PrepName.ToLower())
+        If PrepsLB.FindStringExact(PrepName) <> ListBox.NoMatches Then PrepsLB.SelectedIndex = PrepsLB.FindStringExact(PrepName)
         bOnLoad = False
         TabControl1.SelectedTab = TabControl1.TabPages(0)
         TabControl1.TabPages(0).Focus()
