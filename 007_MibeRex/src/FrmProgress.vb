@@ -121,9 +121,11 @@ Public Overloads Function ShowDialog(ByVal pHnd As IntPtr, ByVal sPassStringToDL
 
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "MibeRex")
+            iReturn = 0
 
         Finally
-            ' Runs on every exit, including a swallowed exception, so the main window's iAmSaving
+            ' Runs on every exit, including a caught exception, so the main window's iAmSaving
             ' flag is always cleared when the worker ends.
             BackgroundWorker1.CancelAsync()
             mainWindow.iAmSaving = False
