@@ -347,8 +347,8 @@ Public Class FrmScheduleSetup
         dgPrepStandard.Update()
     End Sub
     ''' <summary>
-    ''' Both pickers get Now, including the time of day, which affects which dates the Apply loop
-    ''' covers.
+    ''' Both pickers get Now, including the time of day, which the Begin/End order check in Apply
+    ''' compares.
     ''' </summary>
     Sub InitDetailScreen()
         BeginDateDTP.Value = Now
@@ -1115,7 +1115,7 @@ Public Class FrmScheduleSetup
             ' Same date range rule as GoSetDetailAll, filtered to one DayOfWeek value.
             Do While bSuccess
                 CurDate = dtBeg.AddDays(intDaysGetBeg)
-                If Not (CurDate < dtEnd) Then
+                If Not (CurDate.Date < dtEnd.Date) Then
                     bSuccess = False
                 End If
 
@@ -1211,12 +1211,12 @@ Public Class FrmScheduleSetup
             Dim intDaysGetBeg As Integer
             bSuccess = True
             intDaysGetBeg = 0
-            ' Runs to the first date not earlier than End, and that date is still processed.
-            ' Because the time of day counts, Begin Mon 9:00 with End Wed 9:00 covers Mon to Wed,
-            ' while End Wed 10:00 also covers Thu.
+            ' Runs to the first date not earlier than End's date, and that date is still processed.
+            ' Only the calendar date counts, so Begin Mon 9:00 with End Wed 9:00 or Wed 10:00
+            ' covers Mon to Wed.
             Do While bSuccess
                 CurDate = dtBeg.AddDays(intDaysGetBeg)
-                If Not CurDate < dtEnd Then
+                If Not CurDate.Date < dtEnd.Date Then
                     bSuccess = False
                 End If
 
