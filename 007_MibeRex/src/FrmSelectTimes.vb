@@ -94,7 +94,7 @@ Public Class FrmSelectTimes
 
         ' CalendarScroll is an index, so 0 picks "Current Time" and 1 picks "12:00 AM". The
         ' default start is found by matching this text against the shown items.
-        Dim mDefaultScrollTimeString As String = mTimeScrolling(mainWindow.settings.CalendarScroll)
+        Dim mDefaultScrollTimeString As String = If(mainWindow.settings.CalendarScroll = 0, mTimeScrolling(0), Date.Parse(mTimeScrolling(mainWindow.settings.CalendarScroll), Globalization.CultureInfo.InvariantCulture).ToString("t"))
 
         Dim mDefaultScrollTimeIndex As Integer = 0
         For Each item As Object In cbStartTime.Items
