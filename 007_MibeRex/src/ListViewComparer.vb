@@ -43,7 +43,7 @@ Public Class ListViewComparer : Implements System.Collections.IComparer
             ' Both sides must be numeric or both dates. A mixed pair falls back to string order,
             ' so "10" and "abc" compare as text.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Return Val(string_x).CompareTo(Val(string_y))
+                Return CDbl(string_x).CompareTo(CDbl(string_y))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 Return DateTime.Parse(string_x).CompareTo(DateTime.Parse(string_y))
             Else
@@ -52,7 +52,7 @@ Public Class ListViewComparer : Implements System.Collections.IComparer
         Else
             ' Descending swaps the arguments rather than negating the result.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Return Val(string_y).CompareTo(Val(string_x))
+                Return CDbl(string_y).CompareTo(CDbl(string_x))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 Return DateTime.Parse(string_y).CompareTo(DateTime.Parse(string_x))
             Else
