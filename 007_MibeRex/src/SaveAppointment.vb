@@ -340,13 +340,16 @@ Public Class SaveAppointment
                             DestroyAppointmentsRecur.Add(ci)
                         End If
                     Next
-                    ' The rebuilt series starts at this preparer's earliest remaining occurrence.
-                    ' Min throws if none of the found rows belongs to _preparer.
+                    ' The rebuilt series starts at this preparer's earliest remaining occurrence,
+                    ' or at oldAppt when none of the found rows belongs to _preparer.
                     For Each ci As CalendarItem In DestroyAppointmentsRecur.FindAll(Function(x) x.preparer.ToLower = _preparer.ToLower)
                         ListOfPreparers.Add(ci.StartDate)
                     Next
+                    If ListOfPreparers.Count = 0 Then ListOfPreparers.Add(oldAppt.StartDate)
                     ' The dates follow the recurrence fields stored on oldAppt.
                     ListToAdd = CreateRecurList(oldAppt, ListOfPreparers.Min)
+                Else
+                    ListToAdd.Add(tempStartDate)
                 End If
             Else
                 ListToAdd.Add(tempStartDate)
@@ -618,7 +621,7 @@ Public Class SaveAppointment
                             Next
                             If CType(dateToAdd.ToShortDateString, Date) > CType(oldAppt.recurrenceEnd.ToShortDateString, Date) Then Exit While
 
-                            dateToAdd = CType(CType(dateToAdd.Month.ToString + "/" + dateToAdd.Day.ToString + "/" + dateToAdd.Year.ToString + " " + dateToAdd.ToShortTimeString, DateTime), Date)
+                            dateToAdd = New Date(dateToAdd.Year, dateToAdd.Month, dateToAdd.Day, dateToAdd.Hour, dateToAdd.Minute, 0)
                             templist.Add(dateToAdd)
                     End Select
                 End While
@@ -717,7 +720,7 @@ Public Class SaveAppointment
             Throw New Exception(String.Format("No {0} occurance of {1} in the required month", FindOccur, FindDOW.ToString))
         End If
 
-        retDate = CType(FindM.ToString + "/" + DayInMonth.ToString + "/" + FindY.ToString + " " + CheckDate.ToShortTimeString, Date)
+        retDate = New Date(FindY, FindM, DayInMonth, CheckDate.Hour, CheckDate.Minute, 0)
         Return retDate
     End Function
 
@@ -1416,7 +1419,7 @@ Public Class SaveAppointment
         For Each prep As String In PrepsLB.SelectedItems
             Dim PrepFound As Boolean = False
             For Each OGA As OneGroupApponiment In AllPreps
-                If OGA.Prep = prep Then
+                If OGA.Prep.ToLower = prep.ToLower Then
                     PrepFound = True
                     OGA.SaveRecord = True
                 End If
@@ -1453,6 +1456,9 @@ Public Class SaveAppointment
                 _preparer = OGA.Prep
                 _tempStartDate = OGA.StartDate
                 _groupGUID = newGroupGUID
+                _EventId = String.Empty
+                _EventApp = String.Empty
+                _exported = False
                 SaveSingleRow()
             ElseIf OGA.SaveRecord = False And OGA.AddedPrep = False Then 'deleted preps from group list
                 'sGroupGUID parameter is original groupguid
@@ -1501,7 +1507,7 @@ Public Class SaveAppointment
         For Each prep As String In PrepsLB.SelectedItems
             Dim PrepFound As Boolean = False
             For Each OGA As OneGroupApponiment In AllPreps
-                If OGA.Prep = prep Then
+                If OGA.Prep.ToLower = prep.ToLower Then
                     PrepFound = True
                     OGA.SaveRecord = True
                 End If
@@ -1537,9 +1543,9 @@ Public Class SaveAppointment
                 _groupGUID = newGroupGUID
                 ' newAppt is shared, so an added preparer must not inherit the previous row's
                 ' event link.
-                _newAppt.eventId = String.Empty
-                _newAppt.eventApp = String.Empty
-                _newAppt.exported = False
+                _EventId = String.Empty
+                _EventApp = String.Empty
+                _exported = False
                 SaveSingleRow()
             ElseIf OGA.SaveRecord = False And OGA.AddedPrep = False Then 'deleted preps from group list
                 'sGroupGUID parameter is original groupguid
@@ -1574,6 +1580,7 @@ Public Class SaveAppointment
             OGA.SaveRecord = False
             OGA.AddedPrep = False
             OGA.EventId = CheckItem.EventId
+            OGA.EventApp = CheckItem.EventApp
             AllPreps.Add(OGA)
         Next
         If AllPreps.Count < 1 Then Return
@@ -1581,7 +1588,7 @@ Public Class SaveAppointment
         For Each prep As String In PrepsLB.SelectedItems
             Dim PrepFound As Boolean = False
             For Each OGA As OneGroupApponiment In AllPreps
-                If OGA.Prep = prep Then
+                If OGA.Prep.ToLower = prep.ToLower Then
                     PrepFound = True
                     OGA.SaveRecord = True
                 End If
@@ -1604,6 +1611,8 @@ Public Class SaveAppointment
                 _preparer = OGA.Prep
                 _tempStartDate = OGA.StartDate
                 _tempEndDate = OGA.EndDate
+                _EventId = OGA.EventId
+                _EventApp = OGA.EventApp
                 SaveSingleRow()
             ElseIf OGA.SaveRecord = True And OGA.AddedPrep = True Then
                 Dim newapptcount As Integer
@@ -1612,7 +1621,9 @@ Public Class SaveAppointment
                 _newApptNumber = newapptcount
                 _preparer = OGA.Prep
                 _tempStartDate = OGA.StartDate
-                _tempEndDate = OGA.EndDate
+                _tempEndDate = OGA.StartDate.Add(AllPreps(0).EndDate - AllPreps(0).StartDate)
+                _EventId = String.Empty
+                _EventApp = String.Empty
                 SaveSingleRow()
             ElseIf OGA.SaveRecord = False And OGA.AddedPrep = False Then 'deleted preps from group list
                 'sGroupGUID parameter is original groupguid
