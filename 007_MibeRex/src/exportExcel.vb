@@ -169,6 +169,11 @@ Module exportExcel
             Case 2 ' view weeks
                 sStartTime3 = mainForm1.Calendar1.ViewStart.ToShortDateString & " " & sStartTime2.ToShortTimeString
                 sEndTime3 = mainForm1.Calendar1.ViewEnd.ToShortDateString & " " & sEndTime2.ToShortTimeString
+                If mainForm1.Calendar1.Days.Count = 7 Or mainForm1.Calendar1.PreparerMode = Calendar.Calendar.CalendarPreparerMode.Preparer Then
+                    sH1text.Append("WEEKLY View for Preparer:")
+                Else
+                    sH1text.Append("MONTHLY View for Preparer:")
+                End If
                 sH1text.Append(mainForm1.SelectedPrepCMB.SelectedItem.ToString.ToUpper)
                 sH1text.Append(" - For period: ")
                 sH1text.Append(sStartTime3)
@@ -188,6 +193,7 @@ Module exportExcel
                 sStartTime3 = mainForm1.Calendar1.ViewStart.ToShortDateString & " " & sStartTime2.ToShortTimeString
                 sEndTime3 = mainForm1.Calendar1.ViewEnd.ToShortDateString & " " & sEndTime2.ToShortTimeString
 
+                sH1text.Append("MONTHLY View for Preparer:")
                 sH1text.Append(mainForm1.SelectedPrepCMB.SelectedItem.ToString.ToUpper)
                 sH1text.Append(" - For period: ")
                 sH1text.Append(sStartTime3)
@@ -394,6 +400,7 @@ Module exportExcel
         If mainForm1.Calendar1.calendarView <> 3 Then
             For Each cd As Calendar.CalendarDay In mainForm1.Calendar1.Days
                 For Each ci In mainForm1.Calendar1.Items
+                    If ci.deleted Then Continue For 'ignore items that are flagged as deleted
                     ' Days and items are matched by short date string, so any time of day on the
                     ' same date matches.
                     If cd.Date.ToShortDateString = ci.Date.ToShortDateString Then
@@ -574,6 +581,7 @@ Module exportExcel
         'Iterates through every PropertyInfo object and writes
         'the property names and values
         For Each myPropertyInfo As Reflection.PropertyInfo In pinfos
+            If myPropertyInfo.GetIndexParameters().Length > 0 Then Continue For
             Console.WriteLine("Name: " & myPropertyInfo.Name & ", Value: " +
             myPropertyInfo.GetValue(Someobject, Nothing))
         Next
