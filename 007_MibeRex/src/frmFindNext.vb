@@ -122,7 +122,7 @@ Public Class frmFindNext
         Me.Close()
     End Sub
     Private Sub btnNext_Click(sender As Object, e As EventArgs) Handles btnNext.Click
-        If iRealStartCount + 5 < myItems.Count Then
+        If iRealStartCount + 5 <= myItems.Where(Function(t) Not t.Occupied).Count Then
             iRealStartCount += 5
             setTimeSlots()
         Else
