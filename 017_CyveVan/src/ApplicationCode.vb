@@ -386,7 +386,7 @@ Public Class ApplicationCode
 
         ApplicationCode.ClearBackColor(TheTree)
 
-        If CurrentSearchNodeIndex = 1 Then
+        If CurrentSearchNodeIndex = 1 AndAlso FoundClients IsNot Nothing Then
             CurrentSearchNodeIndex = FoundClients.Count + 1
             CurrentSearchNode = Nothing
         End If
@@ -723,7 +723,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
         If fullName.Contains("\") = False Or folderArray.Length <= 1 Then
             Dim treeNodes = treeView.Nodes.Find(fullName, True)
 
-            If treeNodes IsNot Nothing Then
+            If treeNodes.Length > 0 Then
                 Return ReturnNode
             Else
                 'Add this node
@@ -887,7 +887,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
         If fullName.Contains("\") = False Or folderArray.Length <= 1 Then
 
 
-            If Information.IsNothing(treeView.Nodes.Find(strPath, True)) = False Then
+            If treeView.Nodes.Find(strPath, True).Length > 0 Then
                 Return ReturnNode
             Else
                 treeView.Nodes.Add(strPath, strPath)
@@ -900,6 +900,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
 
         For Each Node As TreeNode In treeView.Nodes
             Dim sFolderPathSearch As String = folderArray(0)
+            If Node.Text <> folderArray(0) Then Continue For
             FoundNode = Node
             For FileIndex As Integer = 1 To folderArray.Length - 1
                 Dim treeNodes As Windows.Forms.TreeNode() = Nothing
@@ -907,7 +908,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
                 If FoundNode IsNot Nothing Then
                     sFolderPathSearch = FoundNode.FullPath + "\" + folderArray(FileIndex)
                 End If
-                treeNodes = Node.Nodes.Cast(Of TreeNode).Where(Function(r) r.FullPath = sFolderPathSearch).ToArray
+                treeNodes = FoundNode.Nodes.Cast(Of TreeNode).Where(Function(r) r.FullPath = sFolderPathSearch).ToArray
 
                 If treeNodes.Length <= 0 Then
                     Dim ChildNode As New TreeNode(folderArray(FileIndex))
@@ -1045,7 +1046,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
                 Dim SingleZ As Char
                 Dim nIDNum As Long
                 Dim sEmail As String
-                Do
+                Do While fIn.Position < fIn.Length
                     charBuf = br.ReadChars(50)
                     sAllName = New String(charBuf)
                     SingleZ = br.ReadChar
@@ -1112,6 +1113,8 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
             Catch ex2 As Exception
                 MsgBox("ERROR: " + ex2.Message)
                 MsgBox(str)
+            Finally
+                If fIn IsNot Nothing Then fIn.Close()
             End Try
 
 
@@ -1281,8 +1284,8 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
 
     Public Shared Function FilePathHasInvalidChars(ByVal path As String) As Boolean
         If Not String.IsNullOrEmpty(path) Then
-            Dim nPathIndex As Integer = path.IndexOfAny(IO.Path.GetInvalidPathChars)
-            Dim nFileIndex As Integer = path.IndexOfAny(IO.Path.GetInvalidFileNameChars)
+            Dim nPathIndex As Integer = path.IndexOfAny(IO.Path.GetInvalidPathChars) + 1
+            Dim nFileIndex As Integer = path.IndexOfAny(IO.Path.GetInvalidFileNameChars) + 1
             If nPathIndex = -1 Then
                 nPathIndex = 0
             End If
