@@ -39,14 +39,21 @@ Public Class CustomFolders
         Me.DataPath = datapath
         Dim oThread As Threading.Thread
         If ApplicationState.SelectedDDM = ApplicationState.DDM_TYPE.CAMS_DDM Then
-            oThread = New Threading.Thread(AddressOf Me.BuildAllDirectoryBackgroundWC)
+            oThread = New Threading.Thread(New Threading.ThreadStart(Sub() RunWithErrorReport(AddressOf Me.BuildAllDirectoryBackgroundWC)))
             oCallback = New ShowProgressDelegate(AddressOf ShowProgress)
             oThread.Start()
         Else
-            oThread = New Threading.Thread(AddressOf Me.BuildAllDirectoryBackground)
+            oThread = New Threading.Thread(New Threading.ThreadStart(Sub() RunWithErrorReport(AddressOf Me.BuildAllDirectoryBackground)))
             oCallback = New ShowProgressDelegate(AddressOf ShowProgress)
             oThread.Start()
         End If
+    End Sub
+    Private Sub RunWithErrorReport(work As Action)
+        Try
+            work()
+        Catch ex As Exception
+            oCallback.Invoke("Your custom folders could not be added: " + ex.Message, True)
+        End Try
     End Sub
     Private Function ReadFolderFile() As List(Of String)
         Dim FolderList As New List(Of String)
