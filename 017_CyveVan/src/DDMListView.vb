@@ -94,6 +94,7 @@ Public Class DDMListView
         Dim extMark, extLen As Integer
         Dim statusText As String
         Dim lvItm As ListViewItem
+        Dim listUpdating As Boolean = False
 
         ' Nothing is rebuilt after disposal or while the application flag suppresses refreshes.
         If Not IsDisposed Then
@@ -108,6 +109,7 @@ Public Class DDMListView
                     Refresh()
 
                     BeginUpdate()
+                    listUpdating = True
 
                     ' The CLIENTS folder directly under the data path is never listed; the list
                     ' stays empty for it. The comparison ignores case, and the trailing backslash
@@ -155,8 +157,11 @@ Public Class DDMListView
                                     ' become the type, giving for example "Linked - PDF File". A
                                     ' first line shorter than three characters throws into the
                                     ' outer catch, which stops the listing.
-                                    ext = "Linked - " & LineInput(fnum).Substring(0, 3)
-                                    FileClose(fnum)
+                                    Try
+                                        ext = "Linked - " & LineInput(fnum).Substring(0, 3)
+                                    Finally
+                                        FileClose(fnum)
+                                    End Try
                                 Else
                                     ext = lNetFile.Extension.ToString()
                                 End If
@@ -167,9 +172,9 @@ Public Class DDMListView
                                 Dim corruptDatFile As Boolean = False
                                 ' The companion property file has the same base name, so
                                 ' "report.pdf" reads "report.dat".
-                                If IO.Path.HasExtension(lNetFile.FullName) AndAlso My.Computer.FileSystem.FileExists(lNetFile.FullName.Replace(IO.Path.GetExtension(lNetFile.FullName), ".dat")) Then
+                                If IO.Path.HasExtension(lNetFile.FullName) AndAlso My.Computer.FileSystem.FileExists(IO.Path.ChangeExtension(lNetFile.FullName, ".dat")) Then
                                     Dim fnum As Integer = FreeFile()
-                                    FileOpen(fnum, lNetFile.FullName.Replace(IO.Path.GetExtension(lNetFile.FullName), ".dat"), OpenMode.Input, OpenAccess.Default, OpenShare.Default)
+                                    FileOpen(fnum, IO.Path.ChangeExtension(lNetFile.FullName, ".dat"), OpenMode.Input, OpenAccess.Default, OpenShare.Default)
 
                                     ' Each record is three Input fields: field name, caption and
                                     ' value. Reading stops at the Description record. If the file
@@ -182,7 +187,7 @@ Public Class DDMListView
                                             Input(fnum, datValue)
                                             If datFieldName = "Description" AndAlso datFieldName = "Description" Then Exit While
                                         Catch ex As Exception
-                                            Dim cfile As String = lNetFile.FullName.Replace(IO.Path.GetExtension(lNetFile.FullName), ".dat")
+                                            Dim cfile As String = IO.Path.ChangeExtension(lNetFile.FullName, ".dat")
                                             Dim backupFileName As String = System.IO.Path.GetFileNameWithoutExtension(lNetFile.Name) & "_datFileBackup.dat"
                                             Dim datFileToDelete As String = lNetFile.FullName.Replace(lNetFile.Name, backupFileName)
                                             Dim vbCritLine As String = "Property history file reset. Please view this file: " & backupFileName & " Press F10 and open the file in a text editor."
@@ -271,6 +276,8 @@ Public Class DDMListView
                         lNetFile = Nothing
                         NetFiles = Nothing
 
+                        SetColWidths()
+
                         'make sure the column widths are at least AT minimum
                         If Me.Columns.Item(0).Width < docNameMin Then Me.Columns.Item(0).Width = docNameMin
                         If Me.Columns.Item(1).Width < typeMin Then Me.Columns.Item(1).Width = typeMin
@@ -278,8 +285,6 @@ Public Class DDMListView
                         If Me.Columns.Item(4).Width < statusMin Then Me.Columns.Item(4).Width = statusMin
                         If Me.Columns.Item(6).Width < statusMin Then Me.Columns.Item(6).Width = statusMin
                         Me.Columns.Item(5).Width = 0
-
-                        SetColWidths()
 
                         ' adjust description column width '
                         Dim sizeArgs As New EventArgs()
@@ -291,11 +296,13 @@ Public Class DDMListView
                     End If
 
                     EndUpdate()
+                    listUpdating = False
                     ' Toggling Scrollable off and on makes the control re-evaluate its scroll bars
                     ' for the new item count.
                     Scrollable = False
                     Scrollable = True
                 Catch ex As Exception
+                    If listUpdating Then EndUpdate()
                     MsgBox(ex.Message)
                 End Try
 
@@ -785,7 +792,7 @@ Public Class DDMListView
             ' This finds a free name in the selected folder by inserting a counter before the
             ' extension. If "a.pdf" exists it tries "a(0).pdf", then "a(1).pdf", and so on.
             While My.Computer.FileSystem.FileExists(ApplicationState.FrmTreeView.DdmTree1.getPathFromNode(ApplicationState.FrmTreeView.DdmTree1.SelectedNode).TrimEnd("\"c) & "\" & newName)
-                newName = fName.Replace(System.IO.Path.GetExtension(fName), "(" & copyVersion.ToString & ")" & System.IO.Path.GetExtension(fName))
+                newName = System.IO.Path.GetFileNameWithoutExtension(fName) & "(" & copyVersion.ToString & ")" & System.IO.Path.GetExtension(fName)
                 copyVersion = copyVersion + 1
             End While
 
