@@ -72,6 +72,7 @@ Public Class DDMTree
     End Sub
 
     Public Sub New(dataPath As String)
+        InitializeComponent()
         Me.ImageList = New ImageList
         With Me.ImageList.Images
             .Add(My.Resources.CABINET_16x16)
@@ -128,6 +129,8 @@ Public Class DDMTree
             Try
                 children = di.GetDirectories()
             Catch ex As Exception
+                Me.ResumeLayout()
+                EndUpdate()
                 Return
             End Try
 
@@ -140,7 +143,7 @@ Public Class DDMTree
             Next
 
         End If
-        If IsNothing(SelectedNode) Then
+        If IsNothing(SelectedNode) AndAlso Nodes.Count > 0 Then
             SelectedNode = Nodes(0)
         End If
 
@@ -236,6 +239,10 @@ Public Class DDMTree
                 If sCurrent.Trim() <> "" Then
                     MsgBox(sCurrent)
                 End If
+            Finally
+                If ntvfs IsNot Nothing Then
+                    ntvfs.Close()
+                End If
             End Try
 
         Else
@@ -262,7 +269,7 @@ Public Class DDMTree
             ApplicationCode.PopulateTreeViewToLevel1(genPath, n, True)
         End If
 
-        If IsNothing(SelectedNode) Then
+        If IsNothing(SelectedNode) AndAlso Nodes.Count > 0 Then
             SelectedNode = Nodes(0)
         End If
 
@@ -327,7 +334,7 @@ Public Class DDMTree
                     Dim clientFolderPath As String = ddmPath & MyLong.ToString.Last() & "\" & encSSN & "\documents"
                     Dim sMessage As String
                     sMessage = String.Format("strName = {0} - IDNum = {1} - clientFolderPath = {2} ", strName, MyLong.ToString(), clientFolderPath)
-                    MsgBox("In PopulateTreeViewWC - sMessage = " & sMessage, MsgBoxStyle.Information, "Check It")
+                    System.Diagnostics.Debug.WriteLine("In PopulateTreeViewWC - sMessage = " & sMessage)
 
                     Dim n As New TreeNode(strName.Trim() & " (" & MyLong.ToString("000000000").Substring(5) & ")")
 
@@ -359,6 +366,10 @@ Public Class DDMTree
                 MsgBox("There is a problem reading the name index file. Some names may not be in the tree list.", MsgBoxStyle.Critical, "Contoso Documents")
                 If sCurrent.Trim() <> "" Then
                     MsgBox(sCurrent)
+                End If
+            Finally
+                If ntvfs IsNot Nothing Then
+                    ntvfs.Close()
                 End If
             End Try
 
@@ -626,10 +637,15 @@ Public Class DDMTree
 
     Private Sub CancelDragItem_Click(sender As Object, e As EventArgs) Handles CancelDragMenuItem.Click
         Dim dropNode As TreeNode = DragDropContext1.destinationNode
-        ' The drop highlight is undone by copying the parent's colours, so this needs
-        ' destinationNode to be a child node.
-        dropNode.BackColor = dropNode.Parent.BackColor
-        dropNode.ForeColor = dropNode.Parent.ForeColor
+        ' The drop highlight is undone by copying the parent's colours; a root node has no parent
+        ' and goes back to the tree's own colours.
+        If dropNode.Parent IsNot Nothing Then
+            dropNode.BackColor = dropNode.Parent.BackColor
+            dropNode.ForeColor = dropNode.Parent.ForeColor
+        Else
+            dropNode.BackColor = Color.Empty
+            dropNode.ForeColor = Color.Empty
+        End If
         DragDropContext1.files = Nothing
         Me.rightButton = False
     End Sub
@@ -663,8 +679,13 @@ Public Class DDMTree
         ' close (Escape, click elsewhere) resets the highlight here.
         If e.CloseReason <> ToolStripDropDownCloseReason.ItemClicked Then
             Dim dropNode As TreeNode = DragDropContext1.destinationNode
-            dropNode.BackColor = dropNode.Parent.BackColor
-            dropNode.ForeColor = dropNode.Parent.ForeColor
+            If dropNode.Parent IsNot Nothing Then
+                dropNode.BackColor = dropNode.Parent.BackColor
+                dropNode.ForeColor = dropNode.Parent.ForeColor
+            Else
+                dropNode.BackColor = Color.Empty
+                dropNode.ForeColor = Color.Empty
+            End If
             DragDropContext1.files = Nothing
             Me.rightButton = False
         End If
