@@ -15,6 +15,7 @@ Public Class DorteMexJob
     Dim pw As String
     Dim selectedClientFolder As String
     Dim selectedClientID As String
+    Dim submitFailed As Boolean
     Private Sub ExitBTN_Click(sender As Object, e As EventArgs) Handles ExitBTN.Click
         Me.Close()
     End Sub
@@ -140,6 +141,7 @@ Public Class DorteMexJob
         ' The upload dialog is modal. The e-mail is saved and this form closes only after that
         ' dialog returns.
         SubmitGWJob(gwinfo)
+        If submitFailed Then Exit Sub
         SaveSettings()
         Me.Close()
     End Sub
@@ -228,6 +230,7 @@ Public Class DorteMexJob
             Dim encPW As String = DorteMexBatch.Encode(gwPW)
 
             gwResult = gwws.GetGWAuthData(CInt(Val(gwAcct)), encPW, "XML")
+            gwws.Close()
         Catch ex As Exception
 
             MsgBox("An error occurred.  Unable to connect to DorteMex Authorization server.  Please check your netowrk connection and any security software that may be preventing communication.", MsgBoxStyle.Exclamation, "Login Error")
@@ -264,6 +267,7 @@ Public Class DorteMexJob
     End Sub
 
     Public Sub SubmitGWJob(passedS As String)
+        submitFailed = False
         Try
             ' Signs in again if no login is held.
             If login = "" Then getLoginInfo()
@@ -271,6 +275,7 @@ Public Class DorteMexJob
             dlgNewGWJob.ShowDialog()
         Catch ex As Exception
             MsgBox(ex.Message & "7")
+            submitFailed = True
         End Try
     End Sub
     Private Sub GetTokens()
@@ -282,10 +287,13 @@ Public Class DorteMexJob
             sysInv = gwSys.getTokenInfo()
         Catch ex As Exception
             MsgBox("Unable to connect to DorteMex server.", MsgBoxStyle.Critical, "Connection Error")
+            gwSys.Abort()
             Exit Sub
         End Try
+        gwSys.Close()
         If sysInv.error = True Then
             MsgBox(sysInv.errorDetails)
+            Exit Sub
         End If
 
         Dim aTokens As DorteMex.tokenInventory
