@@ -1,7 +1,12 @@
 Public Class EmailSetup
     Private Sub SaveBTN_Click(sender As Object, e As EventArgs) Handles SaveBTN.Click
-        ' Only the checkbox choice is stored here.
+        ' The checkbox choice and the server, login and sender fields are stored here.
         My.Settings.emailusesmtp = SMTPCHK.Checked
+        My.Settings.emailserver = ServerTXT.Text
+        My.Settings.emailport = Val(PortTXT.Text)
+        My.Settings.emailusername = UsernameTXT.Text
+        My.Settings.emailpassword = PasswordTXT.Text
+        My.Settings.emailfromName = FromNameTXT.Text
         Me.Close()
 
 
