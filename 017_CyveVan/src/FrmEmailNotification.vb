@@ -59,6 +59,13 @@ Public Class FrmEmailNotification
         info.ttTextLoc = 50
         info.ttSize = TextRenderer.MeasureText(info.ttText, info.ttFont)
 
+        If NotifySection IsNot Nothing Then
+            If TypeOf NotifySection.Tag Is NotifyInfo Then
+                Dim oldInfo As NotifyInfo = CType(NotifySection.Tag, NotifyInfo)
+                If oldInfo.ttFont IsNot Nothing Then oldInfo.ttFont.Dispose()
+            End If
+            NotifySection.Dispose()
+        End If
         NotifySection = New System.Windows.Forms.ToolTip()
         NotifySection.OwnerDraw = True
 
@@ -85,9 +92,13 @@ Public Class FrmEmailNotification
 
     Private Sub NotifySection_Draw(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawToolTipEventArgs)
         Dim info As NotifyInfo = NotifySection.Tag
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(240, SystemColors.ControlDarkDark)), e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
+        Using backBrush As New SolidBrush(Color.FromArgb(240, SystemColors.ControlDarkDark))
+            e.Graphics.FillRectangle(backBrush, e.Bounds.X, e.Bounds.Y, e.Bounds.Width, e.Bounds.Height)
+        End Using
         ' The text starts at ttTextLoc and 5 px down, inside the padding set in the popup size.
-        e.Graphics.DrawString(e.ToolTipText, info.ttFont, New SolidBrush(SystemColors.ControlLightLight), New PointF(CType(info.ttTextLoc, Single), CType(5, Single)))
+        Using textBrush As New SolidBrush(SystemColors.ControlLightLight)
+            e.Graphics.DrawString(e.ToolTipText, info.ttFont, textBrush, New PointF(CType(info.ttTextLoc, Single), CType(5, Single)))
+        End Using
 
     End Sub
     Private Sub ButtonSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSave.Click
