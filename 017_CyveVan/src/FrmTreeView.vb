@@ -79,7 +79,7 @@ Public Class FrmTreeView
                 End If
             Else
 
-                If Not FrmLanraFen Is Nothing Then
+                If Not FrmLanraFen Is Nothing AndAlso Not FrmLanraFen.oConnect Is Nothing Then
                     If isSearch = False Then
                         FrmLanraFen.oConnect.ShowSFPSelectClientMessage()
                     End If
@@ -453,6 +453,7 @@ Public Class FrmTreeView
                             DdmTree1.SelectedImageIndex = 2
                             DdmTree1.BuildTreeWC(FrmMain.WCDataPath, FrmMain.DBFFile, False)
                             DdmTree1.selectTreeNodeFromPath(path, False)
+                            DdmTree1.ResumeLayout()
                             DdmTree1.EndUpdate()
                             DdmTree1.Refresh()
                         End If
