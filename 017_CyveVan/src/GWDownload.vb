@@ -30,6 +30,10 @@ Public Class GWDownload
 
         Dim jobIndex As Integer = 0
         For Each downloadjob As ListViewItem In checkedlvi
+            If BackgroundWorker1.CancellationPending Then
+                e.Cancel = True
+                Exit For
+            End If
             Dim gwjob As New DorteMex.job()
             gwjob.id = downloadjob.SubItems(0).Text
 
@@ -94,7 +98,7 @@ Public Class GWDownload
                                     FileCopy(pathstring.TrimEnd("\") & "\" & xlspath, importdir & "\" & taxIDnum & "-" & ApplicationState.TAXYEAR & ".xls")
                                 End If
                             Catch
-
+                                Throw
                             End Try
                         End If
                     Else 'TRADES DOCUMENT USED
@@ -129,6 +133,7 @@ Public Class GWDownload
                                         End If
                                         FileCopy(pathstring.TrimEnd("\") & "\" & xlspath, importdir & "\" & taxIDnum & "-" & ApplicationState.TAXYEAR & ".xls")
                                     Catch
+                                        Throw
                                     End Try
                                 End If
                             End If
@@ -173,6 +178,7 @@ Public Class GWDownload
     End Sub
 
     Private Sub backgroundWorker1_ProgressChanged(ByVal sender As System.Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
+        If BackgroundWorker1.CancellationPending Then Return
         If e.ProgressPercentage < 101 Then
             TotalPB.Value = e.ProgressPercentage
         Else
@@ -192,19 +198,20 @@ Public Class GWDownload
     End Sub
 
     Private Function readXLS(ByVal xmlFile As String, ByVal clientFolder As String) As String
+        Dim appExcel As Excel.Application = Nothing
+        Dim workbooks As Excel.Workbooks = Nothing
+        Dim workbook As Excel.Workbook = Nothing
+        Dim worksheets As Excel.Sheets = Nothing
+        Dim worksheet As Excel.Worksheet = Nothing
         Try
-            Dim appExcel As New Excel.Application
-            Dim workbooks As Excel.Workbooks
-            Dim workbook As Excel.Workbook
-            Dim worksheets As Excel.Sheets
-            Dim worksheet As Excel.Worksheet
+            appExcel = New Excel.Application
             workbooks = appExcel.Workbooks
             workbook = workbooks.Open(xmlFile)
             worksheets = workbook.Worksheets
             worksheet = worksheets.Item("Trades")
             Dim cellvalue As String = ""
             Dim pos As Long = 2
-            If clientFolder.IndexOf("(") And clientFolder.Length - clientFolder.IndexOf("(") > 4 Then
+            If clientFolder.IndexOf(" (") >= 0 AndAlso clientFolder.Length - clientFolder.IndexOf(" (") > 5 Then
                 Dim lastFour As String = clientFolder.Substring(clientFolder.IndexOf(" (") + 2, 4)
                 cellvalue = worksheet.Cells(pos, 28).value
                 Do While cellvalue <> ""
@@ -216,18 +223,20 @@ Public Class GWDownload
                     cellvalue = worksheet.Cells(pos, 28).value
                 Loop
 
-
-                workbook.Close()
-                appExcel.Quit()
-
-                releaseObject(worksheet)
-                releaseObject(workbook)
-                releaseObject(appExcel)
                 Return cellvalue
             End If
 
         Catch
             Return "ERROR"
+        Finally
+            If workbook IsNot Nothing Then workbook.Close()
+            If appExcel IsNot Nothing Then appExcel.Quit()
+
+            If worksheet IsNot Nothing Then releaseObject(worksheet)
+            If worksheets IsNot Nothing Then releaseObject(worksheets)
+            If workbook IsNot Nothing Then releaseObject(workbook)
+            If workbooks IsNot Nothing Then releaseObject(workbooks)
+            If appExcel IsNot Nothing Then releaseObject(appExcel)
         End Try
 
     End Function
@@ -258,7 +267,7 @@ Public Class GWDownload
     Private Function readXML(ByVal xmlFile As String, ByVal clientFolder As String) As String
         Dim xmlDoc As New XmlDocument
         Dim cval As String = ""
-        If clientFolder.IndexOf("(") And clientFolder.Length - clientFolder.IndexOf("(") > 4 Then
+        If clientFolder.IndexOf(" (") >= 0 AndAlso clientFolder.Length - clientFolder.IndexOf(" (") > 5 Then
             Dim lastFour As String = clientFolder.Substring(clientFolder.IndexOf(" (") + 2, 4)
 
             xmlDoc.Load(xmlFile)
@@ -287,6 +296,10 @@ Public Class GWDownload
 
     Delegate Function UpdateDelegate() As Object
     Private Sub CancelBTN_Click(sender As Object, e As EventArgs) Handles CancelBTN.Click
+        If BackgroundWorker1.IsBusy Then
+            BackgroundWorker1.WorkerSupportsCancellation = True
+            BackgroundWorker1.CancelAsync()
+        End If
     End Sub
     'DECRYPT TAXPAYER ID (NOT CALLED FROM THIS SCREEN, USED IN MAIN SCREEN)
     Public Shared Function decryptSSN(ByVal encSSN As String) As String
