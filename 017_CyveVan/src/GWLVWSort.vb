@@ -41,7 +41,7 @@ Public Class GWLVWSort
             If m_ColumnNumber = 999 Then
                 Return item_x.StateImageIndex.CompareTo(item_y.StateImageIndex)
             ElseIf IsNumeric(string_x) And IsNumeric(string_y) Then
-                Return Val(string_x).CompareTo(Val(string_y))
+                Return CDbl(string_x).CompareTo(CDbl(string_y))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 Return DateTime.Parse(string_x).CompareTo(DateTime.Parse(string_y))
             Else
@@ -54,7 +54,7 @@ Public Class GWLVWSort
             If m_ColumnNumber = 999 Then
                 Return item_y.StateImageIndex.CompareTo(item_x.StateImageIndex)
             ElseIf IsNumeric(string_x) And IsNumeric(string_y) Then
-                Return Val(string_y).CompareTo(Val(string_x))
+                Return CDbl(string_y).CompareTo(CDbl(string_x))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
                 Return DateTime.Parse(string_y).CompareTo(DateTime.Parse(string_x))
             Else
