@@ -43,6 +43,7 @@ Partial Public Class GWUpload
         client.ClientCredentials.UserName.UserName = login
         client.ClientCredentials.UserName.Password = pw
 
+        Try
         Dim uploadedIndex As Integer = 0
         Dim i As Long = 0
         For Each jobL In _gwJobs
@@ -89,6 +90,8 @@ Partial Public Class GWUpload
                 If rsp.errorCode = 308 Then 'Duplicate job
                     If Invoke(New Func(Of MsgBoxResult)(Function() MsgBox("A job for " & job.clientName & " has already been submitted.  Are you sure you want to submit a new job?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.MsgBoxSetForeground, "Already Submitted"))) = MsgBoxResult.No Then
                         ' A job the user declines is skipped and not recorded.
+                        BKWorker.ReportProgress(CInt((i + 1) * 100 / _gwJobs.Count))
+                        i = i + 1
                         Continue For
                     End If
                     Dim dup As Integer = 0
@@ -127,6 +130,13 @@ Partial Public Class GWUpload
             BKWorker.ReportProgress(CInt((i + 1) * 100 / _gwJobs.Count))
             i = i + 1
         Next
+        Finally
+            If client.State = System.ServiceModel.CommunicationState.Faulted Then
+                client.Abort()
+            Else
+                client.Close()
+            End If
+        End Try
     End Sub
 
     Private Sub backgroundWorker1_ProgressChanged(sender As Object,
@@ -144,7 +154,10 @@ Partial Public Class GWUpload
             UploadingLBL.Text = "Upload Failed"
             CloseBTN.Text = "&Close"
         ElseIf e.Error IsNot Nothing Then
-
+            Me.WindowState = FormWindowState.Normal
+            UploadingLBL.Text = "Upload Failed"
+            CloseBTN.Text = "&Close"
+            MsgBox(e.Error.Message)
         Else
             Me.WindowState = FormWindowState.Normal
             TotalPB.Value = TotalPB.Maximum
