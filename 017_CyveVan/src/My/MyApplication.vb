@@ -16,9 +16,10 @@ Partial Friend Class MyApplication
                 Try
                     ' The watcher is created before deleting so the event cannot be missed; the
                     ' wait ends after 2000 ms.
-                    Dim fsw As New IO.FileSystemWatcher(IO.Path.GetDirectoryName(cex.Filename), IO.Path.GetFileName(cex.Filename))
-                    My.Computer.FileSystem.DeleteFile(cex.Filename)
-                    fsw.WaitForChanged(IO.WatcherChangeTypes.Deleted, 2000)
+                    Using fsw As New IO.FileSystemWatcher(IO.Path.GetDirectoryName(cex.Filename), IO.Path.GetFileName(cex.Filename))
+                        My.Computer.FileSystem.DeleteFile(cex.Filename)
+                        fsw.WaitForChanged(IO.WatcherChangeTypes.Deleted, 2000)
+                    End Using
                 Catch ex As Exception
 
                 End Try
@@ -27,9 +28,10 @@ Partial Friend Class MyApplication
                     ' An inner exception of another type makes this cast throw, so nothing is
                     ' deleted.
                     Dim cexi As ConfigurationErrorsException = CType(cex.InnerException, ConfigurationErrorsException)
-                    Dim fsw As New FileSystemWatcher(IO.Path.GetDirectoryName(cexi.Filename), IO.Path.GetFileName(cexi.Filename))
-                    My.Computer.FileSystem.DeleteFile(cexi.Filename)
-                    fsw.WaitForChanged(IO.WatcherChangeTypes.Deleted, 2000)
+                    Using fsw As New FileSystemWatcher(IO.Path.GetDirectoryName(cexi.Filename), IO.Path.GetFileName(cexi.Filename))
+                        My.Computer.FileSystem.DeleteFile(cexi.Filename)
+                        fsw.WaitForChanged(IO.WatcherChangeTypes.Deleted, 2000)
+                    End Using
                 Catch ex As Exception
 
                 End Try
