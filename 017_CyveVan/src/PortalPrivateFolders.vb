@@ -149,12 +149,15 @@ Public Class PortalPrivateFolders
                         'Add node if not found
                         If bFound = False Then
                             oCurrentNode = oCurrentNode.Nodes.Add(item)
-                            ' Only a newly created node gets a key, so a segment first created
-                            ' while walking a deeper entry keeps that deeper entry's key.
-                            oCurrentNode.Tag = folderitem.FolderS3Key 'Keep path in case we need to later
+                            ' A new node's key is its parent's key and its own name; an entry that
+                            ' ends at a node gives it that entry's key below.
+                            oCurrentNode.Tag = CStr(oCurrentNode.Parent.Tag).TrimEnd("/") & "/" & item & "/"
                         End If
                     End If
                 Next
+                If oCurrentNode IsNot parentNode Then
+                    oCurrentNode.Tag = folderitem.FolderS3Key 'Keep path in case we need to later
+                End If
             Next
 
             parentNode.ExpandAll()
