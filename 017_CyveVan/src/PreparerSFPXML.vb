@@ -22,7 +22,7 @@ Public Class PreparerSFPXML
             SFP.FileEncryption.DecryptMemoryStream(
                     fs, mstream, FileKey)
             fs.Close()
-            sfpFile = System.Text.Encoding.ASCII.GetString(mstream.ToArray)
+            sfpFile = System.Text.Encoding.Default.GetString(mstream.ToArray)
 
             mstream.Dispose()
             Using strreader As New IO.StringReader(sfpFile)
