@@ -41,6 +41,7 @@ Public Class UpdateManager
             txtFileLine = sr.ReadLine ' Release Notes File Title
             objListViewItem.Text = System.IO.Path.GetFileNameWithoutExtension(txtFileLine)
             txtFileLine = sr.ReadLine  ' Release Notes File Date
+            sr.Close()
             ' The second line must begin with "Release Date: "; only the text after that prefix is
             ' shown, so "Release Date: X" gives "X".
             objListViewItem.SubItems.Add(txtFileLine.Remove(0, "Release Date: ".Length))
