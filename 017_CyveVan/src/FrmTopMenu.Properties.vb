@@ -279,7 +279,7 @@ Partial Public Class FrmTopMenu
             If newscan.DialogResult <> DialogResult.Cancel Then
                 Dim sFile As String = newscan.sScanFileName
                 Call WriteToTraceListener("Documents in scanner back from scan dialog sFile: " + sFile)
-                ' If sScanFileName is Nothing, Trim throws, and the Catch below only traces it.
+                ' If sScanFileName is Nothing, Trim throws, and the Catch below traces and reports it.
                 If sFile.Trim() <> "" Then
                     ' The .dat sidecar is named after the scanned file without its extension:
                     ' "Report.pdf" gives "<folder>\Report.dat".
@@ -295,6 +295,7 @@ Partial Public Class FrmTopMenu
             If ex.InnerException IsNot Nothing Then
                 Call WriteToTraceListener("Documents in scanner code - inner exception: " + ex.InnerException.ToString())
             End If
+            MsgBox("Unable to complete scan: " & ex.Message & ".", MsgBoxStyle.Exclamation, "Scan Error")
         End Try
     End Sub
 
