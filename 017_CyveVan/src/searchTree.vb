@@ -33,9 +33,10 @@ Public Class SearchTree
 
     End Sub
     ''' <summary>
-    ''' This constructor neither runs InitializeComponent nor sets ddmPath.
+    ''' This constructor takes ddmPath from the dataPath argument instead of FrmMain.
     ''' </summary>
     Public Sub New(ByVal dataPath As String)
+        InitializeComponent()
 
         'Get these icons from the image collection
         '0=cabinet
@@ -52,6 +53,8 @@ Public Class SearchTree
 
         Me.ImageList = imgList
         Me.Sorted = True
+
+        ddmPath = dataPath
 
     End Sub
     Private rightMouse As Boolean
@@ -117,15 +120,15 @@ Public Class SearchTree
         'so that it stops the drag and drop process
 
         e.Action = DragAction.Drop
-        ' Any set KeyState bit (a mouse button, Shift, Ctrl or Alt) keeps the drag going. It drops
-        ' only once KeyState is 0.
-        If CBool(e.KeyState And -1) = True Then
+        ' A held left or right mouse button keeps the drag going. Escape cancels the drag.
+        If CBool(e.KeyState And 1) = True Then
             e.Action = DragAction.Continue
         Else
             If CBool(e.KeyState And 2) = True Then
                 e.Action = DragAction.Continue
             End If
         End If
+        If e.EscapePressed Then e.Action = DragAction.Cancel
     End Sub
 
 
