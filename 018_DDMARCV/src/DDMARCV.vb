@@ -1,4 +1,5 @@
 Imports System.ComponentModel
+Imports System.Collections.Generic
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports Microsoft.VisualBasic
@@ -28,7 +29,7 @@ Public Class DDMARCV
 
     Private Sub CLOSEBTN_Click(sender As Object, e As EventArgs) Handles CLOSEBTN.Click
         ' The button text holds the state. It reads "&Close" when idle and "&Cancel" while the
-        ' worker runs (set at 45 and 165).
+        ' worker runs (set in OKBTN_Click and bkWorker_RunWorkerCompleted).
         If CLOSEBTN.Text.ToUpper = "&CLOSE" Then
             Me.Close()
         Else
@@ -37,6 +38,10 @@ Public Class DDMARCV
     End Sub
 
     Private Sub OKBTN_Click(sender As Object, e As EventArgs) Handles OKBTN.Click
+        If bkWorker.IsBusy Then
+            MsgBox("Process is currently running.", MsgBoxStyle.Information, "Archive")
+            Exit Sub
+        End If
         Dim tmpClients As Long = 0
         For Each tn As TreeNode In ClientTVW.Nodes
             If tn.Checked = True Then
@@ -53,6 +58,7 @@ Public Class DDMARCV
         cancelFlag = False
         totalFolders = 0
         Dim allSelected As Boolean = True
+        Dim checkedNodes As New List(Of TreeNode)
         For Each tn As TreeNode In ClientTVW.Nodes
             If tn.Checked = False Then
                 allSelected = False
@@ -60,11 +66,12 @@ Public Class DDMARCV
                 ' Only checked top-level nodes are counted. This total is the "of" figure in the
                 ' progress text.
                 totalFolders += 1
+                checkedNodes.Add(tn)
             End If
         Next
 
         If Not bkWorker.IsBusy Then
-            bkWorker.RunWorkerAsync(totalFolders)
+            bkWorker.RunWorkerAsync(checkedNodes)
         Else
             MsgBox("Process is currently running.", MsgBoxStyle.Information, "Archive")
         End If
@@ -134,8 +141,8 @@ Public Class DDMARCV
     Private Sub bkWorker_DoWork(sender As Object, e As DoWorkEventArgs) Handles bkWorker.DoWork
 
         currentFolder = 0
-        For Each tn As TreeNode In ClientTVW.Nodes
-            If tn.Checked = True Then
+        For Each tn As TreeNode In CType(e.Argument, List(Of TreeNode))
+            If tn IsNot Nothing Then
                 currentFolder += 1
                 ' The value sent is the client count, not a percentage. The node goes along so
                 ' that ProgressChanged can uncheck it on the UI thread.
@@ -146,12 +153,14 @@ Public Class DDMARCV
                 Dim passToDLL = "    "
                 Dim rvInt = GetDMPath(idNum, passToDLL)
                 Dim extPath As String = passToDLL
-                ' When the lookup returns "No Path", the subfolders are not walked.
+                ' When the lookup returns "No Path", nothing of the client is copied.
                 If tn.Nodes.Count > 0 And extPath <> "No Path" Then
                     RecursiveDDMExport(tn, extPath)
                 End If
 
-                DDMFileExport(tn.Tag, extPath)
+                If extPath <> "No Path" Then
+                    DDMFileExport(tn.Tag, extPath)
+                End If
 
                 ' Cancel is only checked after a whole client has been copied, so it takes effect
                 ' between clients.
@@ -176,6 +185,9 @@ Public Class DDMARCV
         If e.Cancelled = True Then
             ProgressLBL.Text = "Archiving: " & currentFolder.ToString & " of: " & totalFolders.ToString & vbCrLf & _
                 "Process Canceled"
+        ElseIf e.Error IsNot Nothing Then
+            ProgressLBL.Text = "Archiving: " & currentFolder.ToString & " of: " & totalFolders.ToString & vbCrLf & _
+                "Process Stopped: " & e.Error.Message
         Else
             ProgressLBL.Text = "Archiving: " & currentFolder.ToString & " of: " & totalFolders.ToString & vbCrLf & _
                 "Process Complete"
