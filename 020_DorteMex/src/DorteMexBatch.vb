@@ -22,7 +22,7 @@ Public Class DorteMexBatch
         Dim DefaultValue As String
         DefaultValue = "0"
 
-        GetPrivateProfileString("CyveVan", "Duplex", DefaultValue, retValue, retValue.MaxCapacity, DortemexStatus.exeDir + "\DMSSetup.INI")
+        GetPrivateProfileString("CyveVan", "Duplex", DefaultValue, retValue, retValue.Capacity, DortemexStatus.exeDir + "\DMSSetup.INI")
 
         duplex = Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\BridaVia\Belritec DDM\Scanners", "Duplex", retValue.ToString)
         If IsNothing(duplex) Then
@@ -33,14 +33,14 @@ Public Class DorteMexBatch
             DuplexCHK.Checked = False
         End If
         DefaultValue = ""
-        GetPrivateProfileString("PatchManager", "ACCT", DefaultValue, retValue, retValue.MaxCapacity, DortemexStatus.exeDir + "\PatchManager.INI")
+        GetPrivateProfileString("PatchManager", "ACCT", DefaultValue, retValue, retValue.Capacity, DortemexStatus.exeDir + "\PatchManager.INI")
         If retValue.ToString.Trim = "" Then
             acct = ""
         Else
             acct = retValue.ToString.Trim
         End If
         DefaultValue = ""
-        GetPrivateProfileString("PatchManager", "PWD", DefaultValue, retValue, retValue.MaxCapacity, DortemexStatus.exeDir + "\PatchManager.INI")
+        GetPrivateProfileString("PatchManager", "PWD", DefaultValue, retValue, retValue.Capacity, DortemexStatus.exeDir + "\PatchManager.INI")
         If retValue.ToString.Trim = "" Then
             psw = ""
         Else
@@ -93,6 +93,8 @@ Public Class DorteMexBatch
             Try
                 diInfo = diName.GetDirectories()
             Catch ex As Exception
+                BatchTVW.EndUpdate()
+                MsgBox(ex.Message)
                 Exit Sub
             End Try
 
@@ -173,7 +175,7 @@ Public Class DorteMexBatch
         '***MAIN BODY***'
 
         clientName = BatchTVW.SelectedNode.Text
-        fullPath = BuildScanPath(BatchTVW.SelectedNode.Text)
+        fullPath = BuildScanPath(datapath & BatchTVW.SelectedNode.FullPath)
         If fullPath = "ERROR" Then
             Exit Sub
         End If
@@ -301,6 +303,7 @@ Public Class DorteMexBatch
         End Try
         If tknStr.error Then
             MsgBox(tknStr.errorDetails)
+            Exit Sub
         End If
         tokens = tknStr.tokenInventory
         TokensAvailableLBL.Text = tokens.balance.ToString
