@@ -208,6 +208,7 @@ Partial Public Class DortemexStatus
             TokenGROUP.Visible = False
             BalanceGROUP2.Visible = True
             TokenGROUP2.Visible = False
+            TokensLeftLBL.Text = tokenInfo.balance.ToString
         End If
 
     End Sub
@@ -269,7 +270,9 @@ Partial Public Class DortemexStatus
                 Next
 
             Catch ex As EndOfStreamException
+                MsgBox("Unable to read the client name index. The client list may be incomplete." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Client List Error")
             Catch ex As Exception
+                MsgBox("Unable to read the client name index. The client list may be incomplete." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Client List Error")
             End Try
 
         Else
@@ -326,7 +329,8 @@ Partial Public Class DortemexStatus
 
         Try
             ' This takes the first saved job whose file name starts with encSSN. If there is none,
-            ' the index throws, the error is swallowed, and the screen is still cleared.
+            ' the index throws, the error is swallowed, and the screen is still cleared. A failed
+            ' rename is shown.
             JobFilePath = My.Computer.FileSystem.GetFiles(dbfPath.TrimEnd("\") & "\DorteMex", FileIO.SearchOption.SearchTopLevelOnly, encSSN & "*")(0)
             JobFileName = System.IO.Path.GetFileName(JobFilePath)
             ' The format has no padding or separators. For example 3 July 2019 14:05 gives
@@ -335,6 +339,7 @@ Partial Public Class DortemexStatus
             ts = ts.Replace("/", "-")
             My.Computer.FileSystem.RenameFile(JobFilePath, "SENT" & ts & JobFileName)
         Catch ex As Exception
+            If Not IsNothing(JobFilePath) Then MsgBox("The job was sent but could not be marked as sent. It still appears as pending; do not submit it again." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Job File Error")
         End Try
 
         WhichClientCMB.Text = ""
@@ -501,7 +506,11 @@ Partial Public Class DortemexStatus
     End Sub
 
     Sub selectClientInCMB(ssn As String)
-        WhichClientCMB.SelectedIndex = WhichClientCMB.FindString(GWDownload.encryptSSN(ssn))
+        Dim encSSN As String = GWDownload.encryptSSN(ssn)
+        WhichClientCMB.SelectedIndex = -1
+        For i As Integer = 0 To WhichClientCMB.Items.Count - 1
+            If DirectCast(WhichClientCMB.Items(i), WhichClientCMBItem).encSSN = encSSN Then WhichClientCMB.SelectedIndex = i : Exit For
+        Next
     End Sub
 
     Private Sub TabControl1_TabIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
