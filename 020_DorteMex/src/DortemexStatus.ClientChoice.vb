@@ -199,7 +199,9 @@ Partial Public Class DortemexStatus
                            "Too Many Files")
                     Exit For
                 End If
-                If Not TypePassword.hasPassword(itm, FileType.PDF) Then
+                Dim isProtected As Boolean = True
+                isProtected = TypePassword.hasPassword(itm, FileType.PDF)
+                If Not isProtected Then
                     FilestosubmitLBX.Items.Add(itm)
                     edited = True
                 Else
@@ -604,6 +606,11 @@ Partial Public Class DortemexStatus
                 Next
             End If
         Next
+        Try
+            queryGW.Close()
+        Catch
+            queryGW.Abort()
+        End Try
         iAmSaving = False
         e.Result = found
     End Sub
