@@ -94,7 +94,7 @@ Partial Public Class DortemexStatus
     ''' and passing Nothing for KeyName deletes the whole section. A FileName without a directory is
     ''' looked up in the Windows directory, not the application folder.
     ''' </summary>
-    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal AppName As String, ByVal KeyName As String, ByVal keydefault As String, ByVal FileName As String) As Long
+    Private Declare Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal AppName As String, ByVal KeyName As String, ByVal keydefault As String, ByVal FileName As String) As Integer
     ''' <summary>
     ''' Auto resolves to the Unicode entry point on current Windows, while the write above is pinned
     ''' to the ANSI entry point. A value written there and read back here only matches if it fits
