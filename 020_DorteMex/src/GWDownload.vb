@@ -92,6 +92,7 @@ Public Class GWDownload
                     Dim importFolder As String = dtPath.Replace("\DT", "\IMPORT")
                     If tsXML <> "" Then
                         Dim ssn As String = decryptSSN(cid)
+                        If ssn.Length <> 9 OrElse Not IsNumeric(ssn) Then ssn = ""
                         If ssn <> "" Then
                             Try
                                 ssn = ssn.Replace("-", "")
@@ -105,12 +106,14 @@ Public Class GWDownload
                                     FileCopy(target_path.TrimEnd("\") & "\" & tsXLS, importFolder & "\" & ssn & "-2019.xls")
                                 End If
                             Catch ex As Exception
+                                Throw
                             End Try
                         End If
                     Else
                         If tsXLS <> "" Then
-                            createCSV(target_path.TrimEnd("\") & "\" & tsXLS, target_path.TrimEnd("\") & "\" & tsXLS.Replace(".xls", ".csv"))
+                            createCSV(target_path.TrimEnd("\") & "\" & tsXLS, target_path.TrimEnd("\") & "\" & IO.Path.ChangeExtension(tsXLS, ".csv"))
                             Dim ssn As String = decryptSSN(cid)
+                            If ssn.Length <> 9 OrElse Not IsNumeric(ssn) Then ssn = ""
                             If ssn <> "ERROR" Then
                                 If ssn = "" Then
                                     Dim bGotSSN As Boolean = False
@@ -134,6 +137,7 @@ Public Class GWDownload
                                         End If
                                         FileCopy(target_path.TrimEnd("\") & "\" & tsXLS, importFolder & "\" & ssn & "-2019.xls")
                                     Catch ex As Exception
+                                        Throw
                                     End Try
                                 End If
                             End If
@@ -330,7 +334,7 @@ Public Class GWDownload
                             bFirstRecord = False
                         End If
                         Dim field As String = dr(dc.ColumnName).ToString()
-                        writer.Write("""" & field & """")
+                        writer.Write("""" & field.Replace("""", """""") & """")
                     Next
                     writer.WriteLine()
                 Next
