@@ -43,6 +43,7 @@ Public Class GWUpload
 
     Private Sub UploadGWJobs(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BKWorker.DoWork
         Dim GWServices As New DorteMex.PrimaryServicesClient()
+        Try
 
 
         GWServices.ClientCredentials.UserName.UserName = login
@@ -167,6 +168,13 @@ Public Class GWUpload
 
         Next
 
+        Finally
+            If GWServices.State = System.ServiceModel.CommunicationState.Faulted Then
+                GWServices.Abort()
+            Else
+                GWServices.Close()
+            End If
+        End Try
     End Sub
 
     Private Sub backgroundWorker1_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs) Handles BKWorker.ProgressChanged
@@ -191,9 +199,12 @@ Public Class GWUpload
             Exit Sub
         End If
 
-        ' A worker exception leaves the label and the Cancel button unchanged.
+        ' A worker exception is shown and the form is marked as failed.
         If e.Error IsNot Nothing Then
-
+            Me.WindowState = FormWindowState.Normal
+            UploadingLBL.Text = "Upload Failed"
+            CloseBTN.Text = "&Close"
+            MsgBox(e.Error.Message)
             Exit Sub
         End If
         Me.WindowState = FormWindowState.Normal
