@@ -449,16 +449,27 @@ Public Class ScheduleBatchAppointments
         Select Case AppointmentItem.recurrenceType
             Case TypeOfRecurrence.Daily
                 'do nothing
-            Case TypeOfRecurrence.Weekly
+            Case TypeOfRecurrence.Weekly, "W" ' the scheduler stores a weekly recurrence as "W"
                 'See if the appointment is on Leap day
-                If System.DateTime.IsLeapYear(AddYearDate.Year) Then
-                    ' Weekly patterns shift only when the target year is a leap year. Dates after
-                    ' February span 366 days (two back), earlier dates 365 (one back).
+                If System.DateTime.IsLeapYear(AppointmentItem.start.Year) Then
+                    ' From a leap year, dates after February and 29 February span 365 days (one
+                    ' back), earlier dates 366 (two back).
+                    If AddYearDate.Month > 2 Or (AppointmentItem.start.Month = 2 And AppointmentItem.start.Day = 29) Then
+                        AddYearDate = AddYearDate.AddDays(-1)
+                    Else
+                        AddYearDate = AddYearDate.AddDays(-2)
+                    End If
+                ElseIf System.DateTime.IsLeapYear(AddYearDate.Year) Then
+                    ' Into a leap year, dates after February span 366 days (two back), earlier
+                    ' dates 365 (one back).
                     If AddYearDate.Month > 2 Then
                         AddYearDate = AddYearDate.AddDays(-2)
                     Else
                         AddYearDate = AddYearDate.AddDays(-1)
                     End If
+                Else
+                    ' Neither year is a leap year: 365 days, so one day back keeps the weekday.
+                    AddYearDate = AddYearDate.AddDays(-1)
                 End If
             Case TypeOfRecurrence.Monthly
                 Select Case AppointmentItem.weekOfMonth
@@ -631,6 +642,7 @@ Public Class ScheduleBatchAppointments
                 errorSb.Append(" record contents: ")
                 errorSb.Append(vbNewLine)
                 errorSb.Append(err.RecordString.Replace(Chr(0), " ").Trim())
+                MsgBox(errorSb.ToString())
             Next
         End If
 
@@ -687,6 +699,7 @@ Public Class ScheduleBatchAppointments
                 errorSb.Append(" record contents: ")
                 errorSb.Append(vbNewLine)
                 errorSb.Append(err.RecordString.Replace(Chr(0), " ").Trim())
+                MsgBox(errorSb.ToString())
             Next
         End If
 
@@ -785,7 +798,7 @@ Public Class ScheduleBatchAppointments
     ' Create the page to display the items.
 
     Public Function createReport() As Boolean
-        ' Always returns True; a failure while writing is only printed to the console.
+        ' Returns False, after showing a message, when the report cannot be written.
         Dim page_text As String
 
         'Sort by prepyearmonthday
@@ -963,8 +976,8 @@ Public Class ScheduleBatchAppointments
             writer.Close()
 
         Catch ex As Exception
-            Console.WriteLine("The file could not be read:")
-            Console.WriteLine(ex.Message)
+            MsgBox("The report file could not be written: " & ex.Message)
+            Return False
         End Try
 
         Return True
@@ -1055,8 +1068,8 @@ Public Class ScheduleBatchAppointments
             'Convert the PY Appointment to a CY Appointment
             CYAppointmentAllList = PYAppointmentStartList.ConvertAll(Function(c As PYAppointment) (
                                                     New CYAppointment With {
-                                .changedButNotPushed = If(c.changedButNotPushed = True, c.AppointmentColor = New ColorConversion().ConvertConfColor(appColor.GetValueOrDefault(), destFileName).ToArgb, False),
-                                .AppointmentColor = c.AppointmentColor,
+                                .changedButNotPushed = c.changedButNotPushed,
+                                .AppointmentColor = If(c.changedButNotPushed = True, New ColorConversion().ConvertConfColor(appColor.GetValueOrDefault(), destFileName).ToArgb, c.AppointmentColor),
                                 .apptType = c.apptType,
                                 .batch = c.batch,
                                 .city = c.city,
