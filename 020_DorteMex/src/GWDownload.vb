@@ -33,6 +33,10 @@ Public Class GWDownload
         Dim ctr As Integer = 0
 
         For Each lvi As ListViewItem In checkedlvi
+            If BackgroundWorker1.CancellationPending Then
+                e.Cancel = True
+                Exit For
+            End If
             Dim djob As New DorteMex.job
             djob.id = lvi.SubItems(0).Text
             Dim dresult As New DorteMex.downloadResult
@@ -198,6 +202,7 @@ Public Class GWDownload
     Private Sub backgroundWorker1_ProgressChanged(ByVal sender As Object, _
       ByVal e As System.ComponentModel.ProgressChangedEventArgs) _
       Handles BackgroundWorker1.ProgressChanged
+        If BackgroundWorker1.CancellationPending Then Return
         If e.ProgressPercentage < 101 Then
             TotalPB.Value = e.ProgressPercentage
         ElseIf e.ProgressPercentage = 101 Then
@@ -347,6 +352,6 @@ Public Class GWDownload
     End Sub
 
     Private Sub CancelBTN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelBTN.Click
-
+        If BackgroundWorker1.IsBusy Then BackgroundWorker1.CancelAsync()
     End Sub
 End Class
