@@ -111,6 +111,8 @@ Public Class GWUpload
                     Dim res As MsgBoxResult = MsgBox("A job for " & gwJob.clientName & " has already been submitted.  Are you sure you want to submit a new job?", MsgBoxStyle.Question Or vbMsgBoxSetForeground Or MsgBoxStyle.YesNo, "Already Submitted")
                     If res = vbNo Then
                         ' A declined resubmission records nothing for this client.
+                        BKWorker.ReportProgress(((iProgress + 1) * 100) / _gwJobs.Count)
+                        iProgress = iProgress + 1
                         Continue For
                     End If
                     'Submit job with modified client ID
