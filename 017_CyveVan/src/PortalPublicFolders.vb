@@ -81,12 +81,13 @@ Public Class PortalPublicFolders
                         Next
                         If foundnode = False Then
                             newNODE = newNODE.Nodes.Add(item)
-                            ' Only new nodes get a tag, holding the key of the entry that first
-                            ' created them.
-                            newNODE.Tag = folderItem.FolderS3Key
+                            ' A new node's key is its parent's key and its own name; an entry that
+                            ' ends at a node gives it that entry's key below.
+                            newNODE.Tag = CStr(newNODE.Parent.Tag).TrimEnd("/") & "/" & item & "/"
                         End If
                     End If
                 Next
+                If newNODE IsNot nd Then newNODE.Tag = folderItem.FolderS3Key
             Next
             nd.ExpandAll()
         End If
