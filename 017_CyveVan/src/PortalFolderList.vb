@@ -94,12 +94,13 @@ Public Class PortalFolderList
                         Next
                         If Not found Then
                             tempNode = tempNode.Nodes.Add(section)
-                            ' The key is set only when a node is first created, so an intermediate
-                            ' node takes the key of whichever entry created it.
-                            tempNode.Tag = folder.FolderS3Key
+                            ' A new node's key is its parent's key and its own name; an entry that
+                            ' ends at a node gives it that entry's key below.
+                            tempNode.Tag = CStr(tempNode.Parent.Tag).TrimEnd("/") & "/" & section & "/"
                         End If
                     End If
                 Next
+                If tempNode IsNot tnClient Then tempNode.Tag = folder.FolderS3Key
             Next
 
             tnClient.ExpandAll()
