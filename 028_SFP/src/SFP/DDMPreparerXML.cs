@@ -32,7 +32,7 @@ namespace SFP
                     fIn.Close();
                     errorlog = errorlog + " file decrypted ";
 
-                    string s = Encoding.ASCII.GetString(mOut.ToArray());
+                    string s = Encoding.Default.GetString(mOut.ToArray());
                     mOut.Dispose();
                     errorlog = errorlog + " file turned into xml ";
                     using (StringReader strReader = new StringReader(s))
