@@ -177,6 +177,7 @@ Partial Public Class DortemexStatus
 
         If tokInvery.error = True Then
             MsgBox(tokInvery.errorDetails, MsgBoxStyle.Critical, "Connection Error")
+            Exit Sub
         End If
         If balRsp.error = True Then
             MsgBox(balRsp.errorDetails, MsgBoxStyle.OkOnly, "Dortemex Error")
@@ -481,7 +482,7 @@ Partial Public Class DortemexStatus
         Dim DDMdatapth As StringBuilder = New StringBuilder(512)
         ' The current external path is passed as the default, so a missing INI file or key still
         ' yields a usable path. A value that is present but blank is caught just below.
-        GetPrivateProfileString("CyveVan", "Data Path", pExtPath, DDMdatapth, DDMdatapth.MaxCapacity, extPath.TrimEnd("\") & "\DMSSetup.INI")
+        GetPrivateProfileString("CyveVan", "Data Path", pExtPath, DDMdatapth, DDMdatapth.Capacity, extPath.TrimEnd("\") & "\DMSSetup.INI")
         If DDMdatapth.ToString.Trim = "" Then
             pExtDataPath = pExtPath
         Else
