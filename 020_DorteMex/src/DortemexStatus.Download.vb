@@ -174,6 +174,11 @@ Partial Public Class DortemexStatus
             MsgBox("Unable to connect to DorteMex server." & vbCrLf & ex.Message, MsgBoxStyle.Critical, "Connection Error")
             Exit Sub
         End Try
+        Try
+            GWserver.Close()
+        Catch
+            GWserver.Abort()
+        End Try
 
         If tokInvery.error = True Then
             MsgBox(tokInvery.errorDetails, MsgBoxStyle.Critical, "Connection Error")
