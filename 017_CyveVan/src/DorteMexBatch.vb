@@ -27,7 +27,7 @@ Public Class DorteMexBatch
         Dim sb As StringBuilder = New StringBuilder(512)
         Dim strNull As String = "0"
 
-        GetPrivateProfileString("CyveVan", "Duplex", strNull, sb, sb.MaxCapacity, ApplicationState.DMSSetup)
+        GetPrivateProfileString("CyveVan", "Duplex", strNull, sb, sb.Capacity, ApplicationState.DMSSetup)
         tempDuplex = Registry.GetValue("HKEY_CURRENT_USER\SOFTWARE\BridaVia\Belritec DDM\Scanners", "Duplex", sb.ToString())
 
         If IsNothing(tempDuplex) = True Then
@@ -40,11 +40,11 @@ Public Class DorteMexBatch
             End If
         End If
 
-        strNull = "" : GetPrivateProfileString("PatchManager", "ACCT", strNull, sb, sb.MaxCapacity, ApplicationState.FrmMain.exeDir & "\PatchManager.INI")
+        strNull = "" : GetPrivateProfileString("PatchManager", "ACCT", strNull, sb, sb.Capacity, ApplicationState.FrmMain.exeDir & "\PatchManager.INI")
         If sb.ToString.Trim = "" Then strDuplex = "" Else strDuplex = sb.ToString.Trim
         Dim acctNum As String = strDuplex
 
-        strNull = "" : GetPrivateProfileString("PatchManager", "PWD", strNull, sb, sb.MaxCapacity, ApplicationState.FrmMain.exeDir & "\PatchManager.INI")
+        strNull = "" : GetPrivateProfileString("PatchManager", "PWD", strNull, sb, sb.Capacity, ApplicationState.FrmMain.exeDir & "\PatchManager.INI")
         If sb.ToString.Trim = "" Then
             strDuplex = ""
         Else
@@ -64,6 +64,7 @@ Public Class DorteMexBatch
             Dim authorizeService As GWAuthorize.DorteMexAuthorizeServiceClient = New GWAuthorize.DorteMexAuthorizeServiceClient
             Dim passwd As String = Encode(strPass)
             gwAuth = authorizeService.GetGWAuthData(Val(acctNum), passwd, "XML")
+            authorizeService.Close()
         Catch ex As Exception
             MsgBox("An error occurred.  Unable to connect to DorteMex Authorization server.  Please check your netowrk connection and any security software that may be preventing communication.", MsgBoxStyle.Exclamation, "Login Error")
             Exit Sub
@@ -94,6 +95,8 @@ Public Class DorteMexBatch
             Try
                 subdirs = folderList.GetDirectories
             Catch ex As Exception
+                BatchTVW.EndUpdate()
+                MsgBox(ex.Message)
                 Exit Sub
             End Try
 
@@ -303,11 +306,14 @@ Public Class DorteMexBatch
             rsp = gwUsageService.getTokenInfo()
         Catch usageError As Exception
             MsgBox("Unable to connect to DorteMex server.", MsgBoxStyle.Critical, "Connection Error")
+            gwUsageService.Abort()
             Exit Sub
         End Try
+        gwUsageService.Close()
 
         If rsp.error = True Then
             MsgBox(rsp.errorDetails)
+            Exit Sub
         End If
 
         Dim gwTokens As tokenInventory = rsp.tokenInventory
