@@ -369,7 +369,9 @@ Public Class DortemexStatus
 
                         Exit For
                     End If
-                    If TypePassword.hasPassword(newfile, ApplicationState.FileType.PDF) = False Then
+                    Dim isProtected As Boolean = True
+                    isProtected = TypePassword.hasPassword(newfile, ApplicationState.FileType.PDF)
+                    If isProtected = False Then
                         FilestosubmitLBX.Items.Add(newfile)
                         edited = True
                     Else
@@ -625,6 +627,11 @@ Public Class DortemexStatus
                 Next
             End If
         Next
+        Try
+            GWClient.Close()
+        Catch
+            GWClient.Abort()
+        End Try
 
         ' True makes the completed handler reload the list from GW.CFG.
         e.Result = UpdateLv
@@ -788,6 +795,7 @@ Public Class DortemexStatus
             GWAuthClient = New DorteMexAuthorizeServiceClient
             Dim pass As String = DorteMexBatch.Encode(ApplicationState.FrmMain.BBSPass)
             authResults = GWAuthClient.GetGWAuthData(CInt(Val(ApplicationState.FrmMain.acctNum)), pass, "XML")
+            GWAuthClient.Close()
         Catch ex As Exception
             MsgBox("An error occurred.  Unable to connect to DorteMex Authorization server.  Please check your netowrk connection and any security software that may be preventing communication.", vbExclamation, "Login Error")
             Exit Sub
@@ -846,8 +854,10 @@ Public Class DortemexStatus
             toks = GWClient.getTokenInfo
         Catch ex As Exception
             MsgBox("Unable to connect to DorteMex server.", vbCritical, "Connection Error")
+            GWClient.Abort()
             Exit Sub
         End Try
+        GWClient.Close()
 
         If toks.error = True Then
             MsgBox(toks.errorDetails)
