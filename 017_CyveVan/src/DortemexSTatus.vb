@@ -861,6 +861,7 @@ Public Class DortemexStatus
 
         If toks.error = True Then
             MsgBox(toks.errorDetails)
+            Exit Sub
         End If
 
         Dim tokenInv As tokenInventory = toks.tokenInventory
