@@ -906,7 +906,7 @@ Public Class DortemexStatus
 
                 ' Each record is 50 name chars, one char, a UInt32 SSN, 50 more chars and 22
                 ' unused chars. The loop only ends when a read hits end of file and throws
-                ' EndOfStreamException. Any other exception also stops reading without a message.
+                ' EndOfStreamException. Any other exception also stops reading, with a message.
                 Do
                     name = dbfbr.ReadChars(50)
                     ClientName = New String(name)
@@ -941,6 +941,7 @@ Public Class DortemexStatus
             Catch eofex As IO.EndOfStreamException
 
             Catch ex As Exception
+                MsgBox("Unable to read the client name index. The client list may be incomplete." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Client List Error")
 
             End Try
         End If
