@@ -2,11 +2,11 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports Xunit
 
-' The archive utility (018) for a client whose archive folder the tax program does not give.
+' The archive utility (018) when a client's archive folder is not given or cannot be made.
 Public Class ArchiveTargetTests
 
-    ''' <summary>Archives the lone client Smith (id 263) of a data folder under root.</summary>
-    Private Shared Sub Archive(root As String)
+    ''' <summary>Archives the lone client Smith (id 263) of a data folder under root; the progress text.</summary>
+    Private Shared Function Archive(root As String) As String
         Dim client = Path.Combine(root, "data", "Smith")
         Directory.CreateDirectory(Path.Combine(client, "2024"))
         File.WriteAllText(Path.Combine(client, "letter.txt"), "letter")
@@ -19,8 +19,9 @@ Public Class ArchiveTargetTests
             form.Show()
             CType(Field(form, "OKBTN"), Button).PerformClick()
             WaitFor(Function() CType(Field(form, "CLOSEBTN"), Button).Text = "&Close")
+            Return CType(Field(form, "ProgressLBL"), Label).Text
         End Using
-    End Sub
+    End Function
 
     <Fact>
     Public Sub ClientWithNoArchivePathIsNotCopiedIntoTheWorkingFolder()
@@ -37,5 +38,16 @@ Public Class ArchiveTargetTests
             Directory.SetCurrentDirectory(workingFolder)
             Directory.Delete(root, True)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ArchiveThatStopsOnACopyErrorIsNotReportedComplete()
+        Dim root = Path.Combine(Path.GetTempPath(), "ddmarcv-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(root)
+        ' The archive root is a file, so no client folder can be made under it.
+        File.WriteAllText(Path.Combine(root, "archive"), "")
+        Environment.SetEnvironmentVariable("NETTOPB_ARCHIVE", Path.Combine(root, "archive"))
+        Assert.DoesNotContain("Process Complete", Archive(root))
+        Directory.Delete(root, True)
     End Sub
 End Class
