@@ -143,6 +143,7 @@ Partial Public Class DortemexStatus
             ' Characters outside ASCII become "?" before encoding.
             dbspass = Convert.ToBase64String(System.Text.Encoding.ASCII.GetBytes(dbspass))
             gwOutput = webService.GetGWAuthDataEncoded(Val(acctNum), dbspass, "XML")
+            webService.Close()
         Catch ex As Exception
             MsgBox("An error occured.  Unable to connect to DorteMex Authorization server.  Please check your network connection and any security software that may be preventing communication.", MsgBoxStyle.Exclamation + vbOKOnly, "Login Error")
             Exit Sub
