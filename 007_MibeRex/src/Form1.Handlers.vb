@@ -358,6 +358,7 @@ Partial Public Class Form1
             If Calendar1.SelectedElementStart.Date = dt Then
                 Dim F As New ApptDetail(Date.Now.ToString("g"), Me.Handle)
                 Call F.ShowDialog()
+                Call F.Dispose()
             Else
 
 
@@ -366,10 +367,12 @@ Partial Public Class Form1
                     Dim temp1 As String = Calendar1.SelectedElementHeader
                     Dim P As New ApptDetail(Calendar1.SelectedElementStart.Date, temp1, Me.Handle)
                     Call P.ShowDialog()
+                    Call P.Dispose()
                 Else
 
                     Dim F As New ApptDetail(Calendar1.SelectedElementStart.Date, Me.Handle)
                     Call F.ShowDialog()
+                    Call F.Dispose()
 
                 End If
             End If
@@ -384,6 +387,7 @@ Partial Public Class Form1
             Dim F As New ApptDetail(dtCalendarBase, Me.Handle)
 
             Call F.ShowDialog()
+            Call F.Dispose()
         End If
         Call ActivateTimerUpdates(True)
 
