@@ -51,6 +51,7 @@ Public Class AppointmentSearch
         mainWindow.ActivateTimerUpdates(False)
         Dim detail As New ApptDetail(ci, mainWindow.Handle)
         detail.ShowDialog()
+        detail.Dispose()
         mainWindow.ActivateTimerUpdates(True)
         mainWindow.PlaceItems()
         SearchBTN_Click(sender, e)
