@@ -219,10 +219,9 @@ Public Class FrmScheduleSetup
         Me.cbPrep.Items.Add("admin")
 
         ' Suppresses the save prompt in cbPrep_SelectedIndexChanged while the logged user is
-        ' preselected. IndexOf is an exact match on the lowercased name, so a list item in other
-        ' case leaves nothing selected (-1).
+        ' preselected. The list item matching the name, ignoring case, is selected.
         bOnLoad = True
-        Me.cbPrep.SelectedIndex = cbPrep.Items.IndexOf(PrepName.ToLower)
+        Me.cbPrep.SelectedIndex = cbPrep.FindStringExact(PrepName)
         bOnLoad = False
 
         ReadSchedule()
