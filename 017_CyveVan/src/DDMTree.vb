@@ -660,9 +660,13 @@ Public Class DDMTree
     Private Sub DDMTree_QueryContinueDrag(sender As Object, e As QueryContinueDragEventArgs) Handles Me.QueryContinueDrag
         e.Action = DragAction.Drop
 
-        ' Any mouse button or modifier key still held keeps the drag going. The drop happens only
-        ' once KeyState is zero.
-        If ((e.KeyState And -1) <> 0) Then
+        ' Escape cancels the drag. The left mouse button still held keeps it going (the right one
+        ' below); it drops once both are released, whatever modifier keys are held.
+        If e.EscapePressed Then
+            e.Action = DragAction.Cancel
+            Exit Sub
+        End If
+        If ((e.KeyState And 1) <> 0) Then
             e.Action = DragAction.Continue
             Exit Sub
         End If
