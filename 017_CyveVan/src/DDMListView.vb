@@ -641,7 +641,7 @@ Public Class DDMListView
 
     ''' <summary>
     ''' The drag goes on while the left or right button is held and drops once both are released.
-    ''' Key presses such as Escape are not checked.
+    ''' Escape cancels it.
     ''' </summary>
     ' The drag key-state bits of the mouse buttons.
     Private Const vbLeftButton As Integer = 1
@@ -654,6 +654,7 @@ Public Class DDMListView
         ElseIf e.KeyState And vbRightButton Then
             e.Action = DragAction.Continue
         End If
+        If e.EscapePressed Then e.Action = DragAction.Cancel
     End Sub
 
     ''' <summary>
