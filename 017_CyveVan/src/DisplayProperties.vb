@@ -18,7 +18,7 @@ Public Class DisplayProperties
         FileNameLbl.Text = Path.GetFileName(filetoOpen)
         PathNameLbl.Text = Path.GetDirectoryName(filetoOpen)
         FullPathLbl.Text = filetoOpen
-        Allow4Change = FillListview(filetoOpen.Replace(Path.GetExtension(filetoOpen), ".dat"))
+        Allow4Change = FillListview(Path.ChangeExtension(filetoOpen, ".dat"))
         bStatus = Allow4Change
     End Sub
 
@@ -67,7 +67,7 @@ Public Class DisplayProperties
         Dim logfile As Long
         Dim LineNum As Long
         Dim lines() As String = New String() {} 'However many
-        Dim datFile As String = FullPathLbl.Text.Replace(Path.GetExtension(FullPathLbl.Text), ".dat")
+        Dim datFile As String = Path.ChangeExtension(FullPathLbl.Text, ".dat")
         If Not StatusCombo.Items.Contains(StatusCombo.Text) Then
             Dim newItem As Integer = StatusCombo.Items.Add(StatusCombo.Text)
             StatusCombo.SelectedIndex = newItem
