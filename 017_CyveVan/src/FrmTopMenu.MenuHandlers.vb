@@ -481,7 +481,7 @@ Partial Public Class FrmTopMenu
                     ' copy fails. Errors are swallowed, and the history entry below is still
                     ' written.
                     FileIO.FileSystem.CopyFile(sItem, newfileName, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
-                    FileIO.FileSystem.CopyFile(sItem.Replace(System.IO.Path.GetExtension(sItem), ".dat"), DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileNameWithoutExtension(sItem) & ".dat", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                    FileIO.FileSystem.CopyFile(System.IO.Path.ChangeExtension(sItem, ".dat"), DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileNameWithoutExtension(sItem) & ".dat", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
                 Catch
                 End Try
 
@@ -496,7 +496,7 @@ Partial Public Class FrmTopMenu
                     ' The note file moves with its document and keeps the same base name in the
                     ' target folder.
                     My.Computer.FileSystem.MoveFile(sItem, newfileName, FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
-                    My.Computer.FileSystem.MoveFile(sItem.Replace(System.IO.Path.GetExtension(sItem), ".dat"), DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileNameWithoutExtension(sItem) & ".dat", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
+                    My.Computer.FileSystem.MoveFile(System.IO.Path.ChangeExtension(sItem, ".dat"), DdmTree1.getPathFromNode(DdmTree1.SelectedNode) & "\" & System.IO.Path.GetFileNameWithoutExtension(sItem) & ".dat", FileIO.UIOption.AllDialogs, FileIO.UICancelOption.DoNothing)
                 Catch
                 End Try
 
