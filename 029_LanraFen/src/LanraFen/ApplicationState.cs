@@ -203,8 +203,8 @@ namespace LanraFen
         {
             if (!String.IsNullOrEmpty(path))
             {
-                int pos1 = path.IndexOfAny(System.IO.Path.GetInvalidPathChars());
-                int pos2 = path.IndexOfAny(System.IO.Path.GetInvalidFileNameChars());
+                int pos1 = path.IndexOfAny(System.IO.Path.GetInvalidPathChars()) + 1;
+                int pos2 = path.IndexOfAny(System.IO.Path.GetInvalidFileNameChars()) + 1;
                 if (pos1 == -1) pos1 = 0;
                 if (pos2 == -1) pos2 = 0;
                 return pos1 + pos2;
