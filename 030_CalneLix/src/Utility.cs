@@ -204,9 +204,9 @@ namespace CalneLix
 
             if (!string.IsNullOrEmpty(path))
             {
-                int InvalidPathCharIndex = path.IndexOfAny(System.IO.Path.GetInvalidPathChars());
+                int InvalidPathCharIndex = path.IndexOfAny(System.IO.Path.GetInvalidPathChars()) + 1;
 
-                int InvalidFilePartCharIndex = (path.IndexOfAny(System.IO.Path.GetInvalidFileNameChars()));
+                int InvalidFilePartCharIndex = (path.IndexOfAny(System.IO.Path.GetInvalidFileNameChars())) + 1;
 
                 if (InvalidPathCharIndex == -1)
                     InvalidPathCharIndex = 0;
