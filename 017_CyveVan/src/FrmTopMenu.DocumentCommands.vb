@@ -425,7 +425,7 @@ Partial Public Class FrmTopMenu
                     secondFile = secondPDF
                 End If
             End If
-            Dim RetVal As Integer = PDFO.MergeFiles(firstFile, secondFile, firstFile.Replace(System.IO.Path.GetExtension(firstFile), "2.PDF"))
+            Dim RetVal As Integer = PDFO.MergeFiles(firstFile, secondFile, System.IO.Path.ChangeExtension(firstFile, Nothing) & "2.PDF")
             If RetVal = 0 Then
                 MsgBox("An error occurred during Merge Files.  Error: " & PDFO.LastErrorCode().ToString, MsgBoxStyle.Exclamation, "Invalid Selection")
             End If
