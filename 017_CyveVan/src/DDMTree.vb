@@ -636,6 +636,11 @@ Public Class DDMTree
     End Sub
 
     Private Sub CancelDragItem_Click(sender As Object, e As EventArgs) Handles CancelDragMenuItem.Click
+        EndDropMenu()
+    End Sub
+
+    ''' <summary>Undoes the drop highlight and drops the dragged files when the drop menu is left without a move or copy.</summary>
+    Private Sub EndDropMenu()
         Dim dropNode As TreeNode = DragDropContext1.destinationNode
         ' The drop highlight is undone by copying the parent's colours; a root node has no parent
         ' and goes back to the tree's own colours.
@@ -682,16 +687,7 @@ Public Class DDMTree
         ' When a menu item closes the menu, cleanup is left to that item's handler. Any other
         ' close (Escape, click elsewhere) resets the highlight here.
         If e.CloseReason <> ToolStripDropDownCloseReason.ItemClicked Then
-            Dim dropNode As TreeNode = DragDropContext1.destinationNode
-            If dropNode.Parent IsNot Nothing Then
-                dropNode.BackColor = dropNode.Parent.BackColor
-                dropNode.ForeColor = dropNode.Parent.ForeColor
-            Else
-                dropNode.BackColor = Color.Empty
-                dropNode.ForeColor = Color.Empty
-            End If
-            DragDropContext1.files = Nothing
-            Me.rightButton = False
+            EndDropMenu()
         End If
     End Sub
 
