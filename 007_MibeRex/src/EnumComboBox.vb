@@ -48,7 +48,6 @@ Public Class EnumComboBox
         'given a text name of our enum -- which appears in the combo, just set that item selected.
 
 
-        Dim j As Integer = 1
         ' The matching name is selected by its own enum value, e.g. "B" in A=0, B=5 sets 5.
         ' An unknown name leaves the selection as it was.
         Dim sEnumName As String
@@ -59,8 +58,6 @@ Public Class EnumComboBox
                 myComboBox.SelectedValue = CInt(System.Enum.Parse(myEnum, sEnumName))
                 Exit For
             End If
-
-            j += 1
 
         Next
 
