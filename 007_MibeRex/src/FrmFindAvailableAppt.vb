@@ -227,7 +227,8 @@ Public Class FrmFindAvailableAppt
         ' The entry matching the name, ignoring case, is selected; when none matches, the
         ' selections made above stay. This runs after the first search, so that search used the earlier
         ' selections.
-        If PrepsLB.FindStringExact(PrepName) <> ListBox.NoMatches Then PrepsLB.SelectedIndex = PrepsLB.FindStringExact(PrepName)
+        Dim prepIndex As Integer = PrepsLB.FindStringExact(PrepName)
+        If prepIndex <> ListBox.NoMatches Then PrepsLB.SelectedIndex = prepIndex
         bOnLoad = False
         TabControl1.SelectedTab = TabControl1.TabPages(0)
         TabControl1.TabPages(0).Focus()
