@@ -296,10 +296,7 @@ Public Class GWDownload
 
     Delegate Function UpdateDelegate() As Object
     Private Sub CancelBTN_Click(sender As Object, e As EventArgs) Handles CancelBTN.Click
-        If BackgroundWorker1.IsBusy Then
-            BackgroundWorker1.WorkerSupportsCancellation = True
-            BackgroundWorker1.CancelAsync()
-        End If
+        If BackgroundWorker1.IsBusy Then BackgroundWorker1.CancelAsync()
     End Sub
     'DECRYPT TAXPAYER ID (NOT CALLED FROM THIS SCREEN, USED IN MAIN SCREEN)
     Public Shared Function decryptSSN(ByVal encSSN As String) As String
