@@ -1286,12 +1286,6 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
         If Not String.IsNullOrEmpty(path) Then
             Dim nPathIndex As Integer = path.IndexOfAny(IO.Path.GetInvalidPathChars) + 1
             Dim nFileIndex As Integer = path.IndexOfAny(IO.Path.GetInvalidFileNameChars) + 1
-            If nPathIndex = -1 Then
-                nPathIndex = 0
-            End If
-            If nFileIndex = -1 Then
-                nFileIndex = 0
-            End If
             Return nPathIndex + nFileIndex <> 0
         Else
             Return True

@@ -208,12 +208,6 @@ namespace CalneLix
 
                 int InvalidFilePartCharIndex = (path.IndexOfAny(System.IO.Path.GetInvalidFileNameChars())) + 1;
 
-                if (InvalidPathCharIndex == -1)
-                    InvalidPathCharIndex = 0;
-
-                if (InvalidFilePartCharIndex == -1)
-                    InvalidFilePartCharIndex = 0;
-
                 return InvalidPathCharIndex + InvalidFilePartCharIndex;
             }
 

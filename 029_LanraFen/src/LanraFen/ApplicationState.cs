@@ -205,8 +205,6 @@ namespace LanraFen
             {
                 int pos1 = path.IndexOfAny(System.IO.Path.GetInvalidPathChars()) + 1;
                 int pos2 = path.IndexOfAny(System.IO.Path.GetInvalidFileNameChars()) + 1;
-                if (pos1 == -1) pos1 = 0;
-                if (pos2 == -1) pos2 = 0;
                 return pos1 + pos2;
             }
             else return 1;
