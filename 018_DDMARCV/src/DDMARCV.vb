@@ -70,11 +70,7 @@ Public Class DDMARCV
             End If
         Next
 
-        If Not bkWorker.IsBusy Then
-            bkWorker.RunWorkerAsync(checkedNodes)
-        Else
-            MsgBox("Process is currently running.", MsgBoxStyle.Information, "Archive")
-        End If
+        bkWorker.RunWorkerAsync(checkedNodes)
     End Sub
 
     Private Sub DDMARCV_Load(sender As Object, e As EventArgs) Handles MyBase.Load
