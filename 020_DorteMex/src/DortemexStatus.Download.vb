@@ -276,8 +276,6 @@ Partial Public Class DortemexStatus
                     BackgroundWorker2.ReportProgress(1, theClient)
                 Next
 
-            Catch ex As EndOfStreamException
-                MsgBox("Unable to read the client name index. The client list may be incomplete." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Client List Error")
             Catch ex As Exception
                 MsgBox("Unable to read the client name index. The client list may be incomplete." & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Client List Error")
             End Try
