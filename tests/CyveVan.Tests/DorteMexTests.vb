@@ -113,13 +113,7 @@ Public Class DorteMexTests
         Dim main = LoadMain()
         Directory.CreateDirectory(main.dataPath & "Clients\G\GREEN, BOB")
         Using batch As New DorteMexBatch
-            Dim run = Sub(name As String, args As Object()) GetType(DorteMexBatch).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(batch, args)
-            ' The window's start short of its sign-in (the client list and the tokens), then Scan for a client.
-            run("DorteMexBatch_Shown", {batch, EventArgs.Empty})
-            run("GetTokens", {})
-            Dim clients = CType(Field(batch, "BatchTVW"), TreeView)
-            clients.SelectedNode = clients.Nodes("G").Nodes("GREEN, BOB")
-            run("ScanBTN_Click", {Nothing, EventArgs.Empty})
+            ScanInBatchDialog(batch, "G", "GREEN, BOB")
         End Using
         Assert.True(File.Exists(main.dataPath & "Clients\G\GREEN, BOB\DorteMex\gwScan.pdf"))
     End Sub

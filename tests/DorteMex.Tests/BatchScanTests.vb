@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports DorteMex
 Imports Xunit
@@ -19,12 +18,7 @@ Public Class BatchScanTests
         Dim closer As New Timer With {.Interval = 500, .Enabled = True}
         AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Text = "Scan").ToList().ForEach(Sub(f) f.Close())
         Using batch As New DorteMexBatch
-            Dim run = Sub(name As String, args As Object()) GetType(DorteMexBatch).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(batch, args)
-            run("DorteMexBatch_Shown", {batch, EventArgs.Empty})
-            run("GetTokens", {})
-            Dim clients = CType(Field(batch, "BatchTVW"), TreeView)
-            clients.SelectedNode = clients.Nodes("G").Nodes("GREEN, BOB")
-            run("ScanBTN_Click", {Nothing, EventArgs.Empty})
+            ScanInBatchDialog(batch, "G", "GREEN, BOB")
         End Using
         closer.Dispose()
         Directory.SetCurrentDirectory(workingFolder)

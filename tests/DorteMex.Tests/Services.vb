@@ -94,4 +94,14 @@ Public Module DialogAccess
         Loop
         Assert.True(condition())
     End Sub
+
+    ''' <summary>The batch dialog's start short of its sign-in (the client list and the tokens), then Scan for a client.</summary>
+    Public Sub ScanInBatchDialog(batch As System.Windows.Forms.Form, letter As String, client As String)
+        Dim run = Sub(name As String, args As Object()) batch.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(batch, args)
+        run("DorteMexBatch_Shown", {batch, EventArgs.Empty})
+        run("GetTokens", {})
+        Dim clients = CType(Field(batch, "BatchTVW"), System.Windows.Forms.TreeView)
+        clients.SelectedNode = clients.Nodes(letter).Nodes(client)
+        run("ScanBTN_Click", {Nothing, EventArgs.Empty})
+    End Sub
 End Module
