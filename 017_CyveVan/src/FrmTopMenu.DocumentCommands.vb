@@ -87,6 +87,7 @@ Partial Public Class FrmTopMenu
 
         For Each objItem As ListViewItem In DdmListView1.SelectedItems
             Dim strFilename As String = objItem.SubItems(5).Text
+            If strFilename <> sPath AndAlso CheckPassword(strFilename) > 0 Then Continue For
             If strFilename.Substring(Len(strFilename) - 3, 3).ToUpper = "DLF" Then
                 If MsgBox("This will only delete the DDM reference to this file.  The original file will NOT be deleted.  Continue?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Delete Linked File") = MsgBoxResult.No Then Exit Sub
             End If
