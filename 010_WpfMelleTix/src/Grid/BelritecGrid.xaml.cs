@@ -158,7 +158,7 @@ namespace Wpf.MelleTix.Grid
                 grid.Children.Add(l);
             }
 
-            // The separator is drawn at PageHeight rows, the same offset the layout canvas uses
+            // The separator is drawn at PageHeight pixels, the same offset the layout canvas uses
             // for the back side; DuplexCutoff is not read here.
             if (IsDuplex)
             {
@@ -168,8 +168,8 @@ namespace Wpf.MelleTix.Grid
                     Stroke = blk,
                     X1 = 0,
                     X2 = GRIDWIDTH + 20,
-                    Y1 = ConversionConstants.PageHeight * ConversionConstants.RowF,
-                    Y2 = ConversionConstants.PageHeight * ConversionConstants.RowF
+                    Y1 = ConversionConstants.PageHeight,
+                    Y2 = ConversionConstants.PageHeight
                 };
 
                 grid.Children.Add(dl);
