@@ -66,6 +66,7 @@ namespace ConsoleTest
 
 				// If the copy or delete fails, the IOException is logged and not rethrown; any
 				// other exception from Print propagates to Main after the finally runs.
+				var printed = false;
 				try
 				{
 					File.Copy(_pdfPath, source, true);
@@ -73,6 +74,7 @@ namespace ConsoleTest
 					File.Delete(_pdfPath);
 					Program.log("File.Delete(_pdfPath); - Done" + Environment.NewLine);
 					Print(source, newPdfPath);
+					printed = true;
 					Program.log("Print(source, newPdfPath); - Done" + Environment.NewLine);
 					File.Delete(source);
 					Program.log("File.Delete(source); - Done" + Environment.NewLine);
@@ -84,9 +86,11 @@ namespace ConsoleTest
 				finally
 				{
 					// Removes the temporary copy even when Print threw, so a failed run leaves no
-					// ".pdf.pdf" file, though the original may already be deleted by then.
+					// ".pdf.pdf" file; when Print did not finish, the copy first goes back over the
+					// original path.
 					if (File.Exists(source))
 					{
+						if (!printed) File.Copy(source, _pdfPath, true);
 						File.Delete(source);
 					}
 				}
