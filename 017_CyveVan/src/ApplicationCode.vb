@@ -1100,7 +1100,7 @@ ByVal lpReturnedString As Text.StringBuilder, ByVal nSize As Integer, ByVal lpFi
                         oClient.ClientTypeReturn = ClientTypeReturn.Type_1041_F
                     ElseIf sToChar = "T" Then
                         oClient.ClientTypeReturn = ClientTypeReturn.Type_990_T
-                    ElseIf sToChar = "F" Then
+                    ElseIf sToChar = "E" Then
                         oClient.ClientTypeReturn = ClientTypeReturn.Type_706_F
                     End If
                     ApplicationState.ClientList.Add(oClient)
