@@ -19,6 +19,7 @@ Public Class DortemexStatus
     Dim previousCMBSelection As Object
     Private Property handleChange As Boolean
     Private Property edited As Boolean
+    Dim loadingJob As Boolean
 
     Dim GWB As New DorteMexBatch
 
@@ -52,6 +53,7 @@ Public Class DortemexStatus
 
         ' Job files are found by the encoded SSN prefix, and only the first match is used.
         If My.Computer.FileSystem.GetFiles(gwPath, FileIO.SearchOption.SearchTopLevelOnly, wci.encSSN & "*").Count > 0 Then
+            loadingJob = True
             ClearJobScreen(True)
             Dim existingjob As New GWJobToSend(Path.GetFileName(My.Computer.FileSystem.GetFiles(gwPath, FileIO.SearchOption.SearchTopLevelOnly, wci.encSSN & "*")(0)))
             FilestosubmitLBX.Items.Clear()
@@ -80,9 +82,9 @@ Public Class DortemexStatus
             If existingjob.emailAddress <> "" Then
                 EmailCHK.Checked = True
             End If
-            ' The check-box changes made by ClearJobScreen and the Select above each call
-            ' SaveTheJob(False), which rewrites the job file as not ready. This puts back the
-            ' ready flag that was read into existingjob beforehand.
+            ' The check-box changes made by ClearJobScreen and the Select above save nothing
+            ' while loadingJob is set, so the job file keeps its files, type and ready flag.
+            loadingJob = False
             If existingjob.readyToSend = True Then
                 SaveTheJob(True)
             End If
@@ -93,6 +95,7 @@ Public Class DortemexStatus
     End Sub
 
     Private Sub SaveTheJob(isReady As Boolean)
+        If loadingJob Then Exit Sub
         If IsNothing(WhichClientCMB.SelectedItem) Then
             MsgBox("You must select a client to build a job for before saving.", vbCritical, "No Client Selected")
             Exit Sub
