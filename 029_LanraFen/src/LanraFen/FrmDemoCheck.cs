@@ -211,13 +211,13 @@ namespace LanraFen
                         ApiOperations.SetBaseApiCall(ApplicationState.frmLanraFen.Handle, ApplicationState.frmLanraFen.BaseApiUrl, ApplicationState.frmLanraFen.oConnect.AccountNumber,
                             ApplicationState.frmLanraFen.oApiGlobals.oUserToken.UserName, ApplicationState.frmLanraFen.oConnect.loggedInPreparer);
                         // The existing portal profile and its amount are read before
-                        // RemoveProfile, so HealthInsuranceFullYear and the amount can be carried
-                        // into the profile posted afterwards.
+                        // RemoveProfile, so HealthInsuranceFullYear, the exchange flag and the amount can be
+                        // carried into the profile posted afterwards.
                         Demographics oDemoGraphicFromDB = ApiOperations.GetDemographics(sSelectedUserID);
                         if (oDemoGraphicFromDB != null)
                         {
                             oDemographicsFromTax.HealthInsuranceFullYear = oDemoGraphicFromDB.HealthInsuranceFullYear;
-                            oDemoGraphicFromDB.HealthInsurancePurchasedFromHealthExchange = oDemoGraphicFromDB.HealthInsurancePurchasedFromHealthExchange;
+                            oDemographicsFromTax.HealthInsurancePurchasedFromHealthExchange = oDemoGraphicFromDB.HealthInsurancePurchasedFromHealthExchange;
                             amt = new ApiServices.Models.Amount();
                             amt.UserID = Convert.ToInt32(sSelectedUserID);
                             amt = ApiOperations.GetAmount(sSelectedUserID);
