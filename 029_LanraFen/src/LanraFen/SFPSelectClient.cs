@@ -112,11 +112,11 @@ namespace LanraFen
             {
                 if(bIsS3)
                 {
-                    StorePortalName(FolderLVW.SelectedItems[0].Text);
                     sResultCL = FolderLVW.SelectedItems[0].Text;
                     string message = "Do you want to associate ZendaTors folder '" + this.cFolder + "' with SFP folder '" + sResultCL + "'?";
                     if (MessageBox.Show(message, "Create SFP Client", MessageBoxButtons.YesNo, MessageBoxIcon.Question) == System.Windows.Forms.DialogResult.No)
                         return;
+                    StorePortalName(FolderLVW.SelectedItems[0].Text);
                     ApiOperations.SetBaseApiCall(frmLanraFen.Handle, BaseApiUrl, frmLanraFen.oConnect.AccountNumber, frmLanraFen.oApiGlobals.oUserToken.UserName, frmLanraFen.oConnect.loggedInPreparer);
                     int iFirmID = frmLanraFen.oApiGlobals.LoggedInUserFirmID;
                     string clientPortalFolder = sResultCL;
