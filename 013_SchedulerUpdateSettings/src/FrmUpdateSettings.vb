@@ -206,13 +206,15 @@ Public Class FrmUpdateSettings
             UpdateSettings.Calendar1 = New System.Windows.Forms.Calendar.Calendar
             updateSuccess = UpdateSettings.UpdateSettings(sPYPath)
             If updateSuccess > 0 Then
-                ' A positive result becomes the exit code. Zero or less exits with 3.
+                ' A positive result becomes the exit code. Zero or less, or an error thrown here,
+                ' exits with 3.
                 System.Environment.ExitCode = updateSuccess
             Else
                 System.Environment.ExitCode = 3
                 MsgBox("No appointments found to update.", MsgBoxStyle.Information, "Scheduler Update")
             End If
         Catch ex As Exception
+            System.Environment.ExitCode = 3
         Finally
 
         End Try
