@@ -19,10 +19,9 @@ namespace CheckListEditor {
 		public List<CustomDropDownItem> items {
 			get {
 				var items = new List<CustomDropDownItem>() { new CustomDropDownItem { display = title, isEnabled = false } };
-				// Indents children in place, so each read of items adds another four spaces to the
-				// same objects.
-				children.ForEach(x => x.display = "    " + x.display);
-				items.AddRange(children);
+				// Indented copies of the children, equal to them by value, so each read gives the same
+				// text.
+				items.AddRange(children.ConvertAll(x => new CustomDropDownItem { display = "    " + x.display, value = x.value, isEnabled = x.isEnabled }));
 				return items;
 			}
 		}
