@@ -201,6 +201,7 @@ Public Class UnvPtchM
         UpdatesNeededLbl.Text = "Applying updates.  Please wait..."
 
         'get patched rtp files and compare to the ones we want to patch
+        My.Computer.FileSystem.CreateDirectory(strArchOld)
         For Each FullFileNm In My.Computer.FileSystem.GetFiles(strArchOld, FileIO.SearchOption.SearchTopLevelOnly, "*.RTP")
             CompRTP.Add(Path.GetFileName(FullFileNm))
         Next
