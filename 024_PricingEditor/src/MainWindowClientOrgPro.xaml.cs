@@ -332,13 +332,13 @@ namespace PricingEditor
         {
             // This changes every form, hidden rows included. Refresh redraws the grid, since the
             // array items are not re-read on their own.
-            foreach (pricingForm form  in pricingData.data.form) form.stmainform = true;
+            if (pricingData != null) foreach (pricingForm form  in pricingData.data.form) form.stmainform = true;
             recordGrid.Items.Refresh();
         }
 
         private void unselectAll_Click(object sender, RoutedEventArgs e)
         {
-            foreach (pricingForm form in pricingData.data.form) form.stmainform = false;
+            if (pricingData != null) foreach (pricingForm form in pricingData.data.form) form.stmainform = false;
             recordGrid.Items.Refresh();
         }
 
