@@ -193,7 +193,6 @@ namespace ConsoleTest
 			// to stamp.
 			PdfReader.AllowOpenWithFullPermissions = true;
 			var reader = new PdfReader(templatePdf);
-			var outputSt = new FileStream(outPdf, FileMode.Create, FileAccess.Write);
 			// The fields are added in a first pass in memory: iTextSharp.LGPLv2.Core flattens only the
 			// fields a PDF already holds, not those added by the same stamper.
 			var filled = new MemoryStream();
@@ -231,6 +230,8 @@ namespace ConsoleTest
 			// Flattening merges every added field into the page content, so the saved file has no
 			// live form fields.
 			var filledReader = new PdfReader(filled.ToArray());
+			// The output is opened only now, so a failure while filling leaves no open, empty file.
+			var outputSt = new FileStream(outPdf, FileMode.Create, FileAccess.Write);
 			var flattener = new PdfStamper(filledReader, outputSt);
 			flattener.FormFlattening = true;
 			flattener.Close();
