@@ -102,7 +102,7 @@ namespace SFP
             }
         }
 
-        public static List<String> CallGetPortalClientsS3()
+        public static void CallGetPortalClientsS3()
         {
             string errString = "";
 
@@ -132,8 +132,6 @@ namespace SFP
             {
                 throw new Exception("Error connecting to SecureFilePro: " + (errString.Length > 0 ? errString : ex.Message));
             }
-
-            return clientList;
         }
 
         public static void GetClientFolders(string ClientPortalName)
