@@ -93,6 +93,28 @@ namespace DownToPDF.Tests
 		}
 
 		[Fact]
+		public void WhenStampingInPlaceFailsTheTemplateIsKept()
+		{
+			PrintFileWriter.Sample().Write("00ECB570.OI5");
+			File.Copy(Path.Combine(Path.GetDirectoryName(typeof(DownToPdfTests).Assembly.Location), "Data", "PER", "PERc.org"), "PERc.org");
+			// A PDF with no bookmarks, which the stamping cannot read its forms from.
+			using (var stream = new FileStream("form.pdf", FileMode.Create))
+			{
+				var document = new iTextSharp.text.Document();
+				PdfWriter.GetInstance(document, stream);
+				document.Open();
+				document.Add(new iTextSharp.text.Paragraph("Form"));
+				document.Close();
+			}
+			var original = File.ReadAllBytes("form.pdf");
+
+			Run("00ECB570.OI5", "form.pdf");
+
+			Assert.Equal(original, File.ReadAllBytes("form.pdf"));
+			Assert.False(File.Exists("form.pdf.pdf"));
+		}
+
+		[Fact]
 		public void OtherArgumentCountsOnlyLogTheUsage()
 		{
 			Run("only-one.PF");
