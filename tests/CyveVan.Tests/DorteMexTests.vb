@@ -108,6 +108,42 @@ Public Class DorteMexTests
     End Sub
 
     <Fact>
+    Public Sub ChoosingAClientWithASavedJobAfterAnotherClientShowsItsOwnFilesAndType()
+        Services.Start()
+        Dim main = LoadMain()
+        Directory.CreateDirectory(Path.Combine(main.dbfPath, "DorteMex"))
+        Dim smithFile = main.dataPath & "9\00ECB570\documents\Smith W2.pdf"
+        Dim jonesFile = main.dataPath & "1\C996EDA3\documents\Jones 1099.pdf"
+        File.WriteAllBytes(smithFile, Scan.BlankPdf(1))
+        File.WriteAllBytes(jonesFile, Scan.BlankPdf(1))
+        Using status As New DortemexStatus
+            status.Show()
+            Dim clients = CType(Field(status, "WhichClientCMB"), ComboBox)
+            WaitFor(Function() clients.Items.Count = 3)
+            Dim client = Function(id As String) clients.Items.Cast(Of WhichClientCMBItem).Single(Function(c) c.encSSN = id)
+            Dim click = Sub(handler As String) GetType(DortemexStatus).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(status, {Nothing, EventArgs.Empty})
+            Dim addFile = Sub(file As String)
+                              Using answers = New Prompts().On("Open", Sub(f) Prompts.ChooseFile(f, file))
+                                  click("AddFilesBTN_Click")
+                              End Using
+                          End Sub
+            Dim populate = CType(Field(status, "PopulateCHK"), CheckBox)
+            ' Smith's job: his file, Populate, marked ready.
+            clients.SelectedItem = client("00ECB570")
+            addFile(smithFile)
+            populate.Checked = True
+            click("ReadyBTN_Click")
+            ' Jones's job with Trades, then Smith chosen again.
+            clients.SelectedItem = client("C996EDA3")
+            addFile(jonesFile)
+            CType(Field(status, "TradesCHK"), CheckBox).Checked = True
+            clients.SelectedItem = client("00ECB570")
+            Assert.Equal({"Smith W2.pdf"}, CType(Field(status, "FilestosubmitLBX"), ListBox).Items.Cast(Of String).Select(Function(f) Path.GetFileName(f)))
+            Assert.True(populate.Checked)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BatchScanLandsInTheClientsFolder()
         Services.Start()
         Dim main = LoadMain()
