@@ -355,6 +355,39 @@ Public Class TreeViewsSetupTests
     End Sub
 
     <Fact>
+    Public Sub PatchManagerInstallsAWaitingPatchWhenTheArchiveFolderIsMissing()
+        LoadMain()
+        Dim ddm As String = ApplicationState.exeDir
+        Dim config As String = New DirectoryInfo(Path.GetDirectoryName(GetType(Sample).Assembly.Location)).Parent.Name
+        For Each f In Directory.GetFiles(Path.Combine(RepoRoot(), "017_CyveVan", "PTCHMGR2", "bin", config, "net48"))
+            File.Copy(f, Path.Combine(ddm, Path.GetFileName(f)))
+        Next
+        ' A first run: patch 2 of DM waits in SERVPACK, which has no Archive folder yet.
+        Directory.Delete(Path.Combine(ddm, "SERVPACK", "Archive"), True)
+        File.Delete(Path.Combine(ddm, "SERVPACK", "archive"))
+        File.WriteAllText(Path.Combine(ddm, "SERVPACK", "DM2400002.RTP"), "RN2400002.TXT" & vbLf & "Update 2.txt" & vbLf & "Release Date: 2025-02-01" & vbLf)
+        Dim archived As String = Path.Combine(ddm, "SERVPACK", "Archive", "DM2400002.RTP")
+        Try
+            Using manager As New UpdateManager()
+                manager.Show()
+                DirectCast(Field(manager, "UpdateButton"), Button).PerformClick()
+            End Using
+            ' The user clicks Install, shown for the waiting patch: the centre of the button, designed at
+            ' (220, 165) 75x23 in a 470x200 window, which the fonts here scale.
+            Dim until As Date = Date.Now.AddSeconds(60)
+            Do Until File.Exists(archived) OrElse Date.Now > until
+                Dim window As String = XDoTool("search --onlyvisible --name ""^Documents Manager$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault()
+                Dim size = Text.RegularExpressions.Regex.Match(If(window Is Nothing, "", XDoTool("getwindowgeometry " & window)), "Geometry: (\d+)x(\d+)")
+                If size.Success Then XDoTool(String.Format("mousemove --window {0} {1} {2} click 1", window, CInt(size.Groups(1).Value) * 257 \ 470, CInt(size.Groups(2).Value) * 176 \ 200))
+                Threading.Thread.Sleep(1000)
+            Loop
+        Finally
+            Process.Start("pkill", "-f """ & ddm & "/*PTCHMGR2""").WaitForExit()
+        End Try
+        Assert.True(File.Exists(archived))
+    End Sub
+
+    <Fact>
     Public Sub HelpOpensTheTopicOfTheCabinetShown()
         LoadMain()
         Dim log = Path.Combine(Path.GetTempPath(), "cyvevan-help-" & Guid.NewGuid().ToString("N") & ".log")
