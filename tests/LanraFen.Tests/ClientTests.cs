@@ -31,6 +31,27 @@ namespace LanraFen.Tests
         }
 
         [Fact]
+        public void Answering_no_when_changing_the_portal_keeps_the_folders_existing_link()
+        {
+            SignIn();
+            string linked = NewClient();
+            string other = NewClient();
+            string folder = Path.Combine(Work, "Local folder");
+            Directory.CreateDirectory(folder);
+            File.WriteAllText(Path.Combine(folder, linked + ".ddmpsp"), "buffer");
+            Pane.oConnect.ConnectSet(linked, Pane, Account, "Local folder", folder, folder);
+
+            Field<Button>(Pane, "buttonChangeClient").PerformClick();
+            SFPSelectClient select = Tab<SFPSelectClient>();
+            Field<ListView>(select, "FolderLVW").Items.Cast<ListViewItem>().Single(i => i.Text == other).Selected = true;
+            Dialogs.On("Create SFP Client", f => Modals.Press(f, "No"));
+            Field<Button>(select, "SelectBTN").PerformClick();
+
+            Assert.Contains("Create SFP Client", Dialogs.Captions);
+            Assert.Equal(new[] { linked + ".ddmpsp" }, Directory.GetFiles(folder, "*.ddmpsp").Select(Path.GetFileName));
+        }
+
+        [Fact]
         public void Cancel_on_create_portal_returns_to_the_not_found_panel_and_old_panels_go()
         {
             SignIn();
