@@ -51,6 +51,23 @@ namespace LanraFen.Tests
         }
 
         [Fact]
+        public void Upload_profile_keeps_the_health_exchange_flag_of_the_existing_portal_profile()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            WriteTaxReturn();
+            Demographics existing = new Demographics(new Filer(-1, -1, -1, "Tess", "Tester", "", "", Ssn, "", "", "", new DateTime(1980, 1, 15)), null,
+                SelectedUser, "1 Main St", "Springfield", "IL", "62701", false, true, true, 0m, 1, 0, "Sangamon", new System.Collections.Generic.List<Dependant>());
+            ApiOperations.PostDemographics(existing, "n");
+            AnswerSsn();
+            Dialogs.On("Confirm Taxpayer", f => Modals.Press(f, "Yes"));
+
+            Connect().Controls.Find("UploadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.True(ApiOperations.GetDemographics(SelectedUser.ToString()).HealthInsurancePurchasedFromHealthExchange);
+        }
+
+        [Fact]
         public void Upload_profile_sends_the_address_when_a_birth_date_does_not_parse()
         {
             SignIn();
