@@ -84,5 +84,18 @@ namespace CheckListEditor.Tests
 
             Assert.Equal(new[] { "title", "isBold" }, changed);
         }
+
+        [Fact]
+        public void SectionItemsIndentTheChildrenOnceOnEveryRead()
+        {
+            var section = new ComboBoxSection("Income");
+            section.children.Add(new CustomDropDownItem { display = "Wages", value = "W" });
+
+            foreach (var items in new[] { section.items, section.items })
+            {
+                Assert.Equal(new[] { "Income", "    Wages" }, items.Select(x => x.display));
+                Assert.False(items[0].isEnabled);
+            }
+        }
     }
 }
