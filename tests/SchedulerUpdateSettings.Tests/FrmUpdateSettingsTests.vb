@@ -42,6 +42,23 @@ Public Class FrmUpdateSettingsTests
     End Sub
 
     <Fact>
+    Public Sub HeadlessUpdateSettings_WithAMissingPriorYearFolderExitsWithThree()
+        Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Dim cy = Path.Combine(root, "cy") & "/"
+        Directory.CreateDirectory(cy)
+        Try
+            Dim exe = Path.Combine(Path.GetDirectoryName(GetType(FrmUpdateSettingsTests).Assembly.Location), "SchedulerUpdateSettings.exe")
+
+            Using p = Process.Start(New ProcessStartInfo(exe, $"UPDATESETTINGS ""{Path.Combine(root, "missing")}/"" ""{cy}"" 2019") With {.UseShellExecute = False})
+                Assert.True(p.WaitForExit(120000))
+                Assert.Equal(3, p.ExitCode)
+            End Using
+        Finally
+            Directory.Delete(root, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LoadAllAppointments_GivesTheBatchTheCurrentYearItems()
         Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sch")
         Try
