@@ -797,6 +797,7 @@ Public Class UnvPtchM
             Dim seqArray() As Long 'array to compare with rtp file numbers for each component
             Dim currentRTP As String 'current rtp found in servpack or archive
 
+            My.Computer.FileSystem.CreateDirectory(filePath.TrimEnd("\") & "\servpack\archive")
             'each Component
             For X = 0 To comp.GetUpperBound(0)
                 ' [[ trace
