@@ -332,13 +332,7 @@ Public Class TreeViewsSetupTests
                 End Using
                 ' The user clicks Get Updates (enabled once the server has answered): the centre of the button,
                 ' designed at (301, 164) 75x23 in a 470x200 window, which the fonts here scale.
-                Dim until As Date = Date.Now.AddSeconds(60)
-                Do Until File.Exists(note) OrElse Date.Now > until
-                    Dim window As String = XDoTool("search --onlyvisible --name ""^Documents Manager$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault()
-                    Dim size = Text.RegularExpressions.Regex.Match(If(window Is Nothing, "", XDoTool("getwindowgeometry " & window)), "Geometry: (\d+)x(\d+)")
-                    If size.Success Then XDoTool(String.Format("mousemove --window {0} {1} {2} click 1", window, CInt(size.Groups(1).Value) * 338 \ 470, CInt(size.Groups(2).Value) * 175 \ 200))
-                    Threading.Thread.Sleep(1000)
-                Loop
+                ClickPatchManagerUntil(note, 338, 175)
                 Threading.Thread.Sleep(1000)
             Finally
                 Process.Start("pkill", "-f """ & ddm & "/*PTCHMGR2""").WaitForExit()
@@ -374,17 +368,22 @@ Public Class TreeViewsSetupTests
             End Using
             ' The user clicks Install, shown for the waiting patch: the centre of the button, designed at
             ' (220, 165) 75x23 in a 470x200 window, which the fonts here scale.
-            Dim until As Date = Date.Now.AddSeconds(60)
-            Do Until File.Exists(archived) OrElse Date.Now > until
-                Dim window As String = XDoTool("search --onlyvisible --name ""^Documents Manager$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault()
-                Dim size = Text.RegularExpressions.Regex.Match(If(window Is Nothing, "", XDoTool("getwindowgeometry " & window)), "Geometry: (\d+)x(\d+)")
-                If size.Success Then XDoTool(String.Format("mousemove --window {0} {1} {2} click 1", window, CInt(size.Groups(1).Value) * 257 \ 470, CInt(size.Groups(2).Value) * 176 \ 200))
-                Threading.Thread.Sleep(1000)
-            Loop
+            ClickPatchManagerUntil(archived, 257, 176)
         Finally
             Process.Start("pkill", "-f """ & ddm & "/*PTCHMGR2""").WaitForExit()
         End Try
         Assert.True(File.Exists(archived))
+    End Sub
+
+    ''' <summary>Clicks the patch manager window at (x, y) of its 470x200 design, which the fonts here scale, until the file exists (at most a minute).</summary>
+    Private Shared Sub ClickPatchManagerUntil(done As String, x As Integer, y As Integer)
+        Dim until As Date = Date.Now.AddSeconds(60)
+        Do Until File.Exists(done) OrElse Date.Now > until
+            Dim window As String = XDoTool("search --onlyvisible --name ""^Documents Manager$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault()
+            Dim size = Text.RegularExpressions.Regex.Match(If(window Is Nothing, "", XDoTool("getwindowgeometry " & window)), "Geometry: (\d+)x(\d+)")
+            If size.Success Then XDoTool(String.Format("mousemove --window {0} {1} {2} click 1", window, CInt(size.Groups(1).Value) * x \ 470, CInt(size.Groups(2).Value) * y \ 200))
+            Threading.Thread.Sleep(1000)
+        Loop
     End Sub
 
     <Fact>
