@@ -112,6 +112,22 @@ Public Class DocumentsTests
     End Sub
 
     <Fact>
+    Public Sub DeleteAsksForThePasswordOfAProtectedDocumentSelectedAfterAnother()
+        Dim folder = OpenFolder("Jones")
+        File.WriteAllText(Path.Combine(folder, "Letter.txt"), "Dear Mary")
+        Top.RefreshListView()
+        SelectDocuments("Notes.txt", "Letter.txt")
+        ' The second of the selection (the list keeps the folder's order) is password protected; its prompt is closed unanswered.
+        Dim first = Top.DdmListView1.SelectedItems(0).SubItems(5).Text
+        Dim second = Top.DdmListView1.SelectedItems(1).SubItems(5).Text
+        Call New CreateFilePassword(second).SetOldPassword(second, "pw", 0)
+        Top.Run_DeleteDocumentToolStripMenuItem_Click()
+        Assert.Contains("Password for " & Path.GetFileName(second), prompts.Captions)
+        Assert.True(File.Exists(second))
+        Assert.False(File.Exists(first))
+    End Sub
+
+    <Fact>
     Public Sub CutAndPasteMovesADocumentAndCopyAndPasteCopiesIt()
         Dim source = OpenFolder("Jones")
         SelectDocuments("Notes.txt")
