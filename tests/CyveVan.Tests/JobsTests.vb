@@ -24,6 +24,22 @@ Public Class JobsTests
     End Sub
 
     <Fact>
+    Public Sub NameIndexTypeLetterEIsReadAsAnEstateReturn()
+        Dim main = LoadMain()
+        ' One more index record (name, type letter, ID number, e-mail, unused) for an estate return.
+        Dim record = "Estate of Lee".PadRight(50) & "E"
+        Using index As New BinaryWriter(File.Open(Path.Combine(main.taxDir, "BELRITEC24", "DBF", "name24.ndx"), FileMode.Append), Text.Encoding.ASCII)
+            index.Write(record.ToCharArray())
+            index.Write(CUInt(555443333))
+            index.Write("estate@example.com".PadRight(50).ToCharArray())
+            index.Write(New String(" "c, 22).ToCharArray())
+        End Using
+        ApplicationState.ClientList.Clear()
+        main.LoadSearchList()
+        Assert.Equal(ClientTypeReturn.Type_706_F, ApplicationState.ClientList.Single(Function(c) c.ClientName.Trim() = "Estate of Lee").ClientTypeReturn)
+    End Sub
+
+    <Fact>
     Public Sub ASecondStartHandsItsArgumentsToTheFirst()
         Dim received As String() = Nothing
         Dim defaultPortFile = SingleInstanceListener.PortFile
