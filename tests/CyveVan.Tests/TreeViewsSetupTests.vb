@@ -308,11 +308,7 @@ Public Class TreeViewsSetupTests
         LoadMain()
         Dim ddm As String = ApplicationState.exeDir
         ' The patch manager and its host installed beside the notes, as the tax program has them.
-        Dim config As String = New DirectoryInfo(Path.GetDirectoryName(GetType(Sample).Assembly.Location)).Parent.Name
-        Dim built As String = Path.Combine(RepoRoot(), "017_CyveVan", "PTCHMGR2", "bin", config, "net48")
-        For Each f In Directory.GetFiles(built)
-            File.Copy(f, Path.Combine(ddm, Path.GetFileName(f)))
-        Next
+        Dim built As String = InstallPatchManager(ddm)
         File.Copy(GetType(FrmMain).Assembly.Location, Path.Combine(ddm, "CyveVan.exe"))
         ' The patch server stand-in on a free port, serving patch 2 of DM (the sample holds patch 1).
         Dim patches As String = Path.Combine(ApplicationState.FrmMain.taxDir, "patches")
@@ -352,10 +348,7 @@ Public Class TreeViewsSetupTests
     Public Sub PatchManagerInstallsAWaitingPatchWhenTheArchiveFolderIsMissing()
         LoadMain()
         Dim ddm As String = ApplicationState.exeDir
-        Dim config As String = New DirectoryInfo(Path.GetDirectoryName(GetType(Sample).Assembly.Location)).Parent.Name
-        For Each f In Directory.GetFiles(Path.Combine(RepoRoot(), "017_CyveVan", "PTCHMGR2", "bin", config, "net48"))
-            File.Copy(f, Path.Combine(ddm, Path.GetFileName(f)))
-        Next
+        InstallPatchManager(ddm)
         ' A first run: patch 2 of DM waits in SERVPACK, which has no Archive folder yet.
         Directory.Delete(Path.Combine(ddm, "SERVPACK", "Archive"), True)
         File.Delete(Path.Combine(ddm, "SERVPACK", "archive"))
@@ -374,6 +367,16 @@ Public Class TreeViewsSetupTests
         End Try
         Assert.True(File.Exists(archived))
     End Sub
+
+    ''' <summary>Copies the built patch manager into the DDM folder; returns the folder it was built in.</summary>
+    Private Shared Function InstallPatchManager(ddm As String) As String
+        Dim config As String = New DirectoryInfo(Path.GetDirectoryName(GetType(Sample).Assembly.Location)).Parent.Name
+        Dim built As String = Path.Combine(RepoRoot(), "017_CyveVan", "PTCHMGR2", "bin", config, "net48")
+        For Each f In Directory.GetFiles(built)
+            File.Copy(f, Path.Combine(ddm, Path.GetFileName(f)))
+        Next
+        Return built
+    End Function
 
     ''' <summary>Clicks the patch manager window at (x, y) of its 470x200 design, which the fonts here scale, until the file exists (at most a minute).</summary>
     Private Shared Sub ClickPatchManagerUntil(done As String, x As Integer, y As Integer)

@@ -19,6 +19,15 @@ Public Class FrmUpdateSettingsTests
         Call New FileHelperEngine(Of T) With {.Encoding = Encoding.ASCII}.WriteFile(file, records)
     End Sub
 
+    ''' <summary>Runs the program headless from the prior-year to the current-year folder for 2019; returns its exit code.</summary>
+    Private Shared Function RunHeadless(py As String, cy As String) As Integer
+        Dim exe = Path.Combine(Path.GetDirectoryName(GetType(FrmUpdateSettingsTests).Assembly.Location), "SchedulerUpdateSettings.exe")
+        Using p = Process.Start(New ProcessStartInfo(exe, $"UPDATESETTINGS ""{py}"" ""{cy}"" 2019") With {.UseShellExecute = False})
+            Assert.True(p.WaitForExit(120000))
+            Return p.ExitCode
+        End Using
+    End Function
+
     <Fact>
     Public Sub HeadlessUpdateSettings_ExitsWithTheNumberCarried()
         Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
@@ -29,12 +38,7 @@ Public Class FrmUpdateSettingsTests
             Write(py & "Appts.sch", Appt(Of PYAppointment)("Gil", New Date(2019, 2, 4, 9, 0, 0)),
                   Appt(Of PYAppointment)("Hal", New Date(2018, 6, 1, 9, 0, 0)),
                   Appt(Of PYAppointment)("Old", New Date(2017, 6, 1, 9, 0, 0)))
-            Dim exe = Path.Combine(Path.GetDirectoryName(GetType(FrmUpdateSettingsTests).Assembly.Location), "SchedulerUpdateSettings.exe")
-
-            Using p = Process.Start(New ProcessStartInfo(exe, $"UPDATESETTINGS ""{py}"" ""{cy}"" 2019") With {.UseShellExecute = False})
-                Assert.True(p.WaitForExit(120000))
-                Assert.Equal(2, p.ExitCode)
-            End Using
+            Assert.Equal(2, RunHeadless(py, cy))
             Assert.Equal(2, New FileHelperEngine(Of CYAppointment)().ReadFile(cy & "Appts.sch").Length)
         Finally
             Directory.Delete(root, True)
@@ -47,12 +51,7 @@ Public Class FrmUpdateSettingsTests
         Dim cy = Path.Combine(root, "cy") & "/"
         Directory.CreateDirectory(cy)
         Try
-            Dim exe = Path.Combine(Path.GetDirectoryName(GetType(FrmUpdateSettingsTests).Assembly.Location), "SchedulerUpdateSettings.exe")
-
-            Using p = Process.Start(New ProcessStartInfo(exe, $"UPDATESETTINGS ""{Path.Combine(root, "missing")}/"" ""{cy}"" 2019") With {.UseShellExecute = False})
-                Assert.True(p.WaitForExit(120000))
-                Assert.Equal(3, p.ExitCode)
-            End Using
+            Assert.Equal(3, RunHeadless(Path.Combine(root, "missing") & "/", cy))
         Finally
             Directory.Delete(root, True)
         End Try
