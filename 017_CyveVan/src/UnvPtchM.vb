@@ -855,7 +855,7 @@ Public Class UnvPtchM
                         Dim arraybIndex As Long = 0
                         Dim gapTest As Long
 
-                        For Y As Long = 0 To UBound(seqArray)
+                        For Y As Long = 0 To UBound(seqArray) - 1
 
                             If arraybIndex = 0 Then
                                 If seqArray(0) > 1 Then
@@ -882,6 +882,7 @@ Public Class UnvPtchM
                                 Next
 
                             End If
+                            arraybIndex += 1
 
                         Next
 
