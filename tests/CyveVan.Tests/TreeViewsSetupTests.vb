@@ -368,6 +368,26 @@ Public Class TreeViewsSetupTests
         Assert.True(File.Exists(archived))
     End Sub
 
+    <Fact>
+    Public Sub PatchManagerAsksForAPatchMissingBetweenTwoArchivedOnes()
+        ' The sample's archive holds patch 1 of DM; patch 3 is added, so patch 2 is missing.
+        Assert.Equal("XX=DM900002.RTP&", GapRequests(3))
+    End Sub
+
+    ''' <summary>Installs the patch manager in a copy of the sample whose archive also holds these patches of DM; returns what its gap check adds to the post to the patch server.</summary>
+    Private Shared Function GapRequests(ParamArray added As Integer()) As String
+        Dim ddm As String = Path.Combine(CopySample(), "DDM")
+        For Each n In added
+            File.WriteAllText(Path.Combine(ddm, "SERVPACK", "Archive", "DM24" & n.ToString("00000") & ".RTP"), "")
+        Next
+        Dim built As String = InstallPatchManager(ddm)
+        Using manager As Form = Assembly.LoadFrom(Path.Combine(built, "PTCHMGR2.EXE")).CreateInstance("PTCHMGR2.UnvPtchM")
+            Dim args As Object() = {New String() {"DM"}, ddm, ""}
+            manager.GetType().GetMethod("DetectGaps", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(manager, args)
+            Return args(2)
+        End Using
+    End Function
+
     ''' <summary>Copies the built patch manager into the DDM folder; returns the folder it was built in.</summary>
     Private Shared Function InstallPatchManager(ddm As String) As String
         Dim config As String = New DirectoryInfo(Path.GetDirectoryName(GetType(Sample).Assembly.Location)).Parent.Name
