@@ -874,9 +874,9 @@ Public Class UnvPtchM
                                 error_Inc = -1
                                 For Y2 As Long = 1 To gapTest
                                     If arraybIndex = 0 And seqArray(0) > 1 Then
-                                        yStr = Y.ToString.Trim.PadLeft(5, "0")
+                                        yStr = Y2.ToString.Trim.PadLeft(5, "0")
                                     Else
-                                        yStr = (seqArray(arraybIndex) + Y).ToString.Trim.PadLeft(5, "0")
+                                        yStr = (seqArray(arraybIndex) + Y2).ToString.Trim.PadLeft(5, "0")
                                     End If
                                     postData = postData & "XX=" & comp(X) & "9" & yStr & ".RTP&"
                                 Next
