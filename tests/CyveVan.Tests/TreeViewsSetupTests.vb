@@ -374,6 +374,12 @@ Public Class TreeViewsSetupTests
         Assert.Equal("XX=DM900002.RTP&", GapRequests(3))
     End Sub
 
+    <Fact>
+    Public Sub PatchManagerAsksForEachOfSeveralPatchesMissingInARow()
+        ' The sample's archive holds patch 1 of DM; patch 4 is added, so patches 2 and 3 are missing.
+        Assert.Equal("XX=DM900002.RTP&XX=DM900003.RTP&", GapRequests(4))
+    End Sub
+
     ''' <summary>Installs the patch manager in a copy of the sample whose archive also holds these patches of DM; returns what its gap check adds to the post to the patch server.</summary>
     Private Shared Function GapRequests(ParamArray added As Integer()) As String
         Dim ddm As String = Path.Combine(CopySample(), "DDM")
