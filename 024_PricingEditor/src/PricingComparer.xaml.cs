@@ -268,12 +268,12 @@ namespace PricingEditor {
                 lastCompare.Add(log);
 
                 // Each record in the revision is paired with the working record that has the same
-                // num. First throws when the working data has no record with that num. Records
-                // that exist only in the working data are not listed.
+                // num. A record the working data no longer has is paired with an empty record.
+                // Records that exist only in the working data are not listed.
                 allList.AddRange(
                     priorPricing.form.Select(x => new RecordViewModelComparer(
                         x,
-                        pricingData.data.form.Where(y => x.num == y.num).First()) {
+                        pricingData.data.form.Where(y => x.num == y.num).FirstOrDefault() ?? new pricingForm { num = x.num }) {
                         revision = log.revision + Environment.NewLine + "Working"
                     })
                 );
@@ -339,7 +339,7 @@ namespace PricingEditor {
                 allList.AddRange(
                     priorPricing[0].form.Select(x => new RecordViewModelComparer(
                         x,
-                        priorPricing[1].form.Where(y => x.num == y.num).First()) {
+                        priorPricing[1].form.Where(y => x.num == y.num).FirstOrDefault() ?? new pricingForm { num = x.num }) {
                         revision = logs[0].revision + Environment.NewLine + logs[1].revision
                     })
                 );
