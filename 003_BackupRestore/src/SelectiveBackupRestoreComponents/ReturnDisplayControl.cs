@@ -153,9 +153,8 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
 
         /// <summary>
         /// This rebuilds the list from AllReturns and does nothing until AllReturns is set.
-        /// Filtering runs on a worker task and the list is rebuilt on the UI thread. The window is
-        /// re-enabled only if the worker runs to completion; otherwise the continuation is skipped
-        /// and the window stays disabled.
+        /// Filtering runs on a worker task and the list is rebuilt on the UI thread. If the worker
+        /// fails, the error is shown, the list is left as it was and the window is re-enabled.
         /// </summary>
         public void FilterReturns()
         {
@@ -244,6 +243,15 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
             {
                 ParentWindow.BeginInvoke(new Action(() =>
                 {
+                    if (t.IsFaulted)
+                    {
+                        MessageBox.Show("The tax returns could not be filtered.\n\n" + t.Exception.GetBaseException().Message, "Unable to Filter Returns", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        returnView.ItemChecked -= returnView_ItemChecked;
+                        returnView.ItemChecked += returnView_ItemChecked;
+                        ParentWindow.Enabled = true;
+                        ParentWindow.Cursor = Cursors.Arrow;
+                        return;
+                    }
                     returnView.BeginUpdate();
                     // The sorter is removed while items are added so that each Add does not
                     // re-sort. The list is sorted once afterwards.
@@ -288,7 +296,7 @@ namespace BackupRestore.SelectiveBackupRestoreComponents
                     ParentWindow.Enabled = true;
                     ParentWindow.Cursor = Cursors.Arrow;
                 }));
-            }, TaskContinuationOptions.OnlyOnRanToCompletion);
+            });
         }
 
         public void CheckAllReturns()
