@@ -300,6 +300,44 @@ namespace BackupRestore.Tests
         }
 
         [Fact]
+        public void RestoreWindow_NotInInstallFilter_WithNoDataFolder_ReportsAndFreesTheWindow()
+        {
+            var backup = BackupTests.ManualFullBackup(SampleInstall.TempFolder());
+            BackupTests.Run(backup);
+            var manifest = BackupSpecification.ExtractAndDeserialize(backup.ZipFilePath);
+            manifest.ZipFilePath = backup.ZipFilePath;
+            string data = SampleInstall.Root + "/DATA";
+            using (var window = new SelectiveRestoreWindow(manifest, null))
+            {
+                window.Show();
+                Application.DoEvents();
+                Field<RadioButton>(window, "customRadio").Checked = true;
+                ShowPage(window, 1);
+                var returns = Field<Control>(window, "ReturnDisplay");
+                var returnView = Find<ListView>(returns, "returnView");
+                WaitFor(() => window.Enabled && returnView.Items.Count == 2);
+                // Restoring onto an install that has no returns folder yet: listing the installed
+                // returns fails.
+                Directory.Move(data, data + "-away");
+                try
+                {
+                    using (var closer = Closer("Unable to Filter Returns"))
+                    {
+                        Find<CheckBox>(returns, "notInInstallCheck").Checked = true;
+                        WaitFor(() => window.Enabled);
+                    }
+                    returnView.Items[0].Checked = true;
+                    Application.DoEvents();
+                    Assert.Single(Field<TreeNode>(window, "ReturnsNode").Nodes);
+                }
+                finally
+                {
+                    Directory.Move(data + "-away", data);
+                }
+            }
+        }
+
+        [Fact]
         public void RestoreWindow_RefusesABackupWhoseFileIsGone()
         {
             var manifest = new BackupSpecification { BackupDescription = "gone", ZipFilePath = Path.Combine(SampleInstall.TempFolder(), "D19_DB_missing.7z") };
