@@ -272,7 +272,7 @@ namespace BridaVia.TaxDev.Files.LD
 
                     // Instead of changing the graphics object im passing, i just
                     // wrap everything to temporarily modify it for a good final image..
-                    Render(g);
+                    this.ldExceptions.AddRange(Render(g));
                     // The format is chosen from the extension; ".bmp" is always ensured above.
                     imageTemplate.Save(bmpPath);
                 }
@@ -328,7 +328,7 @@ namespace BridaVia.TaxDev.Files.LD
             g.Restore(state);
             blackBrush.Dispose();
 
-            // This list is separate from ldExceptions, and ConvertToBitmap does not use it.
+            // This list is separate from ldExceptions; ConvertToBitmap adds it to ldExceptions.
             return exceptions;
         }
     }
