@@ -98,6 +98,20 @@ namespace BridaVia.TaxDev.Files.LD.Tests
         }
 
         [Fact]
+        public void AnElementThatCannotBeDrawnComesBackFromTheBitmap()
+        {
+            var ld = new LDFile();
+            ld.Read(WriteInput("page.ld", Elements));
+            // A text element made in code, given its size but no text yet.
+            ld.LDElements.Add(new LDText { Row = 3, Column = 5, Size = 10 });
+
+            var errors = ld.ConvertToBitmap();
+
+            Assert.Contains("(rendering element)", Assert.Single(errors).Message);
+            Assert.True(File.Exists(Path.Combine(dir, "page.ld.bmp")));
+        }
+
+        [Fact]
         public void BadLinesComeBackWithTheirLineNumbers()
         {
             var ld = new LDFile();
