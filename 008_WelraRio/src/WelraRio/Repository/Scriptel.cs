@@ -195,6 +195,7 @@ namespace WelraRio.Repository {
 
             }
             catch (Exception) {
+                Messages.NoDevice();
             }
         }
 
