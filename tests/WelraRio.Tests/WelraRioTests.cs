@@ -184,6 +184,21 @@ namespace WelraRio.Tests
     }
 
     [Fact]
+    public void ScriptelPadUnpluggedBeforeTheCaptureShowsNoDevice()
+    {
+      PadStandIn.Attached = "Scriptel";
+      var capture = new SignatureCapture();
+      PadStandIn.Attached = "";
+      using (var modals = new Modals(capture))
+      {
+        capture.Show();
+        Modals.PumpUntil(() => modals.Captions.Contains("No Compatible Signature Device Detected"));
+        Modals.Click(capture, "cmdClose");
+      }
+      Assert.Null(capture.sigImage);
+    }
+
+    [Fact]
     public void PadSetupIsSavedAndReloaded()
     {
       var setup = new SetupOptions();
