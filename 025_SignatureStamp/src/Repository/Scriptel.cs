@@ -243,11 +243,12 @@ namespace SignatureStamp.Repository
                 }
 
                 // A foreground thread: it keeps the process alive until the device closes. Any
-                // exception above skips this start and is not reported.
+                // exception above skips this start and is reported as no device.
                 new Thread(ReadThread).Start();
             }
             catch (Exception)
             {
+                Messages.NoDevice();
             }
         }
 
