@@ -116,6 +116,22 @@ namespace SignatureStamp.Tests
     }
 
     [Fact]
+    public void ScriptelPadUnpluggedBeforeTheCaptureIsReported()
+    {
+      using (var modals = new Modals())
+      {
+        PadStandIn.Attached = "Scriptel";
+        var capture = new SignatureCapture(new[] { "CyveVan", file });
+        modals.Ignore(capture);
+        PadStandIn.Attached = "";
+        capture.Show();
+        Modals.PumpUntil(() => modals.Captions.Contains("No Compatible Signature Device Detected"));
+        Modals.Click(capture, "cmdClose");
+        Assert.False(File.Exists(file));
+      }
+    }
+
+    [Fact]
     public void PadRemovedAndInsertedAreReported()
     {
       using (var modals = new Modals())
