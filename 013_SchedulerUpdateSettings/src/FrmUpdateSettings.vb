@@ -118,7 +118,7 @@ Public Class FrmUpdateSettings
         RunTheBatch.BeginDate = BeginDateDTP.Value
         RunTheBatch.EndDate = EndDateDTP.Value
         RunTheBatch.NotAvailableDates = New List(Of Date)
-        RunTheBatch.NotAvailableDates.Add("12/25/2015")
+        RunTheBatch.NotAvailableDates.Add(#12/25/2015#)
 
         ' PrevTaxYear is text, so "18" - 1 is worked out as the number 17, giving
         ' <TaxAppFolder>17\schedule\.
@@ -139,10 +139,10 @@ Public Class FrmUpdateSettings
     End Sub
 
     Private Sub FrmUpdateSettings_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' These month/day strings are converted to Date implicitly. The default range is
+        ' These month/day strings are read in the invariant culture, whatever the machine's. The default range is
         ' 04/16/2018 to 04/15/2019.
-        BeginDateDTP.Value = $"04/16/20{PrevTaxYear}"
-        EndDateDTP.Value = $"04/15/20{CurrentTaxYear}"
+        BeginDateDTP.Value = Date.Parse($"04/16/20{PrevTaxYear}", System.Globalization.CultureInfo.InvariantCulture)
+        EndDateDTP.Value = Date.Parse($"04/15/20{CurrentTaxYear}", System.Globalization.CultureInfo.InvariantCulture)
         Dim sToStartScheduler As String = ""
         Dim sToStartRemittance As String = ""
         Dim bRun As Boolean = False
