@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text
+Imports System.Windows.Forms
 Imports System.Windows.Forms.Calendar
 Imports FileHelpers
 Imports SchedulerBatchUpdate
@@ -75,6 +76,21 @@ Public Class FrmUpdateSettingsTests
             Assert.Same(batch.Calendar1, batch.MainCalItems(1).Calendar)
         Finally
             IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Window_OpensWithItsDefaultDatesUnderADayMonthCulture()
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            Using form As New SchedulerUpdateSettings.FrmUpdateSettings
+                form.Show()
+                Assert.Equal(New Date(2018, 4, 16), CType(form.Controls.Find("BeginDateDTP", True).Single, DateTimePicker).Value.Date)
+                Assert.Equal(New Date(2019, 4, 15), CType(form.Controls.Find("EndDateDTP", True).Single, DateTimePicker).Value.Date)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
     End Sub
 
