@@ -37,6 +37,7 @@ Public Class FrmUpdateSettings
                     MsgBox("There were no records to batch, based on your search criteria.", MsgBoxStyle.Exclamation)
                 End If
             Catch ex As Exception
+                MsgBox("Error = " & ex.Message)
             Finally
 
             End Try
