@@ -1,4 +1,6 @@
+Imports System.Configuration
 Imports System.IO
+Imports System.Reflection
 Imports System.Text
 Imports System.Windows.Forms
 Imports System.Windows.Forms.Calendar
@@ -27,6 +29,25 @@ Public Class FrmUpdateSettingsTests
             Assert.True(p.WaitForExit(120000))
             Return p.ExitCode
         End Using
+    End Function
+
+    ''' <summary>Runs action while each message box it shows is answered with answer; returns their texts.</summary>
+    Private Shared Function MessagesAnswered(answer As DialogResult, action As Action) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim timer As New Timer With {.Interval = 150}
+        AddHandler timer.Tick, Sub()
+                                   For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm" AndAlso x.DialogResult = DialogResult.None).ToList
+                                       texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                       f.DialogResult = answer
+                                   Next
+                               End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+        Return texts
     End Function
 
     <Fact>
@@ -92,6 +113,19 @@ Public Class FrmUpdateSettingsTests
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub RunBatch_WithNoCurrentYearAppointmentsFileSaysSo()
+        Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "taxapp")
+        Dim settings = CType(GetType(SchedulerUpdateSettings.FrmUpdateSettings).Assembly.GetType("SchedulerUpdateSettings.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        settings("TaxAppFolder") = root
+        Using form As New SchedulerUpdateSettings.FrmUpdateSettings
+            form.Show()
+            Dim shown = MessagesAnswered(DialogResult.Yes, Sub() CType(form.Controls.Find("ButtonRunBatch", True).Single, Button).PerformClick())
+            Assert.Equal(2, shown.Count)
+            Assert.Contains(root, shown(1))
+        End Using
     End Sub
 
 End Class
