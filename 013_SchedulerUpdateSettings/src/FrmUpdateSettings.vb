@@ -70,6 +70,7 @@ Public Class FrmUpdateSettings
                 errLine.Append(" record contents: ")
                 errLine.Append(vbNewLine)
                 errLine.Append(er.RecordString.Replace(vbNullChar, " ").Trim())
+                MsgBox(errLine.ToString())
 
             Next
         End If
