@@ -128,4 +128,23 @@ Public Class FrmUpdateSettingsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LoadAllAppointments_ReportsAnUnreadableRecord()
+        Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sch")
+        Try
+            Write(file, Appt(Of CYAppointment)("Ann", New Date(2019, 3, 4, 9, 0, 0)), Appt(Of CYAppointment)("Bob", New Date(2019, 3, 5, 9, 0, 0)))
+            IO.File.WriteAllText(file, IO.File.ReadAllText(file).Replace("03/05/2019 09:00:00", "13/45/2019 09:00:00"))
+            Dim batch As New ScheduleBatchAppointments With {.ItemsFile = New FileInfo(file), .MainCalItems = New List(Of CalendarItem), .Calendar1 = New Calendar()}
+
+            Using form As New SchedulerUpdateSettings.FrmUpdateSettings
+                Dim shown = MessagesAnswered(DialogResult.OK, Sub() form.LoadAllAppointments(batch))
+                Assert.Contains("record number 2", Assert.Single(shown))
+                Assert.Contains("Bob", shown(0))
+            End Using
+            Assert.Equal({"Ann"}, batch.MainCalItems.Select(Function(i) i.firstName.Trim))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
 End Class
