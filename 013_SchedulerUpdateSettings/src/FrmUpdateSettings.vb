@@ -32,7 +32,7 @@ Public Class FrmUpdateSettings
                     ' The report is written beside the current-year appointments file.
                     Dim sHtmlPath As String = RunBatch.ItemsFile.DirectoryName + "\SchBatch.html"
 
-                    Process.Start(sHtmlPath)
+                    ObroLin.Desktop.OpenDocument(sHtmlPath)
                 Else
                     MsgBox("There were no records to batch, based on your search criteria.", MsgBoxStyle.Exclamation)
                 End If
