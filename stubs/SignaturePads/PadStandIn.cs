@@ -67,6 +67,8 @@ namespace SignaturePads
       {
         Action send = () =>
         {
+          if (form.IsDisposed)
+            return; // closed by an earlier form's handling of this change
           IntPtr header = Marshal.AllocHGlobal(12);
           try
           {
