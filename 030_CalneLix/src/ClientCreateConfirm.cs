@@ -270,7 +270,7 @@ namespace CalneLix
               {
                 //from grid:
                 var clientName = dgvClientList.Rows[i].Cells[1].Value.ToString();
-                var email = dgvClientList.Rows[i].Cells[5].Value.ToString();
+                var email = Convert.ToString(dgvClientList.Rows[i].Cells[5].Value);
                 var firstname = dgvClientList.Rows[i].Cells[2].Value.ToString();
                 var lastname = dgvClientList.Rows[i].Cells[3].Value.ToString();
                 var taxpayerid = dgvClientList.Rows[i].Cells[4].Value.ToString();
