@@ -329,6 +329,32 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Clients_tab_creates_a_tax_program_client_whose_email_was_cleared()
+        {
+            string data = Path.Combine(Path.GetTempPath(), Host.Unique("calnelix-taxdata-"));
+            Directory.CreateDirectory(data);
+            string last = Host.Unique("Nm");
+            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\n" +
+                last + ", Cy\tCy\t" + last + "\t7777\tcy@example.org\n");
+            Environment.SetEnvironmentVariable("NETTOPB_DATA", data);
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                bool pressed = false;
+                using (SfpTests.PaneSession.Answer("ZALNETEC Client Report", f => SfpTests.PaneSession.Press(f, "Close")))
+                using (SfpTests.PaneSession.Answer("Create SFP Client List", f =>
+                {
+                    // The user clears the e-mail, which may be left blank: the grid then holds no value for it.
+                    if (!pressed) { pressed = true; Host.Field<DataGridView>(f, "dgvClientList").Rows[0].Cells[5].Value = null; SfpTests.PaneSession.Press(f, "Create"); }
+                    else if (!Host.Field<ProgressBar>(f, "progressBar1").Visible) SfpTests.PaneSession.Press(f, "Cancel");
+                }))
+                    Host.Call(tab, "btnTestBatchClientCreate_Click", tab, EventArgs.Empty);
+            }
+            Assert.Equal(last + ", Cy (7777)", ApiOperations.GetClient(last + ", Cy (7777)")?.ClientPortalName);
+        }
+
+        [Fact]
         public void Clients_tab_edits_and_deletes_a_client()
         {
             var host = Host.SignIn();
