@@ -35,6 +35,11 @@ namespace CalneLix
                     MessageLabel.TextAlign = ContentAlignment.MiddleLeft;
                     MessageLabel.Height = 60;
                     break;
+                case ApiOperations.ClientEditStatus.EditClientPortalError:
+                    _Text = "The client portal could not be saved. Please try again.";
+                    MessageLabel.TextAlign = ContentAlignment.MiddleLeft;
+                    MessageLabel.Height = 60;
+                    break;
                 case ApiOperations.ClientEditStatus.NoClients:
                     break;
                 default:

@@ -228,7 +228,8 @@ namespace CalneLix
                         case ApiServices.ApiOperations.ClientEditStatus.ClientAlreadyExistsError:
                         case ApiServices.ApiOperations.ClientEditStatus.EditClientPortalError:
                             showAPIMessage(editClientModelPostStatus);
-                            break;
+                            MessageBox.Show(MessageLabel.Text, "Client Edit", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                            return;
                         case ApiServices.ApiOperations.ClientEditStatus.MiscError:
                             MessageBox.Show("An error occurred while saving client changes.",
                                 "Client Edit", MessageBoxButtons.OK, MessageBoxIcon.Error);
