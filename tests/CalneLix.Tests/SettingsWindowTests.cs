@@ -411,6 +411,35 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Clients_tab_tells_that_an_edited_portal_name_is_taken()
+        {
+            var host = Host.SignIn();
+            string last = Host.Unique("Twin");
+            string taken = last + ", Al (6666)", portal = last + ", Bea (6666)";
+            ApiOperations.CreateSFPClientPortalName(new ApiServices.Models.CreateClientPortalModel(1, taken, "Al", last, "6666", "", last + "Al", "", -1, true));
+            ApiOperations.CreateSFPClientPortalName(new ApiServices.Models.CreateClientPortalModel(1, portal, "Bea", last, "6666", "", last + "Bea", "", -1, true));
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                var grid = Host.Field<DataGridView>(tab, "dgvClientList");
+                grid.CurrentCell = grid.Rows.Cast<DataGridViewRow>().First(r => (string)r.Cells[0].Value == portal).Cells[0];
+                Host.Call(tab, "btnEditCLient_Click", tab, EventArgs.Empty);
+                Host.Field<TextBox>(tab, "EmailTXT").Text = "bea@example.org";
+                Host.Field<TextBox>(tab, "FirstTXT").Text = "Al";
+                Host.Call(tab, "FirstTXT_KeyUp_1", tab, new KeyEventArgs(Keys.A));
+                Assert.Equal(taken, Host.Field<TextBox>(tab, "ClientPortalNameTXT").Text);
+
+                // The portal refuses the name of the other client: the user is told, and the edit stays open.
+                bool told = false;
+                using (SfpTests.PaneSession.Answer("Client Edit", f => { told = true; SfpTests.PaneSession.Press(f, "OK"); }))
+                    Host.Call(tab, "btnOk_Click_1", tab, EventArgs.Empty);
+                Assert.True(told);
+                Assert.True(Host.Field<Panel>(tab, "panelEditClient").Visible);
+                Assert.Equal("Bea", ApiOperations.GetClient(portal).FirstName);
+            }
+        }
+
+        [Fact]
         public void Clients_tab_creates_a_client_with_its_local_folder()
         {
             var host = Host.SignIn();
