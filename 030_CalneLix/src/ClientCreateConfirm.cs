@@ -450,12 +450,13 @@ namespace CalneLix
         }
 
         /// <summary>
-        /// The bar is hidden, and the label keeps "Completed" as the final text.
+        /// The bar is hidden, and the label keeps "Completed" as the final text, or the error when
+        /// the worker failed.
         /// </summary>
         private void backgroundWorker1_RunWorkerCompleted(object sender, System.ComponentModel.RunWorkerCompletedEventArgs e)
         {
           progressBar1.Visible = false;
-          lblProgress.Text = "Completed";
+          lblProgress.Text = e.Error == null ? "Completed" : "Failed: " + e.Error.Message;
         }
 
         /// <summary>
