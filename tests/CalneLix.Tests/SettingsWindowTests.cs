@@ -355,6 +355,33 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Clients_tab_shows_that_creating_the_tax_programs_clients_failed()
+        {
+            string data = Path.Combine(Path.GetTempPath(), Host.Unique("calnelix-taxdata-"));
+            Directory.CreateDirectory(data);
+            string last = Host.Unique("Dx");
+            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\n" +
+                last + ", Di\tDi\t" + last + "\t123-45-6789\tdi@example.org\n");
+            Environment.SetEnvironmentVariable("NETTOPB_DATA", data);
+            var host = Host.SignIn();
+            string progress = null;
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmClientSetup>(window);
+                bool pressed = false;
+                using (SfpTests.PaneSession.Answer("ZALNETEC Client Report", f => SfpTests.PaneSession.Press(f, "Close")))
+                using (SfpTests.PaneSession.Answer("Create SFP Client List", f =>
+                {
+                    if (!pressed) { pressed = true; SfpTests.PaneSession.Press(f, "Create"); }
+                    else if (!Host.Field<ProgressBar>(f, "progressBar1").Visible) { progress = Host.Field<Label>(f, "lblProgress").Text; SfpTests.PaneSession.Press(f, "Cancel"); }
+                }))
+                    Host.Call(tab, "btnTestBatchClientCreate_Click", tab, EventArgs.Empty);
+            }
+            // The worker stopped on the ID, which is not a number: the dialog says so instead of "Completed".
+            Assert.StartsWith("Failed", progress);
+        }
+
+        [Fact]
         public void Clients_tab_edits_and_deletes_a_client()
         {
             var host = Host.SignIn();
