@@ -45,19 +45,19 @@ namespace CalneLix
                     htmlEditorControl1.BodyHtml = oAccountEmailSettingsDefault.ExchangeClientIstructions;
                     break;
 
-                case "New Client Instructions - Connect":
+                case "New Client Instructions":
                     htmlEditorControl1.BodyHtml = oAccountEmailSettingsDefault.NewClientInstructionConnect;
                     break;
 
-                case "Existing Client Instructions - Connect":
+                case "Existing Client Instructions":
                     htmlEditorControl1.BodyHtml = oAccountEmailSettingsDefault.ExistingClientInstructionConnect;
                     break;
 
-                case "Profile Instructions - Connect":
+                case "Profile Instructions":
                     htmlEditorControl1.BodyHtml = oAccountEmailSettingsDefault.ProfileConnect;
                     break;
 
-                case "Organizer Instructions - Connect":
+                case "Organizer Instructions":
                     htmlEditorControl1.BodyHtml = oAccountEmailSettingsDefault.OrganizerConnect;
                     break;
             }
