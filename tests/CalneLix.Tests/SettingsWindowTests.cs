@@ -181,6 +181,22 @@ namespace CalneLix.Tests
         }
 
         [Fact]
+        public void Email_tab_shows_the_default_text_of_a_connect_template()
+        {
+            var host = Host.SignIn();
+            using (var window = Host.Open(host))
+            {
+                var tab = Host.Tab<FrmEmailSetup>(window);
+                var editor = Host.Field<MSDN.Html.Editor.HtmlEditorControl>(tab, "htmlEditorControl1");
+                // The Connect "New Client" template, as its combo and editor header name it.
+                string header = Host.Field<string[]>(tab, "EmailTypesHeaders")[6];
+                Host.Call(tab, "getDefaultText", header);
+                Host.Call(tab, "setDefaultText", header);
+                Assert.Equal(ApiOperations.GetAccountEmailSettingsDefault("demofirm", header).NewClientInstructionConnect, editor.BodyHtml);
+            }
+        }
+
+        [Fact]
         public void Email_tab_keeps_the_upload_email_switch_in_the_INI_file()
         {
             // DMSSetup.ini sits in the install's CF folder: the program's folder, upper-cased, DDM turned into CF.
