@@ -140,10 +140,9 @@ namespace LanraFen
                 MainForm = mainform;
                 ApplicationState.frmLanraFen = mainform;
 
-                // The match is a case-insensitive substring test, so a shown name of "John Smith"
-                // with a portal name of "smith" returns here without any server lookup. An empty
-                // portal name always matches.
-                if (MainForm.GetClientName().ToLower().Contains(clientportalname.ToLower()))
+                // The match is a case-insensitive test of the whole name, so only the client
+                // already shown returns here without any server lookup.
+                if (MainForm.GetClientName().ToLower() == clientportalname.ToLower())
                 {
                     return true; // client already looked up and on
                 }
