@@ -2,6 +2,7 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using ApiServices;
+using ApiServices.Models;
 using Xunit;
 
 namespace LanraFen.Tests
@@ -64,6 +65,21 @@ namespace LanraFen.Tests
 
             Assert.False(Tab<SFPClientNotFound>().IsDisposed);
             Assert.Single(Pane.Controls.OfType<WeifenLuo.WinFormsUI.Docking.DockPanel>());
+        }
+
+        [Fact]
+        public void Opening_a_client_whose_name_is_part_of_the_shown_clients_name_switches_to_it()
+        {
+            SignIn();
+            string client = NewClient();
+            string longer = client + " Jr";
+            ApiOperations.CreateSFPClientPortalName(new CreateClientPortalModel(Pane.oApiGlobals.LoggedInUserFirmID, longer, "Tess", "Tester", "1234", "client@test.example", "", "", -1, true));
+            Directory.CreateDirectory(Path.Combine(Work, longer));
+            OpenClient(longer);
+
+            OpenClient(client);
+
+            Assert.Equal(client, Pane.GetClientName());
         }
 
         [Fact]
