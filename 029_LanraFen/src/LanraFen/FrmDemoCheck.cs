@@ -753,15 +753,14 @@ namespace LanraFen
                 {
                     // Each return dependent is matched to a portal dependent first by SSN, then by
                     // first and last name. If neither matches, a placeholder whose text says the
-                    // return will not change is used. The lookup needs
-                    // oDemographicsFromAFF.Dependants to be non-null.
+                    // return will not change is used, also when the portal lists no dependents.
                     foreach (Dependant dependent in oDemographicsFromTax.Dependants)
                     {
-                        taxDependent1 = oDemographicsFromAFF.Dependants.FirstOrDefault(person => person.SSN == dependent.SSN);
+                        taxDependent1 = oDemographicsFromAFF.Dependants?.FirstOrDefault(person => person.SSN == dependent.SSN);
 
                         if (taxDependent1 == null)
                         {
-                            taxDependent1 = oDemographicsFromAFF.Dependants.FirstOrDefault(person => person.FirstName == dependent.FirstName && person.LastName == dependent.LastName);
+                            taxDependent1 = oDemographicsFromAFF.Dependants?.FirstOrDefault(person => person.FirstName == dependent.FirstName && person.LastName == dependent.LastName);
 
                             if (taxDependent1 == null)
                             {
@@ -877,15 +876,15 @@ namespace LanraFen
                 // dependent matches by SSN or by first and last name. In that case the placeholder
                 // carrying "New From AFF" is used, so dependents already shown by the first loop
                 // are not shown twice.
-                if (oDemographicsFromTax.Dependants != null)
+                if (oDemographicsFromAFF.Dependants != null)
                 {
                     foreach (Dependant dependent in oDemographicsFromAFF.Dependants)
                     {
-                        taxDependent1 = oDemographicsFromTax.Dependants.FirstOrDefault(person => person.SSN == dependent.SSN);
+                        taxDependent1 = oDemographicsFromTax.Dependants?.FirstOrDefault(person => person.SSN == dependent.SSN);
 
                         if (taxDependent1 == null)
                         {
-                            taxDependent1 = oDemographicsFromTax.Dependants.FirstOrDefault(person => person.FirstName == dependent.FirstName && person.LastName == dependent.LastName);
+                            taxDependent1 = oDemographicsFromTax.Dependants?.FirstOrDefault(person => person.FirstName == dependent.FirstName && person.LastName == dependent.LastName);
 
                             if (taxDependent1 == null)
                             {

@@ -109,8 +109,8 @@ namespace LanraFen
 
         /// <summary>
         /// Returns false only when an exception is caught. It returns true even when sSSN is not
-        /// nine characters and nothing is written. A null demographics object or null Dependants
-        /// ends in the catch.
+        /// nine characters and nothing is written. A null demographics object ends in the catch;
+        /// null Dependants writes no dependent lines.
         /// </summary>
         public bool BuildDFile(ApiServices.Models.Demographics oDemographicsFromAFF, string sSSN)
         {
@@ -278,7 +278,7 @@ namespace LanraFen
                 int i = 1;
                 string sDefaultvalue = "Dep, ,1,";
                 // Dependants are numbered from 1 in the order the service returns them.
-                foreach (var taxDependent in oDemographicsFromAFF.Dependants )
+                foreach (var taxDependent in oDemographicsFromAFF.Dependants ?? new List<Dependant>())
                 {
                     foreach (var depVar in depTaxScreenDict)
                     {
