@@ -118,6 +118,42 @@ namespace LanraFen.Tests
         }
 
         [Fact]
+        public void Download_profile_without_a_current_return_shows_the_dependents_the_client_added()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            Demographics portal = new Demographics(new Filer(-1, -1, -1, "Tess", "Tester", "", "", Ssn, "", "", "", new DateTime(1980, 1, 15)), null,
+                SelectedUser, "1 Main St", "Springfield", "IL", "62701", false, false, true, 0m, 1, 0, "Sangamon",
+                new System.Collections.Generic.List<Dependant> { new Dependant(0, 0, "Tim", "Tester", "", "", "987654321", new DateTime(2015, 6, 1), true, false) });
+            ApiOperations.PostDemographics(portal, "n");
+            AnswerSsn();
+            bool shown = false;
+            Dialogs.On("Personal Data Update", f => { shown = f.Controls.Find("DGVDependent1", true).Any(); f.Close(); });
+
+            Connect().Controls.Find("DownloadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.True(shown, string.Join("|", Dialogs.Captions));
+        }
+
+        [Fact]
+        public void Download_profile_of_a_portal_profile_without_a_dependents_list_writes_the_import_file()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            WriteTaxReturn();
+            Demographics portal = new Demographics(new Filer(-1, -1, -1, "Tessa", "Tester", "", "", Ssn, "", "", "", new DateTime(1980, 1, 15)), null,
+                SelectedUser, "9 Elm St", "Springfield", "IL", "62701", false, false, true, 0m, 1, 0, "Sangamon", null);
+            ApiOperations.PostDemographics(portal, "n");
+            AnswerSsn();
+            Dialogs.On("Personal Data Update", f => { Modals.Press(f, "Download"); if (!f.IsDisposed) f.Close(); });
+
+            Connect().Controls.Find("DownloadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.True(File.Exists(Path.Combine(ImportFolder, "12345098.7D9")), string.Join("|", Dialogs.Captions));
+            Assert.Contains(File.ReadAllLines(Path.Combine(ImportFolder, "12345098.7D9")), l => l.EndsWith("Tessa"));
+        }
+
+        [Fact]
         public void Bill_without_an_e_Pay_account_is_refused_with_the_sign_up_link()
         {
             SignIn();
