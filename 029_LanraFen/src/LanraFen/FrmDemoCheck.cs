@@ -668,11 +668,11 @@ namespace LanraFen
                     if (sData2 == "01/01/1900") sData2 = "";
                     if (sData2 == "1/1/0001") sData2 = "";
 
-                    // A differing spouse date of birth is flagged only when the portal date is no
-                    // more than one year before now. An older portal date, including
-                    // DateTime.MinValue, is shown as unchanged even though the values differ.
+                    // A differing spouse date of birth is flagged only when the portal date is more
+                    // than one year before now. A later portal date, which the import writes
+                    // blank, is shown as unchanged even though the values differ.
                     DateTime oneYearAgo = DateTime.Now.AddYears(-1);
-                    if (oDemographicsFromAFF.Spouse.DateOfBirth < oneYearAgo)
+                    if (oDemographicsFromAFF.Spouse.DateOfBirth > oneYearAgo)
                     {
                         dc = new DemoCheck(22, "Date of birth", oDemographicsFromTax.Spouse.DateOfBirth.ToShortDateString(), oDemographicsFromAFF.Spouse.DateOfBirth.ToShortDateString(), false);
                         listspouse.Add(dc);
