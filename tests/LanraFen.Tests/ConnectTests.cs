@@ -154,6 +154,25 @@ namespace LanraFen.Tests
         }
 
         [Fact]
+        public void Download_profile_offers_a_spouse_birth_date_the_client_changed()
+        {
+            SignIn();
+            OpenClient(NewClient());
+            WriteTaxReturn(spouseBirthDate: "03/04/1982");
+            Demographics portal = new Demographics(new Filer(-1, -1, -1, "Tess", "Tester", "", "", Ssn, "5551234567", "tess@test.example", "", new DateTime(1980, 1, 15)),
+                new Filer(-1, -1, -1, "", "", "", "", "", "", "", "", new DateTime(1981, 2, 3)),
+                SelectedUser, "1 Main St", "Springfield", "IL", "62701", false, false, true, 0m, 1, 0, "Sangamon", new System.Collections.Generic.List<Dependant>());
+            ApiOperations.PostDemographics(portal, "n");
+            AnswerSsn();
+            Dialogs.On("Personal Data Update", f => { Modals.Press(f, "Download"); if (!f.IsDisposed) f.Close(); });
+
+            Connect().Controls.Find("DownloadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.True(File.Exists(Path.Combine(ImportFolder, "12345098.7D9")), string.Join("|", Dialogs.Captions));
+            Assert.Contains(File.ReadAllLines(Path.Combine(ImportFolder, "12345098.7D9")), l => l.EndsWith("02/03/1981"));
+        }
+
+        [Fact]
         public void Bill_without_an_e_Pay_account_is_refused_with_the_sign_up_link()
         {
             SignIn();
