@@ -285,8 +285,8 @@ namespace SFP
                 {
                     XmlException xec = ex as XmlException;
                     // XmlException.LineNumber is 1-based, hence the minus one. A line number of 0
-                    // would make the index -1 and throw from inside the handler.
-                    string dataWithError = File.ReadAllLines(XmlPath)[xec.LineNumber - 1].Trim();
+                    // (an empty file) or past the last line shows no data.
+                    string dataWithError = File.ReadAllLines(XmlPath).ElementAtOrDefault(xec.LineNumber - 1)?.Trim();
                     SFP.classes.Logger.Instance.Log("Error Loading Input XML: " + ex.Message + " - " + dataWithError + " - " + ex.StackTrace.Replace("\n", "").Replace("\r", ""));
                     MessageBox.Show("Invalid data:\n" + dataWithError + "\n\nThe upload cannot continue.", "Invalid Data Detected", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
@@ -347,7 +347,7 @@ namespace SFP
                 if (ex is XmlException)
                 {
                     XmlException xec = ex as XmlException;
-                    string dataWithError = File.ReadAllLines(inputXml)[xec.LineNumber - 1].Trim();
+                    string dataWithError = File.ReadAllLines(inputXml).ElementAtOrDefault(xec.LineNumber - 1)?.Trim();
                     SFP.classes.Logger.Instance.Log("Error Loading Input XML: " + ex.Message + " - " + dataWithError + " - " + ex.StackTrace.Replace("\n", "").Replace("\r", ""));
                     MessageBox.Show("Invalid data:\n" + dataWithError + "\n\nThe upload cannot continue.", "Invalid Data Detected", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
@@ -386,7 +386,7 @@ namespace SFP
                 if (ex is XmlException)
                 {
                     XmlException xec = ex as XmlException;
-                    string dataWithError = File.ReadAllLines(inputXML)[xec.LineNumber - 1].Trim();
+                    string dataWithError = File.ReadAllLines(inputXML).ElementAtOrDefault(xec.LineNumber - 1)?.Trim();
                     SFP.classes.Logger.Instance.Log("Error Loading Input XML: " + ex.Message + " - " + dataWithError + " - " + ex.StackTrace.Replace("\n", "").Replace("\r", ""));
                     MessageBox.Show("Invalid data:\n" + dataWithError + "\n\nThe upload cannot continue.", "Invalid Data Detected", MessageBoxButtons.OK, MessageBoxIcon.Error);
                 }
