@@ -131,6 +131,14 @@ namespace SFP.Tests
             }
         }
 
+        [Fact]
+        public void AnEmptyUploadFileEndsAsInvalidInput()
+        {
+            string xml = install.WriteXml("empty.xml", "");
+            var invalidData = new Dictionary<string, string[]> { ["Invalid Data Detected"] = Install.Enter };
+            Assert.Equal((int)ExitCode.InputXMLInvalid, install.Run(invalidData, null, "1", Install.Passphrase, "x", xml));
+        }
+
         /// <summary>
         /// Runs against a portal stand-in of its own whose firm has Sign Forms switched on and one
         /// eSign token bought: the first document goes through, the second finds the name taken and
