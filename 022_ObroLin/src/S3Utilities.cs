@@ -1138,11 +1138,11 @@ namespace ObroLin
                 string aSource = SourceKey.Replace("\\", "/");
 
                 // Nothing is deleted unless at least one object exists under aSource plus "/". All
-                // listed keys then go out in a single DeleteObjects request.
+                // listed keys then go out in DeleteObjects requests of up to 1000 keys each.
                 if (DoesS3KeyExist(aSource))
                 {
                     List<string> temp = GetS3KeyList(aSource);
-                    DeleteMultiS3Objects(temp);
+                    return DeleteMultiS3Objects(temp);
                 }
                 return true;
             }
@@ -1435,20 +1435,24 @@ namespace ObroLin
             try
             {
 
-                // Create a request to delete multiple objects.
-                DeleteObjectsRequest multiObjectDeleteRequest = new DeleteObjectsRequest();
-                multiObjectDeleteRequest.BucketName = BucketName;
-
-                foreach (string key in keyList)
+                // One request takes at most 1000 keys, so the keys go out 1000 at a time.
+                for (int i = 0; i < keyList.Count; i += 1000)
                 {
-                    // A null version id targets the current version. On a versioned bucket this
-                    // adds a delete marker instead of removing older versions.
-                    multiObjectDeleteRequest.AddKey(key, null);
-                }
+                    // Create a request to delete multiple objects.
+                    DeleteObjectsRequest multiObjectDeleteRequest = new DeleteObjectsRequest();
+                    multiObjectDeleteRequest.BucketName = BucketName;
 
-                // Execute the request.
-                DeleteObjectsResponse response
-                    = CurrentS3Client.DeleteObjects(multiObjectDeleteRequest);
+                    foreach (string key in keyList.Skip(i).Take(1000))
+                    {
+                        // A null version id targets the current version. On a versioned bucket this
+                        // adds a delete marker instead of removing older versions.
+                        multiObjectDeleteRequest.AddKey(key, null);
+                    }
+
+                    // Execute the request.
+                    DeleteObjectsResponse response
+                        = CurrentS3Client.DeleteObjects(multiObjectDeleteRequest);
+                }
                 return true;
             }
             catch (AmazonS3Exception amazonS3Exception)
@@ -1465,7 +1469,7 @@ namespace ObroLin
                         amazonS3Exception.Message);
                 }
             }
-            return true;
+            return false;
 
         }
         public void UploadSFPFile(string backupPath, string DomainName)
