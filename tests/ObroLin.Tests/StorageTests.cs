@@ -81,6 +81,15 @@ namespace ObroLin.Tests
         }
 
         [Fact]
+        public void A_delete_the_storage_refuses_returns_false()
+        {
+            Put(Clients + "Doe/a.pdf", 5);
+            var refused = new S3Utilities("REFUSED||||x||||y", S3.BucketName);
+            Assert.False(refused.DeleteMultiS3Objects(new List<string> { Clients + "Doe/a.pdf" }));
+            Assert.Equal(new[] { Clients + "Doe/a.pdf" }, S3.GetS3KeyList(Clients));
+        }
+
+        [Fact]
         public void A_client_folder_is_made_from_the_firm_template_once()
         {
             const string template = "FirmTemplate/Users/Clients/Client, Sample (1234)/";
