@@ -196,8 +196,8 @@ namespace ObroLin
             {
                 // A new client is built on every pass so that a credentials callback can hand in
                 // refreshed session credentials. Without a callback, every pass reuses
-                // TempCredentials.
-                using (AmazonS3Client AmazonS3Client = GetAmazonS3Client(tempCredentialsFunc == null ? TempCredentials : tempCredentialsFunc()))
+                // TempCredentials, or the fixed keys when the instance was made without them.
+                using (AmazonS3Client AmazonS3Client = tempCredentialsFunc == null && TempCredentials == null ? GetAmazonS3Client2() : GetAmazonS3Client(tempCredentialsFunc == null ? TempCredentials : tempCredentialsFunc()))
                 using (TransferUtility fileTransferUtility = new TransferUtility(AmazonS3Client))
                 {
                     var errorFiles = new List<UploadDownloadFileInfo>();
