@@ -60,6 +60,14 @@ namespace ObroLin.Tests
         }
 
         [Fact]
+        public void UploadFiles_of_an_instance_made_with_only_a_bucket_gives_each_file_a_result()
+        {
+            var up = new List<UploadDownloadFileInfo> { new UploadDownloadFileInfo { FilePath = MakeFile("a.pdf", 10), S3Key = Prefix + "a.pdf" } };
+            Assert.Null(Record.Exception(() => new S3Utilities("securefilepro-dev").UploadFiles(up)));
+            Assert.NotEqual(TransmissionResultState.NOT_STARTED, up[0].Result);
+        }
+
+        [Fact]
         public void Progress_window_uploads_then_downloads_each_file()
         {
             var paths = new[] { MakeFile("one.pdf", 2000), MakeFile("two.pdf", 3000) };
