@@ -1372,8 +1372,7 @@ namespace ObroLin
                 ListVersionsRequest request = new ListVersionsRequest()
                 {
                     BucketName = BucketName,
-                    KeyMarker = s3Key,
-                    Prefix = StartPath,
+                    Prefix = string.IsNullOrEmpty(s3Key) ? StartPath : s3Key,
                     MaxKeys = 5
                 };
 
@@ -1383,6 +1382,8 @@ namespace ObroLin
                     // Process response.
                     foreach (S3ObjectVersion v in response.Versions)
                     {
+                        // A longer key that begins with the given key is not one of its versions.
+                        if (!string.IsNullOrEmpty(s3Key) && v.Key != s3Key) continue;
                         var result = new S3FolderDetailVersionList();
                         result.ETag = v.ETag;
                         result.VersionId = v.VersionId;
