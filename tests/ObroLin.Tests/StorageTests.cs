@@ -53,6 +53,19 @@ namespace ObroLin.Tests
         }
 
         [Fact]
+        public void The_version_list_of_a_key_holds_that_key_alone()
+        {
+            string docs = Clients + "Doe, John (1234)/Documents/";
+            Put(docs + "a.pdf", 10);
+            Put(docs + "a.pdf.old", 15);
+            Put(docs + "b.pdf", 20);
+
+            var versions = S3.GetS3KeyVersionList(docs, docs + "a.pdf");
+            Assert.Equal(new[] { docs + "a.pdf" }, versions.Select(v => v.Key));
+            Assert.Equal(10, versions.Single().size);
+        }
+
+        [Fact]
         public void Files_and_folders_are_copied_renamed_moved_and_deleted()
         {
             string doe = Clients + "Doe/";
