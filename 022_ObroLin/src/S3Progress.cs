@@ -219,7 +219,10 @@ namespace ObroLin
                         bMessageIsDisplayed = true;
                         if (ShowDownloadCompleteMessage)
                         {
-                            MessageBox.Show($"Your files have been downloaded from SFP.", "Download Files");
+                            if (GridDataList.All(d => d.Result == TransmissionResultState.SUCCESSFUL))
+                                MessageBox.Show($"Your files have been downloaded from SFP.", "Download Files");
+                            else
+                                MessageBox.Show($"Not all of your files could be downloaded from SFP.", "Error Downloading Files", MessageBoxButtons.OK, MessageBoxIcon.Warning);
                         }
                         // The download window closes after the optional notice whether or not it
                         // was shown.
