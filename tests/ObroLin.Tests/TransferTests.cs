@@ -97,6 +97,33 @@ namespace ObroLin.Tests
                 Assert.Equal(File.ReadAllBytes(p), File.ReadAllBytes(p + ".back"));
         }
 
+        [Fact]
+        public void Progress_window_tells_of_a_download_that_failed()
+        {
+            var path = MakeFile("here.pdf", 1000);
+            S3.UploadFiles(new List<UploadDownloadFileInfo> { new UploadDownloadFileInfo { FilePath = path, S3Key = Prefix + "here.pdf" } });
+            var back = new[] { "here.pdf", "gone.pdf" }.Select(n => new GridProgressData { S3Key = Prefix + n, FileName = n, FilePath = Path.Combine(LocalDir, n + ".back") }).ToList();
+            var titles = new List<string>();
+            OnWindowThread(() =>
+            {
+                using (var answer = new System.Windows.Forms.Timer { Interval = 200 })
+                {
+                    answer.Tick += (s, e) =>
+                    {
+                        foreach (var form in Application.OpenForms.Cast<Form>().Where(f => !(f is S3Progress)).ToList())
+                        {
+                            titles.Add(form.Text);
+                            form.Controls.OfType<Button>().First(b => b.Text.Replace("&", "") == "OK").PerformClick();
+                        }
+                    };
+                    answer.Start();
+                    S3.DownLoadFilePB(back);
+                }
+            });
+            Assert.Equal(TransmissionResultState.FAILED, back[1].Result);
+            Assert.Equal(new[] { "Error Downloading Files" }, titles);
+        }
+
         /// <summary>
         /// The SDK hands every transfer's progress events to one thread of its own and drops them
         /// once 100 wait there. While the window's thread is busy for a moment (here a 6 second
