@@ -157,7 +157,7 @@ namespace ObroLin
                         var progressData = GridDataList.FirstOrDefault(name => name.S3Key == S3Key);
                         if (progressData != null)
                         {
-                            // An upload counts as successful only when the last progress event's
+                            // An upload counts as successful only when the highest progress event's
                             // transferred bytes equal its total. A file that raised no progress
                             // event has no dictionary entry, so the indexer throws and the catch
                             // below marks it errored.
@@ -296,14 +296,15 @@ namespace ObroLin
             GridProgressData FindRow = GridDataList.FirstOrDefault(name => name.FilePath == e.FilePath);
             if (FindRow != null)
             {
-                // The first event for a file records its total size; later events only update the
-                // transferred count.
+                // The first event for a file records its total size; later events only raise the
+                // transferred count, since the parts of a multipart upload report from several
+                // threads and a smaller count can arrive after the last one.
                 lock (UploadedByteCounts)
                 if (!UploadedByteCounts.ContainsKey(FindRow)) UploadedByteCounts.Add(FindRow, new UploadedItemProgress()
                 {
                     TotalSize = Convert.ToInt64(e.TotalBytes),
                     Uploaded = Convert.ToInt64(e.TransferredBytes)
-                }); else UploadedByteCounts[FindRow].Uploaded = e.TransferredBytes;
+                }); else UploadedByteCounts[FindRow].Uploaded = Math.Max(UploadedByteCounts[FindRow].Uploaded, e.TransferredBytes);
 
                 // The row index comes from the list position, which matches the grid because
                 // LoadGrid adds rows in list order.

@@ -179,7 +179,7 @@ namespace ObroLin
         public void UploadFiles(List<UploadDownloadFileInfo> filesToUpload, Func<string> tempCredentialsFunc, Action<IEnumerable<UploadDownloadFileInfo>> onUploadErrorAction)
         {
             // This map is shared across passes. On a retry the entry from the first attempt is
-            // kept: TotalSize stays as first reported and only Uploaded is overwritten.
+            // kept: TotalSize stays as first reported and only Uploaded is raised.
             Dictionary<UploadDownloadFileInfo, S3Progress.UploadedItemProgress> UploadedByteCounts = new Dictionary<UploadDownloadFileInfo, S3Progress.UploadedItemProgress>();
 
             int numberOfRetries = 1;
@@ -221,7 +221,9 @@ namespace ObroLin
                                 if (!UploadedByteCounts.ContainsKey(currentFile))
                                     UploadedByteCounts.Add(currentFile, new S3Progress.UploadedItemProgress { TotalSize = args.TotalBytes, Uploaded = args.TransferredBytes });
                                 else
-                                    UploadedByteCounts[currentFile].Uploaded = args.TransferredBytes;
+                                    // The parts of a multipart upload report from several threads, so a
+                                    // smaller count can arrive after the last one.
+                                    UploadedByteCounts[currentFile].Uploaded = Math.Max(UploadedByteCounts[currentFile].Uploaded, args.TransferredBytes);
                             };
 
                             fileTransferUtility.Upload(transferRequest);
@@ -231,7 +233,7 @@ namespace ObroLin
 
                             // If no progress event was recorded for this file, the indexer throws
                             // KeyNotFoundException and the catch below marks the file ERRORED. A
-                            // finished upload counts as successful only when the last reported
+                            // finished upload counts as successful only when the highest reported
                             // byte count equals the total, e.g. 10485760 of 10485760.
                             lock (UploadedByteCounts)
                             if (UploadedByteCounts[currentFile].TotalSize != UploadedByteCounts[currentFile].Uploaded)
