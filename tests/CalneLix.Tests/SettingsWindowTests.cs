@@ -324,21 +324,10 @@ namespace CalneLix.Tests
         [Fact]
         public void Clients_tab_creates_the_tax_programs_clients_after_confirming()
         {
-            string data = Path.Combine(Path.GetTempPath(), Host.Unique("calnelix-taxdata-"));
-            Directory.CreateDirectory(data);
             string first = Host.Unique("Aa"), last = Host.Unique("Zz");
-            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\n" +
-                first + ", Ann\tAnn\t" + first + "\t123455678\tann@example.org\n\n" + last + ", Bo\tBo\t" + last + "\t9999\t\n");
-            Environment.SetEnvironmentVariable("NETTOPB_DATA", data);
-            var host = Host.SignIn();
-            using (var window = Host.Open(host))
-            {
-                var tab = Host.Tab<FrmClientSetup>(window);
-                bool pressed = false;
-                using (SfpTests.PaneSession.Answer("ZALNETEC Client Report", f => SfpTests.PaneSession.Press(f, "Close")))
-                using (SfpTests.PaneSession.Answer("Create SFP Client List", f => { if (!pressed) { pressed = true; SfpTests.PaneSession.Press(f, "Create"); } }))
-                    Host.Call(tab, "btnTestBatchClientCreate_Click", tab, EventArgs.Empty);
-            }
+            bool pressed = false;
+            BatchCreate(first + ", Ann\tAnn\t" + first + "\t123455678\tann@example.org\n\n" + last + ", Bo\tBo\t" + last + "\t9999\t\n",
+                f => { if (!pressed) { pressed = true; SfpTests.PaneSession.Press(f, "Create"); } });
             // Every ticked client, the first row too, gets a portal named from the list.
             Assert.Equal("ann@example.org", ApiOperations.GetClient(first + ", Ann (5678)").Email);
             Assert.Equal(last + ", Bo (9999)", ApiOperations.GetClient(last + ", Bo (9999)").ClientPortalName);
@@ -347,54 +336,50 @@ namespace CalneLix.Tests
         [Fact]
         public void Clients_tab_creates_a_tax_program_client_whose_email_was_cleared()
         {
-            string data = Path.Combine(Path.GetTempPath(), Host.Unique("calnelix-taxdata-"));
-            Directory.CreateDirectory(data);
             string last = Host.Unique("Nm");
-            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\n" +
-                last + ", Cy\tCy\t" + last + "\t7777\tcy@example.org\n");
-            Environment.SetEnvironmentVariable("NETTOPB_DATA", data);
-            var host = Host.SignIn();
-            using (var window = Host.Open(host))
+            bool pressed = false;
+            BatchCreate(last + ", Cy\tCy\t" + last + "\t7777\tcy@example.org\n", f =>
             {
-                var tab = Host.Tab<FrmClientSetup>(window);
-                bool pressed = false;
-                using (SfpTests.PaneSession.Answer("ZALNETEC Client Report", f => SfpTests.PaneSession.Press(f, "Close")))
-                using (SfpTests.PaneSession.Answer("Create SFP Client List", f =>
-                {
-                    // The user clears the e-mail, which may be left blank: the grid then holds no value for it.
-                    if (!pressed) { pressed = true; Host.Field<DataGridView>(f, "dgvClientList").Rows[0].Cells[5].Value = null; SfpTests.PaneSession.Press(f, "Create"); }
-                    else if (!Host.Field<ProgressBar>(f, "progressBar1").Visible) SfpTests.PaneSession.Press(f, "Cancel");
-                }))
-                    Host.Call(tab, "btnTestBatchClientCreate_Click", tab, EventArgs.Empty);
-            }
+                // The user clears the e-mail, which may be left blank: the grid then holds no value for it.
+                if (!pressed) { pressed = true; Host.Field<DataGridView>(f, "dgvClientList").Rows[0].Cells[5].Value = null; SfpTests.PaneSession.Press(f, "Create"); }
+                else if (!Host.Field<ProgressBar>(f, "progressBar1").Visible) SfpTests.PaneSession.Press(f, "Cancel");
+            });
             Assert.Equal(last + ", Cy (7777)", ApiOperations.GetClient(last + ", Cy (7777)")?.ClientPortalName);
         }
 
         [Fact]
         public void Clients_tab_shows_that_creating_the_tax_programs_clients_failed()
         {
+            string last = Host.Unique("Dx");
+            string progress = null;
+            bool pressed = false;
+            BatchCreate(last + ", Di\tDi\t" + last + "\t123-45-6789\tdi@example.org\n", f =>
+            {
+                if (!pressed) { pressed = true; SfpTests.PaneSession.Press(f, "Create"); }
+                else if (!Host.Field<ProgressBar>(f, "progressBar1").Visible) { progress = Host.Field<Label>(f, "lblProgress").Text; SfpTests.PaneSession.Press(f, "Cancel"); }
+            });
+            // The worker stopped on the ID, which is not a number: the dialog says so instead of "Completed".
+            Assert.StartsWith("Failed", progress);
+        }
+
+        /// <summary>
+        /// Writes the tax program's client list with these rows and runs the Clients tab's batch create: the
+        /// create dialog goes to answer each time it shows, and the client report is closed.
+        /// </summary>
+        private static void BatchCreate(string rows, Action<Form> answer)
+        {
             string data = Path.Combine(Path.GetTempPath(), Host.Unique("calnelix-taxdata-"));
             Directory.CreateDirectory(data);
-            string last = Host.Unique("Dx");
-            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\n" +
-                last + ", Di\tDi\t" + last + "\t123-45-6789\tdi@example.org\n");
+            File.WriteAllText(Path.Combine(data, "PREP1.clients"), "Client list\nPreparer PREP1\nName\tFirst\tLast\tID\tEmail\n" + rows);
             Environment.SetEnvironmentVariable("NETTOPB_DATA", data);
             var host = Host.SignIn();
-            string progress = null;
             using (var window = Host.Open(host))
             {
                 var tab = Host.Tab<FrmClientSetup>(window);
-                bool pressed = false;
                 using (SfpTests.PaneSession.Answer("ZALNETEC Client Report", f => SfpTests.PaneSession.Press(f, "Close")))
-                using (SfpTests.PaneSession.Answer("Create SFP Client List", f =>
-                {
-                    if (!pressed) { pressed = true; SfpTests.PaneSession.Press(f, "Create"); }
-                    else if (!Host.Field<ProgressBar>(f, "progressBar1").Visible) { progress = Host.Field<Label>(f, "lblProgress").Text; SfpTests.PaneSession.Press(f, "Cancel"); }
-                }))
+                using (SfpTests.PaneSession.Answer("Create SFP Client List", answer))
                     Host.Call(tab, "btnTestBatchClientCreate_Click", tab, EventArgs.Empty);
             }
-            // The worker stopped on the ID, which is not a number: the dialog says so instead of "Completed".
-            Assert.StartsWith("Failed", progress);
         }
 
         [Fact]
