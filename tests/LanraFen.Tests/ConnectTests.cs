@@ -26,6 +26,22 @@ namespace LanraFen.Tests
 
         private int SelectedUser => Pane.oApiGlobals.SelectedUserID;
 
+        /// <summary>
+        /// Puts this profile on the portal and downloads it into the open client, confirming the download;
+        /// returns the lines of the import file it writes.
+        /// </summary>
+        private string[] DownloadProfile(Demographics portal)
+        {
+            ApiOperations.PostDemographics(portal, "n");
+            AnswerSsn();
+            Dialogs.On("Personal Data Update", f => { Modals.Press(f, "Download"); if (!f.IsDisposed) f.Close(); });
+
+            Connect().Controls.Find("DownloadBTN", true).OfType<Button>().Single().PerformClick();
+
+            Assert.True(File.Exists(Path.Combine(ImportFolder, "12345098.7D9")), string.Join("|", Dialogs.Captions));
+            return File.ReadAllLines(Path.Combine(ImportFolder, "12345098.7D9"));
+        }
+
         private static FrmConnect Connect()
         {
             FrmConnect connect = Tab<FrmConnect>();
@@ -104,14 +120,7 @@ namespace LanraFen.Tests
             WriteTaxReturn();
             Demographics portal = new Demographics(new Filer(-1, -1, -1, "Tessa", "Tester", "", "", Ssn, "", "", "", new DateTime(1980, 1, 15)), null,
                 SelectedUser, "9 Elm St", "Springfield", "IL", "62701", false, false, true, 0m, 1, 0, "Sangamon", new System.Collections.Generic.List<Dependant>());
-            ApiOperations.PostDemographics(portal, "n");
-            AnswerSsn();
-            Dialogs.On("Personal Data Update", f => { Modals.Press(f, "Download"); if (!f.IsDisposed) f.Close(); });
-
-            Connect().Controls.Find("DownloadBTN", true).OfType<Button>().Single().PerformClick();
-
-            Assert.True(File.Exists(Path.Combine(ImportFolder, "12345098.7D9")), string.Join("|", Dialogs.Captions));
-            string[] lines = File.ReadAllLines(Path.Combine(ImportFolder, "12345098.7D9"));
+            string[] lines = DownloadProfile(portal);
             Assert.Contains(lines, l => l.EndsWith("Tessa"));
             Assert.Contains(lines, l => l.EndsWith("9 Elm St"));
             Assert.Equal(3, ApiOperations.GetAmount(SelectedUser.ToString()).FromTS);
@@ -143,14 +152,7 @@ namespace LanraFen.Tests
             WriteTaxReturn();
             Demographics portal = new Demographics(new Filer(-1, -1, -1, "Tessa", "Tester", "", "", Ssn, "", "", "", new DateTime(1980, 1, 15)), null,
                 SelectedUser, "9 Elm St", "Springfield", "IL", "62701", false, false, true, 0m, 1, 0, "Sangamon", null);
-            ApiOperations.PostDemographics(portal, "n");
-            AnswerSsn();
-            Dialogs.On("Personal Data Update", f => { Modals.Press(f, "Download"); if (!f.IsDisposed) f.Close(); });
-
-            Connect().Controls.Find("DownloadBTN", true).OfType<Button>().Single().PerformClick();
-
-            Assert.True(File.Exists(Path.Combine(ImportFolder, "12345098.7D9")), string.Join("|", Dialogs.Captions));
-            Assert.Contains(File.ReadAllLines(Path.Combine(ImportFolder, "12345098.7D9")), l => l.EndsWith("Tessa"));
+            Assert.Contains(DownloadProfile(portal), l => l.EndsWith("Tessa"));
         }
 
         [Fact]
@@ -162,14 +164,7 @@ namespace LanraFen.Tests
             Demographics portal = new Demographics(new Filer(-1, -1, -1, "Tess", "Tester", "", "", Ssn, "5551234567", "tess@test.example", "", new DateTime(1980, 1, 15)),
                 new Filer(-1, -1, -1, "", "", "", "", "", "", "", "", new DateTime(1981, 2, 3)),
                 SelectedUser, "1 Main St", "Springfield", "IL", "62701", false, false, true, 0m, 1, 0, "Sangamon", new System.Collections.Generic.List<Dependant>());
-            ApiOperations.PostDemographics(portal, "n");
-            AnswerSsn();
-            Dialogs.On("Personal Data Update", f => { Modals.Press(f, "Download"); if (!f.IsDisposed) f.Close(); });
-
-            Connect().Controls.Find("DownloadBTN", true).OfType<Button>().Single().PerformClick();
-
-            Assert.True(File.Exists(Path.Combine(ImportFolder, "12345098.7D9")), string.Join("|", Dialogs.Captions));
-            Assert.Contains(File.ReadAllLines(Path.Combine(ImportFolder, "12345098.7D9")), l => l.EndsWith("02/03/1981"));
+            Assert.Contains(DownloadProfile(portal), l => l.EndsWith("02/03/1981"));
         }
 
         [Fact]
