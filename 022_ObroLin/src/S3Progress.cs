@@ -121,7 +121,7 @@ namespace ObroLin
             {
                 // When a credentials function is given, it is called on each worker for every
                 // transfer. An instance made without credentials uses its fixed keys.
-                using (var client = TempCredentialsFunc == null && s3.TempCredentials == null ? s3.GetAmazonS3Client2() : s3.GetAmazonS3Client(TempCredentialsFunc != null ? TempCredentialsFunc() : s3.TempCredentials))
+                using (var client = s3.GetAmazonS3Client(TempCredentialsFunc != null ? TempCredentialsFunc() : s3.TempCredentials))
                 {
                     // The one-hour request timeout is set on the client, the place the SDK gives it.
                     ((Amazon.Runtime.ClientConfig)client.Config).Timeout = new TimeSpan(1, 0, 0);

@@ -128,7 +128,10 @@ namespace ObroLin
             string delimiter = "||||";
             // The credentials string must have three segments joined by "||||": access key, secret
             // key, session token. Empty segments are kept in the split. Any count other than three
-            // returns null, and the constructor then stores a null client.
+            // returns null, and the constructor then stores a null client. No string at all, as an
+            // instance made with only a bucket name holds, gives the fixed-key client.
+            if (TempCreds == null)
+                return GetAmazonS3Client2();
             string[] temp = TempCreds.Split(new string[] { delimiter }, StringSplitOptions.None);
 
             if (temp.Length == 3)
@@ -197,7 +200,7 @@ namespace ObroLin
                 // A new client is built on every pass so that a credentials callback can hand in
                 // refreshed session credentials. Without a callback, every pass reuses
                 // TempCredentials, or the fixed keys when the instance was made without them.
-                using (AmazonS3Client AmazonS3Client = tempCredentialsFunc == null && TempCredentials == null ? GetAmazonS3Client2() : GetAmazonS3Client(tempCredentialsFunc == null ? TempCredentials : tempCredentialsFunc()))
+                using (AmazonS3Client AmazonS3Client = GetAmazonS3Client(tempCredentialsFunc == null ? TempCredentials : tempCredentialsFunc()))
                 using (TransferUtility fileTransferUtility = new TransferUtility(AmazonS3Client))
                 {
                     var errorFiles = new List<UploadDownloadFileInfo>();
