@@ -773,7 +773,7 @@ namespace ObroLin
                         amazonS3Exception.Message);
                 }
             }
-            return true;
+            return false;
 
         }
         public bool RenameFile(string SourceKey, string DestinationKey)
@@ -828,7 +828,7 @@ namespace ObroLin
                         amazonS3Exception.Message);
                 }
             }
-            return true;
+            return false;
         }
         /// <summary>
         /// Unlike RenameFile, keys are used exactly as given, with no slash conversion or case
@@ -872,7 +872,7 @@ namespace ObroLin
                         amazonS3Exception.Message);
                 }
             }
-            return true;
+            return false;
         }
         /// <summary>
         /// This copies a single object with keys as given and keeps the source.
@@ -907,7 +907,7 @@ namespace ObroLin
                         amazonS3Exception.Message);
                 }
             }
-            return true;
+            return false;
 
         }
         public bool RenameFolder(string SourceKey, string DestinationKey)
@@ -1057,7 +1057,7 @@ namespace ObroLin
                         amazonS3Exception.Message);
                 }
             }
-            return true;
+            return false;
         }
         public void DeleteFile(string SourceKey)
         {
@@ -1134,7 +1134,7 @@ namespace ObroLin
                         amazonS3Exception.Message);
                 }
             }
-            return true;
+            return false;
         }
         public bool DeleteFolder(string SourceKey)
         {
@@ -1209,7 +1209,7 @@ namespace ObroLin
                         amazonS3Exception.Message);
                 }
             }
-            return true;
+            return false;
 
         }
         public List<string> GetS3KeyList(string StartPath)
@@ -1616,6 +1616,7 @@ namespace ObroLin
                         "Error occurred. Message:'{0}' when listing objects",
                         amazonS3Exception.Message);
                 }
+                return false;
             }
 
             return true; //indicate that the file was sent 
@@ -1655,6 +1656,7 @@ namespace ObroLin
                         "Error occurred. Message:'{0}' when listing objects",
                         amazonS3Exception.Message);
                 }
+                return false;
             }
 
             return true; //indicate that the file was sent 

@@ -94,11 +94,16 @@ namespace ObroLin.Tests
         }
 
         [Fact]
-        public void A_delete_the_storage_refuses_returns_false()
+        public void Work_the_storage_refuses_returns_false()
         {
             Put(Clients + "Doe/a.pdf", 5);
             var refused = new S3Utilities("REFUSED||||x||||y", S3.BucketName);
             Assert.False(refused.DeleteMultiS3Objects(new List<string> { Clients + "Doe/a.pdf" }));
+            Assert.False(refused.DoesS3KeyExist(Clients + "Doe"));
+            Assert.False(refused.CopyFile(Clients + "Doe/a.pdf", Clients + "Doe/b.pdf"));
+            Assert.False(refused.RenameFile(Clients + "Doe/a.pdf", Clients + "Doe/b.pdf"));
+            Assert.False(refused.MoveFile(Clients + "Doe/a.pdf", Clients + "Roe/a.pdf"));
+            Assert.False(refused.sendMyFileToS3(MakeFile("c.pdf", 5), "", Clients + "Doe/c.pdf"));
             Assert.Equal(new[] { Clients + "Doe/a.pdf" }, S3.GetS3KeyList(Clients));
         }
 
