@@ -95,6 +95,8 @@ namespace CalneLix
           theList.Add(frmLanraFen);
           theList.Add(dgvClientList);
 
+          // Create stays off until the run completes, as a busy worker can not start again.
+          btnAddNewClient.Enabled = false;
           backgroundWorker1.RunWorkerAsync(theList);
         }
 
@@ -456,6 +458,7 @@ namespace CalneLix
         private void backgroundWorker1_RunWorkerCompleted(object sender, System.ComponentModel.RunWorkerCompletedEventArgs e)
         {
           progressBar1.Visible = false;
+          btnAddNewClient.Enabled = true;
           lblProgress.Text = e.Error == null ? "Completed" : "Failed: " + e.Error.Message;
         }
 

@@ -327,7 +327,8 @@ namespace CalneLix.Tests
             string first = Host.Unique("Aa"), last = Host.Unique("Zz");
             bool pressed = false;
             BatchCreate(first + ", Ann\tAnn\t" + first + "\t123455678\tann@example.org\n\n" + last + ", Bo\tBo\t" + last + "\t9999\t\n",
-                f => { if (!pressed) { pressed = true; SfpTests.PaneSession.Press(f, "Create"); } });
+                // A second press while the run is working starts nothing more.
+                f => { if (!pressed) { pressed = true; SfpTests.PaneSession.Press(f, "Create"); SfpTests.PaneSession.Press(f, "Create"); } });
             // Every ticked client, the first row too, gets a portal named from the list.
             Assert.Equal("ann@example.org", ApiOperations.GetClient(first + ", Ann (5678)").Email);
             Assert.Equal(last + ", Bo (9999)", ApiOperations.GetClient(last + ", Bo (9999)").ClientPortalName);
