@@ -120,7 +120,10 @@ Public Class FrmUpdateSettings
         RunTheBatch.BeginDate = BeginDateDTP.Value
         RunTheBatch.EndDate = EndDateDTP.Value
         RunTheBatch.NotAvailableDates = New List(Of Date)
-        RunTheBatch.NotAvailableDates.Add(#12/25/2015#)
+        ' Christmas is not available in each year the appointments move into, one year on from the range.
+        For iYear As Integer = BeginDateDTP.Value.Year + 1 To EndDateDTP.Value.Year + 1
+            RunTheBatch.NotAvailableDates.Add(New Date(iYear, 12, 25))
+        Next
 
         ' PrevTaxYear is text, so "18" - 1 is worked out as the number 17, giving
         ' <TaxAppFolder>17\schedule\.

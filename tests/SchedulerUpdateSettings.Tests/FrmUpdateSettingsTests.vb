@@ -129,6 +129,28 @@ Public Class FrmUpdateSettingsTests
     End Sub
 
     <Fact>
+    Public Sub RunBatch_MovesAnAppointmentOffChristmas()
+        Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & "/"
+        Dim settings = CType(GetType(SchedulerUpdateSettings.FrmUpdateSettings).Assembly.GetType("SchedulerUpdateSettings.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        settings("TaxAppFolder") = root
+        Directory.CreateDirectory(root & "17/schedule")
+        Directory.CreateDirectory(root & "19/schedule")
+        Try
+            ' Wednesday 26 December 2018 keeps its weekday on Wednesday 25 December 2019, which is not available.
+            Write(root & "17/schedule/Appts.sch", Appt(Of CYAppointment)("Noel", New Date(2018, 12, 26, 9, 0, 0)))
+            IO.File.WriteAllText(root & "19/schedule/Appts.sch", "")
+            Using form As New SchedulerUpdateSettings.FrmUpdateSettings
+                form.Show()
+                MessagesAnswered(DialogResult.Yes, Sub() CType(form.Controls.Find("ButtonRunBatch", True).Single, Button).PerformClick())
+            End Using
+            Dim moved = New FileHelperEngine(Of CYAppointment)().ReadFile(root & "19/schedule/Appts.sch").Single(Function(a) a.firstName.Trim = "Noel")
+            Assert.Equal(New Date(2019, 12, 26, 9, 0, 0), moved.start)
+        Finally
+            Directory.Delete(root, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub LoadAllAppointments_ReportsAnUnreadableRecord()
         Dim file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sch")
         Try
