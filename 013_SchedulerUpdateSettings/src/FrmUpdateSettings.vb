@@ -174,7 +174,7 @@ Public Class FrmUpdateSettings
         ' When the first argument is UPDATESETTINGS, in any case, the form runs the update and
         ' closes without waiting for input.
         If sToStartRemittance.ToUpper() = "UPDATESETTINGS" Then
-            UpdateSettings()
+            UpdateSettings(True)
             Me.Close()
         End If
 
@@ -190,7 +190,7 @@ Public Class FrmUpdateSettings
         UpdateSettings()
 
     End Sub
-    Private Sub UpdateSettings()
+    Private Sub UpdateSettings(Optional bHeadless As Boolean = False)
         Try
 
             Dim updateSuccess As Integer
@@ -216,7 +216,7 @@ Public Class FrmUpdateSettings
                 System.Environment.ExitCode = updateSuccess
             Else
                 System.Environment.ExitCode = 3
-                MsgBox("No appointments found to update.", MsgBoxStyle.Information, "Scheduler Update")
+                If Not bHeadless Then MsgBox("No appointments found to update.", MsgBoxStyle.Information, "Scheduler Update")
             End If
         Catch ex As Exception
             System.Environment.ExitCode = 3

@@ -74,6 +74,11 @@ Public Class FrmUpdateSettingsTests
         Directory.CreateDirectory(cy)
         Try
             Assert.Equal(3, RunHeadless(Path.Combine(root, "missing") & "/", cy))
+            ' With nothing to update the run ends the same way, and waits for no one.
+            Dim py = Path.Combine(root, "py") & "/"
+            Directory.CreateDirectory(py)
+            Write(py & "Appts.sch", Appt(Of PYAppointment)("Old", New Date(2017, 6, 1, 9, 0, 0)))
+            Assert.Equal(3, RunHeadless(py, cy))
         Finally
             Directory.Delete(root, True)
         End Try
