@@ -929,6 +929,11 @@ Public Class DortemexStatus
                         addpath = cssn.ToString("000000000").Last
 
                         fullpath = dataPath.TrimEnd("\") & "\" & addpath & "\" & encSSN & "\documents"
+                    Else
+                        ' With the flag set, the client's folder is the one the tax program's lookup names, as in
+                        ' the archive utility; "No Path" names no folder.
+                        fullpath = "    "
+                        DDMARCV.DDMARCV.GetDMPath(cssn.ToString("000000000"), fullpath)
                     End If
 
                     If My.Computer.FileSystem.DirectoryExists(fullpath) Then

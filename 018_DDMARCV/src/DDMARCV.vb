@@ -22,7 +22,7 @@ Public Class DDMARCV
 
     ' NETTOPB.DLL takes ANSI BSTRs, which Mono cannot marshal; under Mono the strings go as char**
     ' (to its native stand-in).
-    Private Shared Function GetDMPath(ByRef idNum As String, ByRef sPassStringToDLL As String) As Integer
+    Public Shared Function GetDMPath(ByRef idNum As String, ByRef sPassStringToDLL As String) As Integer
         If Type.GetType("Mono.Runtime") Is Nothing Then Return GetDMPathBStr(idNum, sPassStringToDLL)
         Return GetDMPathLPStr(idNum, sPassStringToDLL)
     End Function

@@ -144,6 +144,29 @@ Public Class DorteMexTests
     End Sub
 
     <Fact>
+    Public Sub WithTheDocumentManagerFlagSetTheClientListTakesTheFoldersTheTaxProgramNames()
+        Services.Start()
+        Dim main = LoadMain()
+        Dim archive = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(archive, DDMARCV.DDMARCV.decryptSSN("00ECB570")))
+        Environment.SetEnvironmentVariable("NETTOPB_ARCHIVE", archive)
+        main.intOrExt = True
+        Try
+            Using status As New DortemexStatus
+                status.Show()
+                Dim clients = CType(Field(status, "WhichClientCMB"), ComboBox)
+                WaitFor(Function() clients.Items.Count = 1)
+                Dim client = CType(clients.Items(0), WhichClientCMBItem)
+                Assert.Equal({"00ECB570", Path.Combine(archive, DDMARCV.DDMARCV.decryptSSN("00ECB570"))}, {client.encSSN, client.Path})
+            End Using
+        Finally
+            main.intOrExt = False
+            Environment.SetEnvironmentVariable("NETTOPB_ARCHIVE", Nothing)
+            Directory.Delete(archive, True)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub BatchScanLandsInTheClientsFolder()
         Services.Start()
         Dim main = LoadMain()
