@@ -50,6 +50,16 @@ Public Class FrmUpdateSettingsTests
         Return texts
     End Function
 
+    ''' <summary>With the setting TaxAppFolder at root, opens the window and presses Run Batch, answering Yes; returns the messages shown.</summary>
+    Private Shared Function RunBatchIn(root As String) As List(Of String)
+        Dim settings = CType(GetType(SchedulerUpdateSettings.FrmUpdateSettings).Assembly.GetType("SchedulerUpdateSettings.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
+        settings("TaxAppFolder") = root
+        Using form As New SchedulerUpdateSettings.FrmUpdateSettings
+            form.Show()
+            Return MessagesAnswered(DialogResult.Yes, Sub() CType(form.Controls.Find("ButtonRunBatch", True).Single, Button).PerformClick())
+        End Using
+    End Function
+
     <Fact>
     Public Sub HeadlessUpdateSettings_ExitsWithTheNumberCarried()
         Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
@@ -123,31 +133,21 @@ Public Class FrmUpdateSettingsTests
     <Fact>
     Public Sub RunBatch_WithNoCurrentYearAppointmentsFileSaysSo()
         Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "taxapp")
-        Dim settings = CType(GetType(SchedulerUpdateSettings.FrmUpdateSettings).Assembly.GetType("SchedulerUpdateSettings.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
-        settings("TaxAppFolder") = root
-        Using form As New SchedulerUpdateSettings.FrmUpdateSettings
-            form.Show()
-            Dim shown = MessagesAnswered(DialogResult.Yes, Sub() CType(form.Controls.Find("ButtonRunBatch", True).Single, Button).PerformClick())
-            Assert.Equal(2, shown.Count)
-            Assert.Contains(root, shown(1))
-        End Using
+        Dim shown = RunBatchIn(root)
+        Assert.Equal(2, shown.Count)
+        Assert.Contains(root, shown(1))
     End Sub
 
     <Fact>
     Public Sub RunBatch_MovesAnAppointmentOffChristmas()
         Dim root = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N")) & "/"
-        Dim settings = CType(GetType(SchedulerUpdateSettings.FrmUpdateSettings).Assembly.GetType("SchedulerUpdateSettings.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
-        settings("TaxAppFolder") = root
         Directory.CreateDirectory(root & "17/schedule")
         Directory.CreateDirectory(root & "19/schedule")
         Try
             ' Wednesday 26 December 2018 keeps its weekday on Wednesday 25 December 2019, which is not available.
             Write(root & "17/schedule/Appts.sch", Appt(Of CYAppointment)("Noel", New Date(2018, 12, 26, 9, 0, 0)))
             IO.File.WriteAllText(root & "19/schedule/Appts.sch", "")
-            Using form As New SchedulerUpdateSettings.FrmUpdateSettings
-                form.Show()
-                MessagesAnswered(DialogResult.Yes, Sub() CType(form.Controls.Find("ButtonRunBatch", True).Single, Button).PerformClick())
-            End Using
+            RunBatchIn(root)
             Dim moved = New FileHelperEngine(Of CYAppointment)().ReadFile(root & "19/schedule/Appts.sch").Single(Function(a) a.firstName.Trim = "Noel")
             Assert.Equal(New Date(2019, 12, 26, 9, 0, 0), moved.start)
         Finally
